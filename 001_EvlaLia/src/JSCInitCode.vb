@@ -1,0 +1,16 @@
+Public Class JSCInitCode
+  Inherits JSComponent
+  Protected JSCode As String
+  Public Sub New()
+    myType = jscType.jsc_init_code
+  End Sub
+  Public Sub SetCode(ByVal code As String)
+    Me.JSCode = code
+  End Sub
+  ''' <summary>
+  ''' Returns Nothing if SetCode was never called.
+  ''' </summary>
+  Public Overrides Function MakeJSCode() As String
+    Return Me.JSCode
+  End Function
+End Class

@@ -1,0 +1,12 @@
+Public Class JSCXMLRequestChain
+  Inherits JSComponent
+  Public Sub New()
+    myType = jscType.jsc_xml_request_chain
+  End Sub
+  ''' <summary>
+  ''' Always returns an empty string, so this component adds nothing to the generated output.
+  ''' </summary>
+  Public Overrides Function MakeJSCode() As String
+    Return ""
+  End Function
+End Class

@@ -1,0 +1,18 @@
+Public Class JSCUnloadCode
+    Inherits JSComponent
+
+    Protected JSCode As String
+    Public Sub New()
+        myType = jscType.jsc_unload_code
+    End Sub
+    Public Sub SetCode(ByVal code As String)
+        JSCode = code
+    End Sub
+
+    ''' <summary>
+    ''' Returns the text passed to SetCode unchanged, or Nothing if SetCode was never called.
+    ''' </summary>
+    Public Overrides Function MakeJSCode() As String
+        Return JSCode
+    End Function
+End Class

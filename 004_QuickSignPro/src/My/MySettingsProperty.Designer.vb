@@ -1,0 +1,15 @@
+Namespace My
+
+    <HideModuleName(), DebuggerNonUserCode()> _
+    Friend Module MySettingsProperty
+
+        <System.ComponentModel.Design.HelpKeyword("My.Settings")> _
+        Friend ReadOnly Property Settings() As MySettings
+            Get
+                Return MySettings.Default
+            End Get
+        End Property
+
+    End Module
+
+End Namespace

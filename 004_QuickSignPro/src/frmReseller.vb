@@ -1,0 +1,2 @@
+Imports CelabsAPI
+Imports System.Data.SqlClient
