@@ -117,6 +117,7 @@ Public Class MP400ACommander
     End Enum
 
     Public Enum PlayerState
+        item_missing = 1
         PSUnknown = 2
         PSNoComm = 3
         PSVideoOn = 4

@@ -439,7 +439,7 @@ subtree_is_empty:
         Return GetMIBStrings("enterprises.nordalia", MIBManager)
 
     End Function
-    Private Function GetMIBStrings(ByVal Top As String, ByVal mg As RFC1157.Mgmt) As List(Of String)
+    Friend Shared Function GetMIBStrings(ByVal Top As String, ByVal mg As RFC1157.Mgmt) As List(Of String)
         Dim st As New List(Of String)
         Dim complete As New List(Of String)
 
@@ -452,7 +452,7 @@ subtree_is_empty:
     ''' Depth-first walk over the definition tree. The pieces list holds the parent names on the
     ''' current path.
     ''' </summary>
-    Private Sub MIB1(ByRef pieces As List(Of String), ByVal df As RFC1157.Def, ByRef complete As List(Of String), ByVal Top As String, ByRef SaveIt As Boolean)
+    Private Shared Sub MIB1(ByRef pieces As List(Of String), ByVal df As RFC1157.Def, ByRef complete As List(Of String), ByVal Top As String, ByRef SaveIt As Boolean)
         Dim bSaveIt As Boolean = False
         Dim target As String = ""
         Dim de As DictionaryEntry
