@@ -659,7 +659,7 @@ Public Class DialogBasicControls
                             ' 2048000.
                             Dim free As Int64 = Convert.ToInt64(result)
                             free *= 1000
-                            bc.TB.Text = CCMServerLib.UtilFormat.FormatBigNumber(free)
+                            bc.TB.Text = Utilities.FormatBigNumber(free)
                         ElseIf bc.Name = "Firmware version" Then
                             Dim fver As Int32 = Convert.ToInt32(result)
                             Dim sver As String = fver.ToString("X")

@@ -655,7 +655,7 @@ Public Class DialogPlayListEditor
 
     Private Function CreateVideoMediaItem(ByVal fname As String, ByVal fsize As Long, ByVal mediaGroup As String, ByVal duration As Integer, ByVal pvi As Bitmap, ByVal Tag As Object) As ucMediaItem
         Dim mi As New ucMediaItem
-        Dim strFsize As String = UtilFormat.FormatBigNumber(fsize)
+        Dim strFsize As String = Utilities.FormatBigNumber(fsize)
 
         mi.SetMediaItemData(fname, strFsize, mediaGroup & " " & FormatDuration(MediaFieldType.mftVideo, duration), pvi, Tag)
 
@@ -664,7 +664,7 @@ Public Class DialogPlayListEditor
 
     Private Function CreateImageMediaItem(ByVal fname As String, ByVal fsize As Long, ByVal mediaGroup As String, ByVal duration As Integer, ByVal pvi As Bitmap, ByVal Tag As Object) As ucMediaItem
         Dim mi2 As New ucMediaItem
-        Dim strFsize As String = UtilFormat.FormatBigNumber(fsize)
+        Dim strFsize As String = Utilities.FormatBigNumber(fsize)
 
         mi2.SetMediaItemData(fname, strFsize, mediaGroup & " " & FormatDuration(MediaFieldType.mftImage, duration), pvi, Tag)
 

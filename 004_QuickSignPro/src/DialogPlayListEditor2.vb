@@ -198,7 +198,7 @@ Public Class DialogPlayListEditor2
             lvi.Tag = tag
 
             Dim subitem As ListViewItem.ListViewSubItem
-            subitem = lvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(tag.MediaFileSize))
+            subitem = lvi.SubItems.Add(Utilities.FormatBigNumber(tag.MediaFileSize))
             subitem.ForeColor = Color.DarkSlateGray
             subitem = lvi.SubItems.Add(FormatDuration(MediaFieldType.mftVideo, tag.Duration))
             subitem.ForeColor = Color.DarkSlateGray
@@ -230,7 +230,7 @@ Public Class DialogPlayListEditor2
             lvi.Tag = tag
 
             Dim subitem As ListViewItem.ListViewSubItem
-            subitem = lvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(tag.MediaFileSize))
+            subitem = lvi.SubItems.Add(Utilities.FormatBigNumber(tag.MediaFileSize))
             subitem.ForeColor = Color.DarkSlateGray
             subitem = lvi.SubItems.Add(FormatDuration(MediaFieldType.mftImage, tag.Duration))
             subitem.ForeColor = Color.DarkSlateGray
@@ -268,7 +268,7 @@ Public Class DialogPlayListEditor2
             lvi.Tag = tag
 
             Dim subitem As ListViewItem.ListViewSubItem
-            subitem = lvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(tag.MediaFileSize))
+            subitem = lvi.SubItems.Add(Utilities.FormatBigNumber(tag.MediaFileSize))
             subitem.ForeColor = Color.DarkSlateGray
             subitem = lvi.SubItems.Add(FormatDuration(tag.Type, tag.Duration))
             subitem.ForeColor = Color.DarkSlateGray
@@ -335,7 +335,7 @@ Public Class DialogPlayListEditor2
                 destinationlvi.Tag = destinationtag
 
                 Dim subitem As ListViewItem.ListViewSubItem
-                subitem = destinationlvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(destinationtag.MediaFileSize))
+                subitem = destinationlvi.SubItems.Add(Utilities.FormatBigNumber(destinationtag.MediaFileSize))
                 subitem.ForeColor = Color.DarkSlateGray
                 subitem = destinationlvi.SubItems.Add(FormatDuration(destinationtag.Type, destinationtag.Duration))
                 subitem.ForeColor = Color.DarkSlateGray
@@ -578,7 +578,7 @@ Public Class DialogPlayListEditor2
             newlvi.Tag = tag.Copy
 
             Dim subitem As ListViewItem.ListViewSubItem
-            subitem = newlvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(tag.MediaFileSize))
+            subitem = newlvi.SubItems.Add(Utilities.FormatBigNumber(tag.MediaFileSize))
             subitem.ForeColor = Color.DarkSlateGray
             subitem = newlvi.SubItems.Add(FormatDuration(tag.Type, tag.Duration))
             subitem.ForeColor = Color.DarkSlateGray
@@ -636,7 +636,7 @@ Public Class DialogPlayListEditor2
             End If
         End If
 
-        DGVEditor._DeleteSelectedRows(dgv)
+        CCMServerLib.DGVEditor._DeleteSelectedRows(dgv)
 
         strError = ""
         If Not CDGV.CCMDT.ApplyChangesToDB(strError) Then
@@ -684,7 +684,7 @@ Public Class DialogPlayListEditor2
                 End If
             Next
         Next
-        DGVEditor._DeleteSelectedRows(dgv)
+        CCMServerLib.DGVEditor._DeleteSelectedRows(dgv)
 
         strError = ""
         ' On a failed save, pending changes, including the deletion, are discarded.
@@ -1074,7 +1074,7 @@ Public Class DialogPlayListEditor2
                     newlvi.Tag = tag.Copy
 
                     Dim subitem As ListViewItem.ListViewSubItem
-                    subitem = newlvi.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(tag.MediaFileSize))
+                    subitem = newlvi.SubItems.Add(Utilities.FormatBigNumber(tag.MediaFileSize))
                     subitem.ForeColor = Color.DarkSlateGray
                     subitem = newlvi.SubItems.Add(FormatDuration(tag.Type, tag.Duration))
                     subitem.ForeColor = Color.DarkSlateGray

@@ -113,7 +113,7 @@ Public Class DialogSelectVideo
             ' must be added before the item is created.
             listItem = New ListViewItem(mtr.MediaFileName, layoutImageList.Images.Count - 1)
             listItem.Tag = mtr
-            Dim lvsi As ListViewItem.ListViewSubItem = listItem.SubItems.Add(CCMServerLib.UtilFormat.FormatBigNumber(mtr.MediaFileSize))
+            Dim lvsi As ListViewItem.ListViewSubItem = listItem.SubItems.Add(Utilities.FormatBigNumber(mtr.MediaFileSize))
             lvsi.ForeColor = Color.DarkSlateGray
             ' Tile lines under the name: the formatted size, then text such as "Duration: 90 s".
             lvsi = listItem.SubItems.Add("Duration: " & mtr.Duration & " s")

@@ -54,7 +54,7 @@ Public Class ucExtendedMediaItem
     Public Sub SetMedia(ByVal fname As String, ByVal fsize As Long, ByVal optionalText As String, ByVal pvi As Bitmap, ByVal Tag As Object)
         Me.lblFileName.Text = fname
         ' The label shows formatted text, while mFileSize keeps the raw byte count.
-        Me.lblSize.Text = UtilFormat.FormatBigNumber(fsize)
+        Me.lblSize.Text = Utilities.FormatBigNumber(fsize)
         Me.lblOptional.Text = optionalText
         Me.mFileSize = fsize
         Me.PictureBox1.Image = pvi
