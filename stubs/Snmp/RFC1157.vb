@@ -68,7 +68,12 @@ Namespace RFC1157
 
         Private Sub Add(ByVal name As String, ByVal parentname As String, ByVal num As UInteger)
             Dim d As New Def With {.name = name, .parentname = parentname, .num = num}
-            If mAll.TryGetValue(parentname, d.parent) Then d.parent.names(name) = d
+            If mAll.TryGetValue(parentname, d.parent) Then
+                ' A second name for the same number (an alias) shares the children of the first.
+                Dim twin As Def = Child(d.parent, num)
+                If twin IsNot Nothing Then d.names = twin.names
+                d.parent.names(name) = d
+            End If
             mAll(name) = d
         End Sub
 
