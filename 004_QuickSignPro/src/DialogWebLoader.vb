@@ -1,4 +1,4 @@
-Imports DorsatiaAPI
+Imports CelabsAPI, DorsatiaAPI = CelabsAPI
 Imports EvlaLia
 Imports System.IO
 Imports CodeProject.Dialog

@@ -24,7 +24,7 @@ Partial Public Class TNETLoader
         Dim filelist_on_player_not_in_playlist As New SmartFileList
         Dim missing_files As New SmartFileList
         Dim filelist_media_not_on_player As New SmartFileList
-        Dim filehandler As New CLWebServer.HTTPRedirector(obj.serverFilePath)
+        Dim filehandler As New HTTPRedirector(obj.serverFilePath)
         Dim error_list As New List(Of String)
         Dim idata As String = ""
         Dim destPath As String

@@ -15,7 +15,7 @@ Partial Public Class TNETLoader
 
         Dim commit_players As List(Of PlayerObj) = New List(Of PlayerObj)()
         Dim cleanUp_players As List(Of PlayerObj) = New List(Of PlayerObj)()
-        Dim httpRedirector As CLWebServer.HTTPRedirector = New CLWebServer.HTTPRedirector("")
+        Dim httpRedirector As HTTPRedirector = New HTTPRedirector("")
         Dim iReturnCount As Integer
         Dim res As SNMPResult
         Dim ehError As List(Of String) = New List(Of String)()
@@ -784,7 +784,7 @@ Partial Public Class TNETLoader
 
         Dim player As PlayerObj = cfg.player
 
-        Dim Server As CLWebServer.HTTPRedirector = New CLWebServer.HTTPRedirector("")
+        Dim Server As HTTPRedirector = New HTTPRedirector("")
 
         Dim iReturnCount As Integer
         Dim strCmd As String
