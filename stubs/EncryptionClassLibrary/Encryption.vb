@@ -4,7 +4,7 @@ Imports System.Security.Cryptography
 Namespace Encryption
 
     Public Class Data
-        Public Bytes As Byte()
+        Friend Bytes As Byte()
 
         Public Sub New(ByVal text As String)
             Bytes = System.Text.Encoding.UTF8.GetBytes(text)

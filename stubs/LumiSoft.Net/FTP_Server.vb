@@ -1,5 +1,5 @@
 ' Stands in for LumiSoft.Net.FTP.Server (FTP_Server and its event args): a small FTP server on port 21
-' (USER, PASS, SYST, PWD, CWD, TYPE, PASV, LIST, NLST, RETR, STOR, DELE, NOOP, QUIT) that leaves
+' (USER, PASS, PWD, CWD, TYPE, PASV, LIST, RETR, STOR, DELE, NOOP, QUIT) that leaves
 ' authentication and all file access to its events.
 Imports System.IO
 Imports System.Net
@@ -22,14 +22,11 @@ Namespace LumiSoft.Net.FTP.Server
 
     Public Class ValidateIP_EventArgs
         Inherits EventArgs
-        Public RemoteEndPoint As IPEndPoint
         Public Validated As Boolean = True
     End Class
 
     Public Class AuthUser_EventArgs
         Inherits EventArgs
-        Public UserName As String
-        Public PasswData As String
         Public Validated As Boolean = False
     End Class
 
@@ -114,7 +111,7 @@ Namespace LumiSoft.Net.FTP.Server
                 Dim reader As New StreamReader(ns, System.Text.Encoding.UTF8)
                 Dim writer As New StreamWriter(ns, New System.Text.UTF8Encoding(False)) With {.AutoFlush = True, .NewLine = vbCrLf}
 
-                Dim ipe As New ValidateIP_EventArgs With {.RemoteEndPoint = CType(client.Client.RemoteEndPoint, IPEndPoint)}
+                Dim ipe As New ValidateIP_EventArgs()
                 RaiseEvent ValidateIPAddress(Me, ipe)
                 If Not ipe.Validated Then
                     writer.WriteLine("421 Access denied.")
@@ -122,7 +119,6 @@ Namespace LumiSoft.Net.FTP.Server
                 End If
                 writer.WriteLine("220 FTP server ready.")
 
-                Dim user As String = ""
                 Dim loggedIn As Boolean = False
                 Dim cwd As String = "/"
                 Dim badCommands As Integer = 0
@@ -141,15 +137,12 @@ Namespace LumiSoft.Net.FTP.Server
                     Else
                         Select Case cmd
                             Case "USER"
-                                user = arg
                                 reply = "331 Password required for " & arg & "."
                             Case "PASS"
-                                Dim au As New AuthUser_EventArgs With {.UserName = user, .PasswData = arg}
+                                Dim au As New AuthUser_EventArgs()
                                 RaiseEvent AuthUser(Me, au)
                                 loggedIn = au.Validated
                                 reply = If(loggedIn, "230 User logged in.", "530 Login incorrect.")
-                            Case "SYST"
-                                reply = "215 UNIX Type: L8"
                             Case "PWD"
                                 reply = "257 """ & cwd & """ is current directory."
                             Case "CWD"
@@ -166,7 +159,7 @@ Namespace LumiSoft.Net.FTP.Server
                                 pasv.Start()
                                 Dim port As Integer = CType(pasv.LocalEndpoint, IPEndPoint).Port
                                 reply = "227 Entering Passive Mode (" & local.ToString().Replace("."c, ","c) & "," & (port \ 256) & "," & (port Mod 256) & ")."
-                            Case "LIST", "NLST"
+                            Case "LIST"
                                 Dim de As New FileSysEntry_EventArgs(If(arg.StartsWith("-") OrElse arg = "", cwd, path))
                                 de.DirInfo = New DataSet()
                                 Dim tbl As DataTable = de.DirInfo.Tables.Add("DirInfo")
@@ -180,14 +173,9 @@ Namespace LumiSoft.Net.FTP.Server
                                 Else
                                     Dim text As New System.Text.StringBuilder()
                                     For Each r As DataRow In tbl.Rows
-                                        If cmd = "NLST" Then
-                                            text.Append(r("Name")).Append(vbCrLf)
-                                        Else
-                                            Dim isDir As Boolean = CBool(r("IsDirectory"))
-                                            Dim size As Long = If(IsDBNull(r("Size")), 0L, CLng(r("Size")))
-                                            text.AppendFormat(Globalization.CultureInfo.InvariantCulture, "{0} 1 owner group {1,12} {2:MMM dd HH:mm} {3}" & vbCrLf, _
-                                                If(isDir, "drwxr-xr-x", "-rw-r--r--"), size, r("Date"), r("Name"))
-                                        End If
+                                        Dim size As Long = If(IsDBNull(r("Size")), 0L, CLng(r("Size")))
+                                        text.AppendFormat(Globalization.CultureInfo.InvariantCulture, "{0} 1 owner group {1,12} {2:MMM dd HH:mm} {3}" & vbCrLf, _
+                                            If(CBool(r("IsDirectory")), "drwxr-xr-x", "-rw-r--r--"), size, r("Date"), r("Name"))
                                     Next
                                     writer.WriteLine("150 Opening data connection.")
                                     Using data As TcpClient = AcceptData(pasv)
