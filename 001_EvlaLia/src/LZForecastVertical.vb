@@ -456,7 +456,7 @@ Public Class LZForecastVertical
     ''' Draws a fixed sample forecast using the same layout as the generated HTML, so the editor
     ''' shows the zone's proportions.
     ''' </summary>
-    Private Function MakePreviewImage() As System.Drawing.Bitmap
+    Public Function MakePreviewImage() As System.Drawing.Bitmap
         Dim panel As LayoutGraphicsPanel
         Dim layoutWidth As Integer = Me.Width
         Dim layoutHeight As Integer = Me.Height

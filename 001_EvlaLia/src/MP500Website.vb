@@ -294,7 +294,7 @@ Public Class MP500Website
 
     ' ----------------------------------------------------------------------------------------------------
 
-    Private Function CreateJSCode(ByVal jsList As List(Of JSComponent), ByRef createInfo As JSCodeCreateInfo) As String
+    Public Shared Function CreateJSCode(ByVal jsList As List(Of JSComponent), ByRef createInfo As JSCodeCreateInfo) As String
         Dim jsComp As JSComponent
         Dim tmp As String
         Dim b As Boolean
@@ -492,7 +492,7 @@ Public Class MP500Website
     ''' <summary>
     ''' Flags are set only by CreateJSCode, and only when it emits the matching function.
     ''' </summary>
-    Private Class JSCodeCreateInfo
+    Public Class JSCodeCreateInfo
         Public onloadRequired As Boolean = False
         Public onunloadRequired As Boolean = False
 

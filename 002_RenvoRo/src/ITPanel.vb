@@ -31,7 +31,7 @@ Public Interface ITPanel
     ''' </summary>
     Sub AddToForm(ByVal form As Form, ByVal cc As CoordConvert)
     Sub AddToControl(ByVal ctrl As Control, ByVal cc As CoordConvert)
-    Sub AddToWebPage(ByVal wPage As CCMWebPage, ByVal cc As CoordConvert)
+    Sub AddToWebPage(ByVal wPage As ZENVAFENWebPage, ByVal cc As CoordConvert)
     Sub AddToGraphicsPanel(ByVal gp As GraphicsPanel, ByVal cc As CoordConvert)
 #End Region
 

@@ -79,6 +79,25 @@ Public Class TemplatePanel
     End Function
 
 
+    Public Sub New()
+        mTPanelOpts = New List(Of TPanelOption)
+    End Sub
+
+    ''' <summary>
+    ''' Takes the option list by reference, as Load does.
+    ''' </summary>
+    Public Sub New(ByVal frame As ITPanel)
+        mName = frame.Name
+        mTPanelType = frame.TPanelType
+        mTPanelOpts = frame.TPanelOpts
+        mXloc = frame.XLoc
+        mYloc = frame.YLoc
+        mWidth = frame.Width
+        mHeight = frame.Height
+        mMargin = frame.Margin
+        mDisplayLevelIndex = frame.DisplayLevelIndex
+    End Sub
+
     '*****************************************************************
     'Public properties interface for TPanel
     Public Property Name() As String _

@@ -372,4 +372,10 @@ Public Class WPCForecastHorizontal
         Return styles
     End Function
 
+    ''' <summary>
+    ''' The editor preview is EvlaLia's LZForecastHorizontal one, for a zone of this size and background.
+    ''' </summary>
+    Public Function MakePreviewImage(ByVal width As Integer, ByVal height As Integer) As Bitmap
+        Return New LZForecastHorizontal With {.Width = width, .Height = height, .BackgroundColor = New LayoutColor(BackgroundColor)}.MakePreviewImage()
+    End Function
 End Class

@@ -478,4 +478,10 @@ vbCrLf
         Return css
 
     End Function
+    ''' <summary>
+    ''' The editor preview is EvlaLia's LZForecastVertical one, for a zone of this size and background.
+    ''' </summary>
+    Public Function MakePreviewImage(ByVal width As Integer, ByVal height As Integer) As Bitmap
+        Return New LZForecastVertical With {.Width = width, .Height = height, .BackgroundColor = New LayoutColor(BackgroundColor)}.MakePreviewImage()
+    End Function
 End Class

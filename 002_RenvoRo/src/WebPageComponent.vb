@@ -74,7 +74,7 @@ Public MustInherit Class WebPageComponent
         Public DesiredVal As Object = Nothing
         Public HtmlID As String = ""
 
-        Public Sub New(ByVal option_ID As String, ByVal html_ID As String, ByVal default_val As Object, ByVal desired_val As Object)
+        Public Sub New(ByVal option_ID As String, Optional ByVal html_ID As String = "", Optional ByVal default_val As Object = Nothing, Optional ByVal desired_val As Object = Nothing)
             OptionID = option_ID
             DefaultVal = default_val
             DesiredVal = desired_val
@@ -173,6 +173,21 @@ Public MustInherit Class WebPageComponent
 
     Protected mOptions As Dictionary(Of String, WPCOption)
     Protected mInternalUseOptions As Dictionary(Of String, WPCOption)
+
+    ''' <summary>
+    ''' Registers the built-in options, whose $WIDTH$, $HEIGHT$, $TOPY$, $LEFTX$, $BGCOLOR$ and
+    ''' $FGCOLOR$ placeholders the component templates use.
+    ''' </summary>
+    Public Sub New()
+        mOptions = New Dictionary(Of String, WPCOption)
+        mInternalUseOptions = New Dictionary(Of String, WPCOption)
+        AddOption(New WPCOption(BuiltInOpts.width.ToString, "WIDTH", "0", "0"))
+        AddOption(New WPCOption(BuiltInOpts.height.ToString, "HEIGHT", "0", "0"))
+        AddOption(New WPCOption(BuiltInOpts.topY.ToString, "TOPY", "0", "0"))
+        AddOption(New WPCOption(BuiltInOpts.leftX.ToString, "LEFTX", "0", "0"))
+        AddOption(New WPCOption(BuiltInOpts.background_color.ToString, "BGCOLOR", ColorUtils.SerializeColor(Color.White), ColorUtils.SerializeColor(Color.White)))
+        AddOption(New WPCOption(BuiltInOpts.foreground_color.ToString, "FGCOLOR", ColorUtils.SerializeColor(Color.Black), ColorUtils.SerializeColor(Color.Black)))
+    End Sub
     ''' <summary>
     ''' An enum value passed without ToString widens to Integer and binds to this overload, so the
     ''' mistake fails here with a message that says so.
