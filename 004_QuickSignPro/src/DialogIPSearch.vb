@@ -54,7 +54,7 @@ Public Class DialogIPSearch
         tbMessages.Clear()
         EnableScanButtons(False)
         ProgressBar1.Value = 0
-        Dim localIPs() As Net.IPAddress = NetworkUtils.GetLocalIPs()
+        Dim localIPs() As Net.IPAddress = Util.GetLocalIPs()
         Dim localhost As String = ""
 
         If localIPs.Length = 0 Then

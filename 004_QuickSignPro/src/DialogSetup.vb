@@ -125,7 +125,7 @@ Public Class DialogSetup
 
         cbIPaddress.Items.Clear()
 
-        addresses = NetworkUtils.GetLocalIPs()
+        addresses = Util.GetLocalIPs()
 
         For Each address As System.Net.IPAddress In addresses
             Me.cbIPaddress.Items.Add(address.ToString)

@@ -151,6 +151,33 @@ Public Class DialogWLSchedule
         End If
     End Function
     ''' <summary>
+    ''' The inverse of SetScheduleItems: "&lt;none&gt;" gives an empty name, each date picker gives
+    ''' the date and its time picker the time, and trigger lines are stored with LF alone.
+    ''' </summary>
+    Private Function GetWLPSchedule() As WLPSchedule
+        Dim wlps As New WLPSchedule
+        If cbPlaylistName.SelectedIndex > 0 Then wlps.playlist_name = CType(cbPlaylistName.SelectedItem, cbItem).Value
+        If cbLayoutName.SelectedIndex > 0 Then wlps.layout_name = CType(cbLayoutName.SelectedItem, cbItem).Value
+        wlps.start_time = dtpStartDate.Value.Date + dtpStartTime.Value.TimeOfDay
+        wlps.end_time = dtpStopDate.Value.Date + dtpStopTime.Value.TimeOfDay
+        wlps.sunday = chkbSunday.Checked
+        wlps.monday = chkbMonday.Checked
+        wlps.tuesday = chkbTuesday.Checked
+        wlps.wednesday = chkbWednesday.Checked
+        wlps.thursday = chkbThursday.Checked
+        wlps.friday = chkbFriday.Checked
+        wlps.saturday = chkbSaturday.Checked
+        wlps.SundayTriggers = tbSunday.Text.Replace(vbCrLf, vbLf)
+        wlps.MondayTriggers = tbMonday.Text.Replace(vbCrLf, vbLf)
+        wlps.TuesdayTriggers = tbTuesday.Text.Replace(vbCrLf, vbLf)
+        wlps.WednesDayTriggers = tbWednesday.Text.Replace(vbCrLf, vbLf)
+        wlps.ThursdayTriggers = tbThursday.Text.Replace(vbCrLf, vbLf)
+        wlps.FridayTriggers = tbFriday.Text.Replace(vbCrLf, vbLf)
+        wlps.SaturdayTriggers = tbSaturday.Text.Replace(vbCrLf, vbLf)
+        wlps.daily_enabled = chkbEnableDaily.Checked
+        Return wlps
+    End Function
+    ''' <summary>
     ''' Rebuilds both lists on every showing, so playlists or layouts added since the last use
     ''' appear.
     ''' </summary>

@@ -1758,9 +1758,9 @@ Public Class Main
         Dim res As String = NetworkUtils.ShowNetworkInterfaces()
         Dim iplist As String = vbCrLf & "**************************" & vbCrLf & "IP and MASKS" & vbCrLf
 
-        Dim ips As List(Of NetworkUtils.IPandMask) = NetworkUtils.GetIPsAndMasks()
+        Dim ips As List(Of Scanner.IPandMask) = Scanner.GetIPV4_IPsAndMasks()
 
-        For Each ipinfo As NetworkUtils.IPandMask In ips
+        For Each ipinfo As Scanner.IPandMask In ips
             iplist &= ipinfo.IP.ToString() & ", " & ipinfo.Mask.ToString() & vbCrLf
         Next
 
