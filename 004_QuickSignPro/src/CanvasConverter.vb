@@ -692,7 +692,7 @@ Public Class CanvasConverter
         Return retList
     End Function
     Private Shared Function ConvertLegacyColorString(ByVal colorStr As String) As EvlaLia.LayoutColor
-        Dim col As Color = RenvoRo.ColorUtils.DeserializeColor(colorStr)
+        Dim col As Color = EvlaLia.ColorUtils.DeserializeColor(colorStr)
         Return New EvlaLia.LayoutColor(col)
     End Function
 

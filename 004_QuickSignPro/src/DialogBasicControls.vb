@@ -1,7 +1,7 @@
 Imports CodeProject.Dialog 
 Imports MP400ACommander = PlayerMP400Av2.MP400ACommander
 Imports MP400AStatus = PlayerMP400Av2.MP400AStatus
-Imports StateItem = MP400AState.StateItem  
+Imports StateItem = QuickSignPro.MP400AState.StateItem  
 Imports CCMServerLib 
 
 Public Class DialogBasicControls

@@ -126,16 +126,16 @@ Public Class DialogChannelEditor
 
             channel_name = m_channelRow(0) 'field 0 is the key
 
-            Dim sType As String = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.Fields.channel_type, "")
+            Dim sType As String = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.cIndex.channel_type, "")
             ' The comparison ignores case. Any other value, including the "" default for a missing
             ' type, loads as a stream.
             Dim bIsTuner As Boolean = If(String.Compare(sType, "Tuner", True) = 0, True, False)
             If bIsTuner Then
                 If rbIsTuner.Checked = False Then rbIsTuner.Checked = True
-                tbChannel.Text = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.Fields.channel_data1, "")
+                tbChannel.Text = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.cIndex.channel_data, "")
             Else
                 If rbIsStream.Checked = False Then rbIsStream.Checked = True
-                tbStreamURL.Text = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.Fields.channel_data1, "")
+                tbStreamURL.Text = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.cIndex.channel_data, "")
 
             End If
 
@@ -191,17 +191,17 @@ Public Class DialogChannelEditor
             Dim dr As System.Data.DataRow = mDataManager.DataTableChannelInfo.Table.NewRow
 
 
-            dr(DTChannelInfo.Fields.channel_name) = tbChannelName.Text
-            dr(DTChannelInfo.Fields.channel_description) = tbDescription.Text
+            dr(DTChannelInfo.cIndex.channel_name) = tbChannelName.Text
+            dr(DTChannelInfo.cIndex.description) = tbDescription.Text
 
             ' Only the field for the checked type goes into channel_data1. Text in the disabled
             ' field is ignored.
             If rbIsTuner.Checked Then
-                dr(DTChannelInfo.Fields.channel_type) = DTChannelInfo.Channel_Types.Tuner.ToString
-                dr(DTChannelInfo.Fields.channel_data1) = tbChannel.Text
+                dr(DTChannelInfo.cIndex.channel_type) = DTChannelInfo.Channel_Types.Tuner.ToString
+                dr(DTChannelInfo.cIndex.channel_data) = tbChannel.Text
             Else
-                dr(DTChannelInfo.Fields.channel_type) = DTChannelInfo.Channel_Types.Stream.ToString
-                dr(DTChannelInfo.Fields.channel_data1) = tbStreamURL.Text
+                dr(DTChannelInfo.cIndex.channel_type) = DTChannelInfo.Channel_Types.Stream.ToString
+                dr(DTChannelInfo.cIndex.channel_data) = tbStreamURL.Text
             End If
             ' A duplicate key would throw here. The check above keeps this from being reached with
             ' an existing name.
@@ -209,7 +209,7 @@ Public Class DialogChannelEditor
         Else
             'handle edit
             Dim sExisitngChannelName As String
-            sExisitngChannelName = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.Fields.channel_name, "")
+            sExisitngChannelName = mDataManager.DataTableChannelInfo.GetData(m_channelRow, DTChannelInfo.cIndex.channel_name, "")
             ' The duplicate check runs only when the name changed, so saving an unchanged name
             ' does not clash with this row itself.
             If sExisitngChannelName <> sNewName Then
@@ -220,17 +220,17 @@ Public Class DialogChannelEditor
                     Return False
                 End If
 
-                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_name, sNewName)
+                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.channel_name, sNewName)
 
             End If
-            mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_description, tbDescription.Text)
+            mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.description, tbDescription.Text)
 
             If rbIsTuner.Checked Then
-                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_type, DTChannelInfo.Channel_Types.Tuner.ToString)
-                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_data1, tbChannel.Text)
+                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.channel_type, DTChannelInfo.Channel_Types.Tuner.ToString)
+                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.channel_data, tbChannel.Text)
             Else
-                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_type, DTChannelInfo.Channel_Types.Stream.ToString)
-                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.Fields.channel_data1, tbStreamURL.Text)
+                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.channel_type, DTChannelInfo.Channel_Types.Stream.ToString)
+                mDataManager.DataTableChannelInfo.SetData(m_channelRow, DTChannelInfo.cIndex.channel_data, tbStreamURL.Text)
             End If
 
 
@@ -242,12 +242,12 @@ Public Class DialogChannelEditor
             ' name equals the channel's new name. Players with empty PlaylistData are skipped.
             For Each r As System.Data.DataRow In mDataManager.DataTablePlayerInfo.Table.Rows
 
-                Dim sSeqXML As String = mDataManager.DataTablePlayerInfo.GetData(r, DTPlayerInfo.Fields.PlaylistData, "")
+                Dim sSeqXML As String = mDataManager.DataTablePlayerInfo.GetData(r, DTPlayerInfo.cIndex.media_playlist, "")
 
                 If sSeqXML.Length <> 0 Then
                     Dim sq_obj As PlayListObj = PlayListObj.DeSerialize(sSeqXML)
                     If sq_obj.PlayListName = sNewName Then
-                        mDataManager.DataTablePlayerInfo.SetData(r, DTPlayerInfo.Fields.gui_data_changed, "Y"c)
+                        mDataManager.DataTablePlayerInfo.SetData(r, DTPlayerInfo.cIndex.pl_changed, "Y"c)
                     End If
                 End If
             Next

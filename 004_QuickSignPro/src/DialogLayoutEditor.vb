@@ -182,10 +182,10 @@ Public Class DialogLayoutEditor
             ' Players are flagged before the rows are deleted, while the template names can still
             ' be read from them.
             For Each row As DataRow In mDataManager.DataTablePlayerInfo.Table.Rows
-                Dim playerTemplate As String = CStr(mDataManager.DataTablePlayerInfo.GetData(row, PlayerColumn.ColTemplate, ""))
+                Dim playerTemplate As String = CStr(mDataManager.DataTablePlayerInfo.GetData(row, DTPlayerInfo.cIndex.loaded_layout, ""))
                 If (playerTemplate.Length) Then
-                    If (playerTemplate = mDataManager.DataTableTemplateInfo.GetData(templateRow, TemplateColumn.ColName, "")) Then
-                        mDataManager.DataTablePlayerInfo.SetData(row, PlayerColumn.ColUpdate, "Y"c)
+                    If (playerTemplate = mDataManager.DataTableTemplateInfo.GetData(templateRow, DTTemplateInfo.cIndex.template_name, "")) Then
+                        mDataManager.DataTablePlayerInfo.SetData(row, DTPlayerInfo.cIndex.layout_changed, "Y"c)
                     End If
                 End If
             Next
@@ -250,7 +250,7 @@ Public Class DialogLayoutEditor
             Dim bUniqueCopyName As Boolean
             Dim ctr As Integer
 
-            Dim layoutNameOrig As Object = templateRow(TemplateColumn.ColName)
+            Dim layoutNameOrig As Object = templateRow(DTTemplateInfo.cIndex.template_name)
             bUniqueCopyName = True
             ctr = 0
             Dim row As DataRow = mDataManager.DataTableTemplateInfo.Table.Rows.Find(layoutNameOrig)
@@ -273,7 +273,7 @@ Public Class DialogLayoutEditor
         Else
             'editing a row
             bEditRow = True
-            layoutName = templateRow(TemplateColumn.ColName)
+            layoutName = templateRow(DTTemplateInfo.cIndex.template_name)
         End If
 
         tbTemplateName.Text = layoutName
@@ -295,10 +295,10 @@ Public Class DialogLayoutEditor
             ' both canvases from the row.
             mTypedLayoutCanvas = CreateTypedLayoutCanvas(mBaseTemplateCanvas)
         Else
-            tbDescription.Text = templateRow(TemplateColumn.ColDescription)
-            Dim lcString As String = templateRow(TemplateColumn.ColBaseLayoutXML)
+            tbDescription.Text = templateRow(DTTemplateInfo.cIndex.description)
+            Dim lcString As String = templateRow(DTTemplateInfo.cIndex.template_base)
             mBaseTemplateCanvas = LayoutCanvas.DeSerialize(lcString)
-            lcString = templateRow(TemplateColumn.ColTypedLayoutXML)
+            lcString = templateRow(DTTemplateInfo.cIndex.template_data)
             mTypedLayoutCanvas = LayoutCanvas.DeSerialize(lcString)
         End If
 
@@ -354,18 +354,18 @@ Public Class DialogLayoutEditor
 
         If (bNewItem = True OrElse bCopyItem = True) Then
             Dim row As DataRow = mDataManager.DataTableTemplateInfo.Table.NewRow
-            row(TemplateColumn.ColName) = tbTemplateName.Text
-            row(TemplateColumn.ColDescription) = tbDescription.Text
-            row(TemplateColumn.ColTypedLayoutXML) = mTypedLayoutCanvas.Serialize
-            row(TemplateColumn.ColBaseLayoutXML) = mBaseTemplateCanvas.Serialize
+            row(DTTemplateInfo.cIndex.template_name) = tbTemplateName.Text
+            row(DTTemplateInfo.cIndex.description) = tbDescription.Text
+            row(DTTemplateInfo.cIndex.template_data) = mTypedLayoutCanvas.Serialize
+            row(DTTemplateInfo.cIndex.template_base) = mBaseTemplateCanvas.Serialize
             Dim previewString As String = MakePreview()
-            row(TemplateColumn.ColPreview) = previewString
+            row(DTTemplateInfo.cIndex.preview_id) = previewString
 
             mDataManager.DataTableTemplateInfo.Table.Rows.Add(row)
 
         Else    'editing a row
 
-            Dim templateNameOld As String = mDataManager.DataTableTemplateInfo.GetData(templateRow, TemplateColumn.ColName, "")
+            Dim templateNameOld As String = mDataManager.DataTableTemplateInfo.GetData(templateRow, DTTemplateInfo.cIndex.template_name, "")
 
             ' An unchanged name would find its own row, so the duplicate check runs only on a
             ' rename.
@@ -377,27 +377,27 @@ Public Class DialogLayoutEditor
                     Return (False)
                 End If
 
-                mDataManager.DataTableTemplateInfo.SetData(templateRow, TemplateColumn.ColName, newLayoutName)
+                mDataManager.DataTableTemplateInfo.SetData(templateRow, DTTemplateInfo.cIndex.template_name, newLayoutName)
 
             End If
 
-            mDataManager.DataTableTemplateInfo.SetData(templateRow, TemplateColumn.ColDescription, tbDescription.Text)
-            mDataManager.DataTableTemplateInfo.SetData(templateRow, TemplateColumn.ColTypedLayoutXML, mTypedLayoutCanvas.Serialize)
+            mDataManager.DataTableTemplateInfo.SetData(templateRow, DTTemplateInfo.cIndex.description, tbDescription.Text)
+            mDataManager.DataTableTemplateInfo.SetData(templateRow, DTTemplateInfo.cIndex.template_data, mTypedLayoutCanvas.Serialize)
 
             Dim baseLayoutXML As String = mBaseTemplateCanvas.Serialize
-            mDataManager.DataTableTemplateInfo.SetData(templateRow, TemplateColumn.ColBaseLayoutXML, baseLayoutXML)
+            mDataManager.DataTableTemplateInfo.SetData(templateRow, DTTemplateInfo.cIndex.template_base, baseLayoutXML)
 
             Dim previewString As String = MakePreview()
-            mDataManager.DataTableTemplateInfo.SetData(templateRow, TemplateColumn.ColPreview, previewString)
+            mDataManager.DataTableTemplateInfo.SetData(templateRow, DTTemplateInfo.cIndex.preview_id, previewString)
 
             ' Players are matched on the name the layout had before this edit, so a rename still
             ' flags the players that used it.
             For Each row As DataRow In mDataManager.DataTablePlayerInfo.Table.Rows
-                Dim playerTemplate As String = CStr(mDataManager.DataTablePlayerInfo.GetData(row, PlayerColumn.ColTemplate, ""))
+                Dim playerTemplate As String = CStr(mDataManager.DataTablePlayerInfo.GetData(row, DTPlayerInfo.cIndex.loaded_layout, ""))
                 ' A non-zero Length converts to True, so players with no layout name are skipped.
                 If (playerTemplate.Length) Then
                     If (playerTemplate = templateNameOld) Then
-                        mDataManager.DataTablePlayerInfo.SetData(row, PlayerColumn.ColUpdate, "Y"c)
+                        mDataManager.DataTablePlayerInfo.SetData(row, DTPlayerInfo.cIndex.layout_changed, "Y"c)
                     End If
                 End If
             Next
@@ -566,7 +566,7 @@ Public Class DialogLayoutEditor
         If (lza.SupportsExtendedProperties) Then
             ' Copies the edited properties object back onto the typed zone before the preview is
             ' redrawn from it.
-            UpdateExtendedZonePropertyObject(PropertyGrid1.SelectedObject, lza)
+            ZoneProperties.UpdateExtendedZonePropertyObject(PropertyGrid1.SelectedObject, lza)
         End If
 
         UpdatePreview()
@@ -697,7 +697,7 @@ Public Class DialogLayoutEditor
                 lz.ZoneName = lzBase.Name
                 lz.ZoneIndex = ctr
                 lz.typedZone = lzTyped
-                lz.PropertiesClass = CreateZonePropertiesObject(lzTyped)    'Object created in ZoneProperties.vb
+                lz.PropertiesClass = ZoneProperties.CreateZonePropertiesObject(lzTyped)    'Object created in ZoneProperties.vb
                 lzBase.Tag = lz
             End If
         Next

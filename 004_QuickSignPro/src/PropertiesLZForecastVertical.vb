@@ -32,7 +32,7 @@ Public Class PropertiesLZForecastVertical
     End Property
 
     <CategoryAttribute("Weather Feed"), _
-      ComponentModel.DefaultValue(60), _
+      System.ComponentModel.DefaultValue(60), _
       DisplayName("Update Minutes"), _
       Description("Time cycle to udpate the weather feed from server. Should generally not be less than 10 minutes.")> _
   Public Property UpdateMinutes() As Integer
@@ -47,9 +47,9 @@ Public Class PropertiesLZForecastVertical
     End Property
 
     <CategoryAttribute("Weather Feed"), _
-      ComponentModel.DisplayName("Weather Feed URL"), _
+      System.ComponentModel.DisplayName("Weather Feed URL"), _
       DefaultValue("http://internaldemo"), _
-     ComponentModel.Description("Special weather feed URL to to get weather. Use http://internaldemo for demo purposes (weather info is fake).")> _
+     System.ComponentModel.Description("Special weather feed URL to to get weather. Use http://internaldemo for demo purposes (weather info is fake).")> _
     Public Property WeatherFeedURL() As String
         Get
             Return mLZ.WeatherFeedFile

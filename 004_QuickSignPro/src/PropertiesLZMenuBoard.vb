@@ -137,7 +137,7 @@ Public Class PropertiesLZMenuBoard
     ''' "Verdana" back through the setter.
     ''' </summary>
     <CategoryAttribute("Header Text Properties"), _
-    ComponentModel.DisplayName("Font Family"), _
+    System.ComponentModel.DisplayName("Font Family"), _
     Description("Font to use for text."), _
      TypeConverter(GetType(MP500FontFamilyList)), _
     DefaultValue("Verdana")> _
@@ -151,7 +151,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Header Text Properties"), _
-     ComponentModel.DisplayName("Font Size"), _
+     System.ComponentModel.DisplayName("Font Size"), _
     Description("Size of text."), _
     DefaultValue(20)> _
     Public Property HeaderFontSize() As Integer
@@ -164,7 +164,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Header Text Properties"), _
-    ComponentModel.DisplayName("Font Style"), _
+    System.ComponentModel.DisplayName("Font Style"), _
     Description("Font style either Normal or Italic."), _
       DefaultValue("Normal"), _
      TypeConverter(GetType(MP500FontStyle))> _
@@ -182,7 +182,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Header Text Properties"), _
-     ComponentModel.DisplayName("Font Weight"), _
+     System.ComponentModel.DisplayName("Font Weight"), _
      TypeConverter(GetType(MP500FontWeight)), _
      Description("Font style either Normal or Bold."), _
      DefaultValue("Normal")> _
@@ -197,7 +197,7 @@ Public Class PropertiesLZMenuBoard
 
     <CategoryAttribute("Header Text Properties"), _
      TypeConverter(GetType(MP500TextHorizontalAlign)), _
-     ComponentModel.DisplayName("Horizontal Alignment"), _
+     System.ComponentModel.DisplayName("Horizontal Alignment"), _
      Description("Horizontal text alignment either Center, Left, or Right."), _
      DefaultValue("Left")> _
         Public Property HeaderTextHorizontalAlign() As String
@@ -212,7 +212,7 @@ Public Class PropertiesLZMenuBoard
         End Set
     End Property
 
-    <ComponentModel.DisplayName("Vertical Alignment"),
+    <System.ComponentModel.DisplayName("Vertical Alignment"),
     DefaultValue("Middle"), _
     Description("Horizontal text alignment either Middle, Top, or Bottom."), _
     CategoryAttribute("Header Text Properties"), _
@@ -491,7 +491,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Footer Text Properties"), _
-    ComponentModel.DisplayName("Font Family"), _
+    System.ComponentModel.DisplayName("Font Family"), _
     Description("Font to use for text."), _
      TypeConverter(GetType(MP500FontFamilyList)), _
     DefaultValue("Verdana")> _
@@ -505,7 +505,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Footer Text Properties"), _
-     ComponentModel.DisplayName("Font Size"), _
+     System.ComponentModel.DisplayName("Font Size"), _
     Description("Size of text."), _
     DefaultValue(20)> _
     Public Property FooterFontSize() As Integer
@@ -518,7 +518,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Footer Text Properties"), _
-    ComponentModel.DisplayName("Font Style"), _
+    System.ComponentModel.DisplayName("Font Style"), _
     Description("Font style either Normal or Italic."), _
      TypeConverter(GetType(MP500FontStyle)), _
      DefaultValue("Normal")> _
@@ -533,7 +533,7 @@ Public Class PropertiesLZMenuBoard
     End Property
 
     <CategoryAttribute("Footer Text Properties"), _
-     ComponentModel.DisplayName("Font Weight"), _
+     System.ComponentModel.DisplayName("Font Weight"), _
    TypeConverter(GetType(MP500FontWeight)), _
     Description("Font style either Normal or Bold."), _
     DefaultValue("Normal")> _
@@ -549,7 +549,7 @@ Public Class PropertiesLZMenuBoard
 
     <CategoryAttribute("Footer Text Properties"), _
         TypeConverter(GetType(MP500TextHorizontalAlign)), _
-         DefaultValue("Left"), ComponentModel.DisplayName("Horizontal Alignment"), _
+         DefaultValue("Left"), System.ComponentModel.DisplayName("Horizontal Alignment"), _
          Description("Horizontal text alignment either Center, Left, or Right.")> _
         Public Property FooterTextHorizontalAlign() As String
         Get
@@ -564,7 +564,7 @@ Public Class PropertiesLZMenuBoard
 
     <CategoryAttribute("Footer Text Properties"), _
     DefaultValue("Middle"), _
-    ComponentModel.DisplayName("Vertical Alignment"), _
+    System.ComponentModel.DisplayName("Vertical Alignment"), _
     Description("Horizontal text alignment either Middle, Top, or Bottom."), _
     TypeConverter(GetType(MP500TextVerticalAlign))> _
     Public Property FooterTextVerticalAlign() As String

@@ -51,10 +51,10 @@ Public Class WLPSchedule
     Public SaturdayTriggers As String = ""
 
     Public Function Serialize() As String
-        Return ObjectSerializer.Serialize(Me, "WLPSchedule")
+        Return EvlaLia.ObjectSerializer.Serialize(Me, "WLPSchedule")
     End Function
     Public Shared Function DeSerialize(ByVal xmlString As String) As WLPSchedule
-        Return ObjectSerializer.DeSerialize(GetType(WLPSchedule), xmlString)
+        Return EvlaLia.ObjectSerializer.DeSerialize(GetType(WLPSchedule), xmlString)
     End Function
     ''' <summary>
     ''' Day values outside the seven DayOfWeek members match no case and are ignored.

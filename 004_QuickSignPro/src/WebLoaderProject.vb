@@ -29,11 +29,11 @@ Public Class WebLoaderProject
     Public Function Serialize() As String
         'use a generic serializer class
 
-        Return ObjectSerializer.Serialize(Me, "WebLoaderProject")
+        Return EvlaLia.ObjectSerializer.Serialize(Me, "WebLoaderProject")
     End Function
 
     Public Shared Function DeSerialize(ByVal xmlString As String) As WebLoaderProject
-        Return ObjectSerializer.DeSerialize(GetType(WebLoaderProject), xmlString)
+        Return EvlaLia.ObjectSerializer.DeSerialize(GetType(WebLoaderProject), xmlString)
     End Function
 #End Region
 End Class

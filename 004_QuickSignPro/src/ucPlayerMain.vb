@@ -213,7 +213,7 @@ Public Class UCPlayerMain
         If Not IsNothing(row) Then
             ' The requested playlist has been located, so now we need to get that list
             ' and translate it into an array of playlist
-            Dim xmlstring As String = CStr(Main.DataManager.DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.PLIColumnIndex.PLI_xml_rule, ""))
+            Dim xmlstring As String = CStr(Main.DataManager.DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.cIndex.media_playlist, ""))
             Dim pl As PlayListObj = PlayListObj.DeSerialize(xmlstring)
 
             If (insertFullNames) Then
@@ -223,7 +223,7 @@ Public Class UCPlayerMain
                     Dim mrow As DataRow = dtable.Table.Rows.Find(pl.PlayList(idx))
                     If Not (IsNothing(mrow)) Then
                         ' insert the full name here -- this is used for quicksign16 compatibility (remove .wmv)
-                        pl.PlayList(idx) = DirectCast(mrow.Item(DTMedia.MEDIAColumnIndex.MEDIA_SHORTNAME), PlaylistItem)
+                        pl.PlayList(idx) = DirectCast(mrow.Item(DTMedia.cIndex.file_name), PlaylistItem)
                     End If
                 Next idx
                 Return pl
@@ -270,7 +270,7 @@ Public Class UCPlayerMain
         Dim row As DataRow = Main.DataManager.DataTablePlaylistInfo.Table.Rows.Find(plname)
         Dim playList As PlayListObj
         If Not IsNothing(row) Then
-            Dim xmlstring As String = CStr(Main.DataManager.DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.PLIColumnIndex.PLI_xml_rule, ""))
+            Dim xmlstring As String = CStr(Main.DataManager.DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.cIndex.media_playlist, ""))
             playList = PlayListObj.DeSerialize(xmlstring)
         Else
             playList = New PlayListObj
@@ -303,8 +303,8 @@ Public Class UCPlayerMain
         cboxTemplate.Items.Add(cbitem)
 
         For Each row As DataRow In Main.DataManager.DataTableTemplateInfo.Table.Rows
-            Dim layoutName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.TIColumnIndex.TI_id, "?"))
-            Dim templateName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.TIColumnIndex.TI_template_file, ""))
+            Dim layoutName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.cIndex.template_name, "?"))
+            Dim templateName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.cIndex.template_data, ""))
             Dim friendlyName As String = MakeFriendlyLayoutName(Main.DataManager.DataTableTemplateInfo, row)
 
             Dim previewImage As Bitmap = PreviewManager.Instance.GetPreview(templateName)
@@ -387,8 +387,8 @@ Public Class UCPlayerMain
     ''' </summary>
     Private Function MakeFriendlyPLName(ByVal dtp As DTPlaylistInfo, ByVal plinfoRow As DataRow) As String
         'make the friendly name from the playlist name and the decription
-        Dim plname As String = dtp.GetData(plinfoRow, DTPlaylistInfo.PLIColumnIndex.PLI_id, "?")
-        Dim pldesc As String = dtp.GetData(plinfoRow, DTPlaylistInfo.PLIColumnIndex.PLI_description, "?")
+        Dim plname As String = dtp.GetData(plinfoRow, DTPlaylistInfo.cIndex.playlist_name, "?")
+        Dim pldesc As String = dtp.GetData(plinfoRow, DTPlaylistInfo.cIndex.description, "?")
         ' An empty description adds no separator, so the friendly name is just the id. A missing
         ' value defaults to "?", which gives "id - ?".
         If (pldesc.Length > 0) Then
@@ -399,8 +399,8 @@ Public Class UCPlayerMain
 
     Private Function MakeFriendlyLayoutName(ByVal dtp As DTTemplateInfo, ByVal templateRow As DataRow) As String
         'make the friendly name from the layout name and the decription
-        Dim plname As String = dtp.GetData(templateRow, DTTemplateInfo.TIColumnIndex.TI_id, "?")
-        Dim pldesc As String = dtp.GetData(templateRow, DTTemplateInfo.TIColumnIndex.TI_description, "?")
+        Dim plname As String = dtp.GetData(templateRow, DTTemplateInfo.cIndex.template_name, "?")
+        Dim pldesc As String = dtp.GetData(templateRow, DTTemplateInfo.cIndex.description, "?")
         If (pldesc.Length > 0) Then
             plname = plname + " - " + pldesc
         End If
