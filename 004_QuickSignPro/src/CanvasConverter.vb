@@ -83,7 +83,7 @@ Public Class CanvasConverter
         ' A flip_vert entry together with a flip_horz entry is treated the same as one
         ' flip_horz_and_vert entry.
         If can_flip_vert And can_flip_horz Then
-            canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert_and_horz
+            canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_horz_and_vert
         ElseIf can_flip_vert Then
             canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert
         ElseIf can_flip_horz Then
@@ -239,7 +239,7 @@ Public Class CanvasConverter
         Next
 
         If can_flip_vert And can_flip_horz Then
-            canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert_and_horz
+            canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_horz_and_vert
         ElseIf can_flip_vert Then
             canvas.ValidOrientations = EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert
         ElseIf can_flip_horz Then
@@ -740,7 +740,7 @@ Public Class CanvasConverter
 
     ''' <summary>
     ''' Text that does not parse is treated as 0, and any number that matches none of the three
-    ''' legacy modes maps to BackgroundImage.
+    ''' legacy modes maps to none.
     ''' </summary>
     Private Shared Function ConvertLegacyRowColorModeString(ByVal modeStr As String) As EvlaLia.LZMenuBoard.ListRowColorModes
         Dim modeInt As Integer = 0
@@ -748,14 +748,14 @@ Public Class CanvasConverter
 
 
         Select Case modeInt
-            Case RenvoRo.TPMenuBoard.RowColorModes.AlternateColumns
-                Return EvlaLia.LZMenuBoard.ListRowColorModes.AlternateColumns
-            Case RenvoRo.TPMenuBoard.RowColorModes.BackgroundImage
-                Return EvlaLia.LZMenuBoard.ListRowColorModes.BackgroundImage
-            Case RenvoRo.TPMenuBoard.RowColorModes.AlternateRows
-                Return EvlaLia.LZMenuBoard.ListRowColorModes.AlternateRows
+            Case RenvoRo.TPMenuBoard.ListRowColorModes.top_row_only
+                Return EvlaLia.LZMenuBoard.ListRowColorModes.top_row_only
+            Case RenvoRo.TPMenuBoard.ListRowColorModes.none
+                Return EvlaLia.LZMenuBoard.ListRowColorModes.none
+            Case RenvoRo.TPMenuBoard.ListRowColorModes.alternate_colors
+                Return EvlaLia.LZMenuBoard.ListRowColorModes.alternate_colors
             Case Else
-                Return EvlaLia.LZMenuBoard.ListRowColorModes.BackgroundImage
+                Return EvlaLia.LZMenuBoard.ListRowColorModes.none
         End Select
     End Function
 

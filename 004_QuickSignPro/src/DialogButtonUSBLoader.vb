@@ -122,7 +122,7 @@ Public Class DialogButtonUSBLoader
             If buttonConfig.Enabled = False Then Continue For
 
             If cfg.ButtonSourceType(buttonIdx) = MP500ButtonConfiguration.MP500SourceTypes.video Then
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 ' The source value is the media table key; the value read from column 1 replaces
                 ' it and is used as the source file path. A key with no row is skipped without
                 ' error.
@@ -137,7 +137,7 @@ Public Class DialogButtonUSBLoader
                     End If
                 End If
             ElseIf cfg.ButtonSourceType(buttonIdx) = MP500ButtonConfiguration.MP500SourceTypes.playlist Then
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 Dim pl As String
                 Dim RowP As DataRow
                 ' An empty source value skips the playlist entirely.
@@ -190,7 +190,7 @@ Public Class DialogButtonUSBLoader
                 layout = ""
                 duration = 0
 
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 ' pl, layout and duration start empty or zero, so a part the parser leaves unset
                 ' is skipped below.
                 MP500ButtonConfiguration.ParsePlaylistLayoutString(tempVal, pl, layout, duration)
@@ -318,7 +318,7 @@ Public Class DialogButtonUSBLoader
         'Process Idle Loop
         If cfg.IdleLoopConfiguration.Enabled Then
             If cfg.IdleLoopSourceType() = MP500ButtonConfiguration.MP500SourceTypes.video Then
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 DR = DTM.Table.Rows.Find(tempVal)
                 If Not IsNothing(DR) Then
                     tempVal = CType(DTM.GetData(DR, 1, tempVal), String)
@@ -327,7 +327,7 @@ Public Class DialogButtonUSBLoader
                     End If
                 End If
             ElseIf cfg.IdleLoopSourceType() = MP500ButtonConfiguration.MP500SourceTypes.playlist Then
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 Dim pl As String
                 Dim RowP As DataRow
                 If tempVal.Length Then
@@ -376,7 +376,7 @@ Public Class DialogButtonUSBLoader
                 layout = ""
                 duration = 0
 
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 MP500ButtonConfiguration.ParsePlaylistLayoutString(tempVal, pl, layout, duration)
 
                 'Handle playlist part

@@ -216,7 +216,7 @@ Public Class DialogFirmwareUpgrade
         For Each pobj In plist
             ' The format is set before Add because the list is Sorted and orders entries by their
             ' displayed text.
-            pobj.ToStringFormat = PlayerListMode.ModeCheckedListBox
+            pobj.ToStringFormat = PlayerObj.FORMAT_DEFAULT
 
             index = clbPlayers.Items.Add(pobj)
             ' PresetSelectedPlayer must be called before Load, because the preselection is applied

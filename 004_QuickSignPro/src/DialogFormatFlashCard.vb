@@ -262,7 +262,7 @@ Public Class DialogFormatFlashCard
         For Each po As PlayerObj In plist
             ' This changes the display format on the shared player objects, so the list shows IP
             ' addresses.
-            po.ToStringFormat = PlayerObj.ToStringFormatType.IpAddress
+            po.ToStringFormat = PlayerObj.FORMAT_IP_ONLY
             Dim idx As Integer = cbPlayer.Items.Add(po)
             ' SelectedPlayerIP must be set, even to an empty string, before the form loads,
             ' because .Length is read here.

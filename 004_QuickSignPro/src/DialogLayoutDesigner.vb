@@ -1273,7 +1273,7 @@ Public Class DialogLayoutDesigner
                 End If
             End If
         Next
-        lc.ValidOrientations = LayoutCanvas.LayoutOrientations.ValidPerZone
+        lc.ValidOrientations = LayoutCanvas.LayoutOrientations.unknown
 
         Return lc
 

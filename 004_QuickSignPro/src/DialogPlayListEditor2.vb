@@ -1267,7 +1267,7 @@ Public Class DialogPlayListEditor2
     ''' </summary>
     Private Shared Function MakeListViewCompatibleImage(ByVal width As Integer, ByVal height As Integer, ByVal img As Bitmap, ByVal bkcolor As Color) As Bitmap
         Dim panel As New EvlaLia.LayoutGraphicsPanel(width, height)
-        panel.AddImagePanel(0, 0, width, height, img, EvlaLia.LayoutGraphicsPanel.imageResizeMode.strchAntiAliasing, EvlaLia.LayoutGraphicsPanel.imageAlign.imageAlignCenter, bkcolor)
+        panel.AddImagePanel(0, 0, width, height, img, EvlaLia.LayoutGraphicsPanel.imageResizeMode.width_and_height, EvlaLia.LayoutGraphicsPanel.imageAlign.center, bkcolor)
         Return panel.GenerateBitmapImage(width, height, Color.Black)
     End Function
 
@@ -1426,7 +1426,7 @@ Public Class DialogPlayListEditor2
         prPanel.AddBlankPanel(0, 0, nWidth, nHeight, bkcolor)
 
         For Each previewbmp As Bitmap In bList
-            prPanel.AddImagePanel(count * (prwidth + xskip), 0, prwidth, prheight, previewbmp, EvlaLia.LayoutGraphicsPanel.imageResizeMode.strchNoStretchCropping, EvlaLia.LayoutGraphicsPanel.imageAlign.imageAlignMiddleCenter, bkcolor)
+            prPanel.AddImagePanel(count * (prwidth + xskip), 0, prwidth, prheight, previewbmp, EvlaLia.LayoutGraphicsPanel.imageResizeMode.none, EvlaLia.LayoutGraphicsPanel.imageAlign.center, bkcolor)
             count += 1
             ' Only four real previews are drawn. The fifth slot is kept for the continuation tile
             ' added below.
@@ -1435,7 +1435,7 @@ Public Class DialogPlayListEditor2
             End If
         Next
         If bList.Count > 4 Then
-            prPanel.AddImagePanel(count * (prwidth + xskip), 0, prwidth, prheight, plcontinue, EvlaLia.LayoutGraphicsPanel.imageResizeMode.strchNoStretchCropping, EvlaLia.LayoutGraphicsPanel.imageAlign.imageAlignMiddleCenter, bkcolor)
+            prPanel.AddImagePanel(count * (prwidth + xskip), 0, prwidth, prheight, plcontinue, EvlaLia.LayoutGraphicsPanel.imageResizeMode.none, EvlaLia.LayoutGraphicsPanel.imageAlign.center, bkcolor)
         End If
         Dim prboxbmp As Bitmap = prPanel.GenerateBitmapImage(nWidth, nHeight, Color.Black)
         Return prboxbmp

@@ -44,7 +44,7 @@ Public Class DialogSelectPlayer
 
             ' The list shows each item's ToString, so the long format must be set before the item
             ' is added.
-            playerItem.ToStringFormat = PlayerObj.ToStringFormatOptions.Long
+            playerItem.ToStringFormat = PlayerObj.FORMAT_IP_MAC_NAME
             ' The list is Sorted, so the returned index is the item's sorted position, not the
             ' loop count. Checking by that index ticks the right row.
             Dim index As Integer = clbPlayers.Items.Add(playerItem)

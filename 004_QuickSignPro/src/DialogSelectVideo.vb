@@ -143,7 +143,7 @@ Public Class DialogSelectVideo
     ''Creates a thumbnail image for a ListView item using graphics panel class
     Private Function MakeListViewCompatibleImage(ByVal width As Integer, ByVal height As Integer, ByVal img As Bitmap, ByVal bkcolor As Color) As Bitmap
         Dim panel = New EvlaLia.LayoutGraphicsPanel(width, height)
-        panel.AddImagePanel(0, 0, width, height, img, EvlaLia.LayoutGraphicsPanel.imageResizeMode.imgFitToArea, EvlaLia.LayoutGraphicsPanel.imageAlign.imgAlignMiddleCenter, bkcolor)
+        panel.AddImagePanel(0, 0, width, height, img, EvlaLia.LayoutGraphicsPanel.imageResizeMode.width_and_height, EvlaLia.LayoutGraphicsPanel.imageAlign.center, bkcolor)
 
         Return panel.GenerateBitmapImage(width, height, bkcolor)
     End Function

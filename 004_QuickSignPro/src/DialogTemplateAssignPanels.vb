@@ -109,17 +109,17 @@ Public Class DialogTemplateAssignPanels
                 End If
             End If
         Next
-        ' Both flip buttons start disabled. With None they stay disabled.
+        ' Both flip buttons start disabled. With normal they stay disabled.
         btnFlipVert.Enabled = False
         btnFlipHorz.Enabled = False
 
         Select Case mBaseTemplate.ValidOrientations
-            Case EvlaLia.LayoutCanvas.LayoutOrientations.None
-            Case EvlaLia.LayoutCanvas.LayoutOrientations.Horizontal
+            Case EvlaLia.LayoutCanvas.LayoutOrientations.normal
+            Case EvlaLia.LayoutCanvas.LayoutOrientations.flip_horz
                 btnFlipHorz.Enabled = True
-            Case EvlaLia.LayoutCanvas.LayoutOrientations.Vertical
+            Case EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert
                 btnFlipVert.Enabled = True
-            Case EvlaLia.LayoutCanvas.LayoutOrientations.HorizontalAndVertical
+            Case EvlaLia.LayoutCanvas.LayoutOrientations.flip_horz_and_vert
                 btnFlipVert.Enabled = True
                 btnFlipHorz.Enabled = True
         End Select
@@ -198,12 +198,12 @@ Public Class DialogTemplateAssignPanels
     End Function
 
     Private Sub btnFlipHorz_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlipHorz.Click
-        mBaseTemplate.ConvertOrientation(EvlaLia.LayoutCanvas.LayoutOrientations.Horizontal)
+        mBaseTemplate.ConvertOrientation(EvlaLia.LayoutCanvas.LayoutOrientations.flip_horz)
         Panel1.BackgroundImage = mBaseTemplate.GenerateGraphicsPanel(Panel1.Width, Panel1.Height)
     End Sub
 
     Private Sub btnFlipVert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFlipVert.Click
-        mBaseTemplate.ConvertOrientation(EvlaLia.LayoutCanvas.LayoutOrientations.Vertical)
+        mBaseTemplate.ConvertOrientation(EvlaLia.LayoutCanvas.LayoutOrientations.flip_vert)
         Panel1.BackgroundImage = mBaseTemplate.GenerateGraphicsPanel(Panel1.Width, Panel1.Height)
     End Sub
 End Class

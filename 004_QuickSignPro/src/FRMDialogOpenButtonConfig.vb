@@ -10,7 +10,7 @@ Imports System.Drawing.Printing
 ''' Modal editor for a PanelTypesList. The checkable items are the names from
 ''' ZoneProperties.AssignablePanelTypes.
 ''' </summary>
-Public Class DialogPanelTypesProperty
+Partial Public Class DialogPanelTypesProperty
 
     ''' <summary>
     ''' Every Edit call reuses this one shared instance. Items are therefore loaded once, and

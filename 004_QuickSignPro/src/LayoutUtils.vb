@@ -86,11 +86,11 @@ Public Class LayoutUtils
     ' and UpdateVideoPercentages acts only on the three flips, so the copy comes back unchanged.
     Select Case lo
       Case LayoutOrientations.flip_horz
-        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.FlipHorizontal)
+        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.flip_horz)
       Case LayoutOrientations.flip_horz_and_vert
-        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.FlipHorizAndVert)
+        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.flip_horz_and_vert)
       Case LayoutOrientations.flip_vert
-        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.FlipVertical)
+        tc.ConvertOrientation(RenvoRo.TemplateCanvas.LayoutOrientations.flip_vert)
       Case LayoutOrientations.normal
         'Nothing to do
         Return tc

@@ -671,7 +671,7 @@ Partial Public Class TNETLoader
                         ' the player list.
                         rdata = New ResolutionData
                         rdata.NewResolution = RD.NewResolution
-                        RaiseTLEvent(TLEventType.ETSetResolution, p, "Resolution set for " & p.PlayerName & "(" & p.IPAddress & ")", rdata)
+                        RaiseTLEvent(TLEventType.ETResolutionSet, p, "Resolution set for " & p.PlayerName & "(" & p.IPAddress & ")", rdata)
                         ' With a reboot, the steps that restart playback are skipped.
                         If RD.bReboot Then
                             RaiseTLEvent(TLEventType.ETMessage, p, "Rebooting player " & p.PlayerName & "(" & p.IPAddress & ")")

@@ -137,7 +137,7 @@ Partial Public Class TNETLoader
 
             If (pr.snmpError) Then
                 iNumErrors += 1
-                RaiseTLEvent(TLEventType.ETWarning, cfg.player, "Failed to reboot player " & cfg.player.PlayerName & "(" & cfg.player.IPAddress & ")")
+                RaiseTLEvent(TLEventType.ETMessage, cfg.player, "Failed to reboot player " & cfg.player.PlayerName & "(" & cfg.player.IPAddress & ")")
             End If
 
 
@@ -164,7 +164,7 @@ Partial Public Class TNETLoader
         ' A zero result is reported but the run continues with whichever existing list is chosen
         ' below. A result of -1 means the operation was canceled.
         If (lErr2 = 0) Then
-            RaiseTLErrorEvent(cfg.player, "ERROR: Failed to get existing files on player")
+            RaiseTLErrorEvent(cfg.player, "ERROR: Failed to get existing files on player", errorList)
         End If
 
         If (lErr2 = -1) Then
@@ -1021,7 +1021,7 @@ CONT1:
         ' configuration is already on the player even when the run reports failure.
         If (pr.snmpError) Then
             iNumErrors += 1
-            RaiseTLEvent(TLEventType.ETWarning, cfg.player, "Failed to reboot player " & cfg.player.PlayerName & "(" & cfg.player.IPAddress & ")")
+            RaiseTLEvent(TLEventType.ETMessage, cfg.player, "Failed to reboot player " & cfg.player.PlayerName & "(" & cfg.player.IPAddress & ")")
         End If
 
         nAdjustedPercent = (nCurrentPass - 1) * 100 + 100

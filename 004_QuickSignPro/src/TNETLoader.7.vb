@@ -114,7 +114,7 @@ Partial Public Class TNETLoader
         End If
 
         'now try to reboot the player
-        RaiseTLEvent(TLEventType.ETProgress, p, "Rebooting player " + p.PlayerName + "(" + p.IPAddress + ")", Nothing)
+        RaiseTLEvent(TLEventType.ETMessage, p, "Rebooting player " + p.PlayerName + "(" + p.IPAddress + ")", Nothing)
         Thread.Sleep(2000)
         snmpRes = snmp.SNMPSet("enterprises.technovare.tsiHD.system.rebootSystem.0", p.IPAddress, 161, "public", Convert.ToString(1), ISNMPCommander.Type.SetInt)
         If snmpRes.snmpError Then
@@ -474,7 +474,7 @@ Partial Public Class TNETLoader
 
         For Each p In plist
 
-            RaiseTLEvent(TLEventType.ETProgress, p, "Setting time for " + p.PlayerName + "(" + p.IPAddress + ") ...", Nothing)
+            RaiseTLEvent(TLEventType.ETMessage, p, "Setting time for " + p.PlayerName + "(" + p.IPAddress + ") ...", Nothing)
 
             RaiseTLEvent(TLEventType.ETMessage, p, "Stopping player ...", Nothing)
             snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playMode.0", p.IPAddress, 161, "public", Convert.ToString(1), ISNMPCommander.Type.SetInt)

@@ -227,7 +227,7 @@ Partial Public Class TNETLoader
         If IsBusy() Then
             ' Busy is only a snapshot. Two callers may both pass, but the queue still runs their
             ' commands one at a time.
-            RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "ERROR: Loader is busy", New CompleteStatus(CompleteStatus.Code.FAILURE, False))
+            RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "ERROR: Loader is busy", New CompleteStatus(1, False))
             Return False
         End If
 
@@ -283,7 +283,7 @@ Partial Public Class TNETLoader
             Case Commands.load_scheduler.ToString
                 'load scheduler - syncronize with ftp access of m_bbusy
             Case Else
-                RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "ERROR: Invalid request", New CompleteStatus(CompleteStatus.Code.FAILURE, False))
+                RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "ERROR: Invalid request", New CompleteStatus(1, False))
                 lValid = False
         End Select
 
@@ -414,7 +414,7 @@ Partial Public Class TNETLoader
                 'Following are the commands supported
                 If CommandResult.cmd = Commands.stop_play.ToString Then
                     If IsCanceled() Then
-                        RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Stop operation canceled", New CompleteStatus(CompleteStatus.Code.FAILURE, True))
+                        RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Stop operation canceled", New CompleteStatus(1, True))
                     Else
                         RunStop(CType(CommandResult.arg, StatusData))
                     End If
@@ -525,7 +525,7 @@ Partial Public Class TNETLoader
         Dim player As PlayerObj
 
         For Each player In players
-            RaiseTLEvent(TLEventType.ETStatus, player, "Stopping player " & player.PlayerName & " (" & player.IPAddress & ") ...", Nothing)
+            RaiseTLEvent(TLEventType.ETMessage, player, "Stopping player " & player.PlayerName & " (" & player.IPAddress & ") ...", Nothing)
             ' Port 161 is the standard SNMP agent port; "public" is passed as the community
             ' string.
             result = Commander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", player.IPAddress, 161, "public", CStr(1), CType(3, ISNMPCommander.Type))
@@ -537,10 +537,10 @@ Partial Public Class TNETLoader
                 ' Cancel is checked only after a successful set. Returning here skips the idle
                 ' loop reset and the final success event.
                 If IsCanceled() Then
-                    RaiseTLEvent(TLEventType.ETOperationComplete, player, "ERROR: Operation Canceled" & vbCrLf, New CompleteStatus(CompleteStatus.Code.FAILURE, True))
+                    RaiseTLEvent(TLEventType.ETOperationComplete, player, "ERROR: Operation Canceled" & vbCrLf, New CompleteStatus(1, True))
                     Return
                 End If
-                RaiseTLEvent(TLEventType.ETStatus, player, "Stopped player " & player.PlayerName & " (" & player.IPAddress & ")", Nothing)
+                RaiseTLEvent(TLEventType.ETMessage, player, "Stopped player " & player.PlayerName & " (" & player.IPAddress & ")", Nothing)
             End If
         Next
 
@@ -551,7 +551,7 @@ Partial Public Class TNETLoader
         Else
             ResetIdleLoop()
         End If
-        RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Stop operation complete", New CompleteStatus(CompleteStatus.Code.SUCCESS, False))
+        RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Stop operation complete", New CompleteStatus(0, False))
     End Sub
 
 #End Region
