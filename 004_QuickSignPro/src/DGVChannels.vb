@@ -30,8 +30,8 @@ Public Class DGVChannels
         Dim strDeleteImage, strEditImage As String
         strAppPath = Application.StartupPath
 
-        strDeleteImage = strAppPath + "\Img\delete_icon.png"
-        strEditImage = strAppPath + "\Img\edit_icon.png"
+        strDeleteImage = strAppPath + "/Img/delete_icon.png"
+        strEditImage = strAppPath + "/Img/edit_icon.png"
 
         deleteImage = ScaleImage(0.7, New Bitmap(strDeleteImage))
         editImage = ScaleImage(0.7, New Bitmap(strEditImage))

@@ -38,7 +38,7 @@ Public Class DGVImages
         Dim strAppPath As String
         Dim strImageFileNoPrev As String
         strAppPath = Application.StartupPath
-        strImageFileNoPrev = strAppPath + "\Img\nopreview.gif"
+        strImageFileNoPrev = strAppPath + "/Img/nopreview.gif"
         ' Loaded once and shared by every row that has no preview_id.
         noPreviewImage = New Bitmap(strImageFileNoPrev)
 

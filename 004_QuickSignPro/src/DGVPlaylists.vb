@@ -24,9 +24,9 @@ Public Class DGVPlaylists
 
         ' get the relative path
         Dim apppath As String = Application.StartupPath
-        Dim deleteImg As String = apppath & "\Img\delete_icon.png"
-        Dim editImg As String = apppath & "\Img\edit_icon.png"
-        Dim copyImg As String = apppath & "\Img\copy_icon.png"
+        Dim deleteImg As String = apppath & "/Img/delete_icon.png"
+        Dim editImg As String = apppath & "/Img/edit_icon.png"
+        Dim copyImg As String = apppath & "/Img/copy_icon.png"
 
         ' Icons are drawn at 70% size. For example, a 32x32 icon becomes 22x22 because
         ' CInt(22.4) = 22.
@@ -53,7 +53,7 @@ Public Class DGVPlaylists
         AddHandler DGV.CellClick, AddressOf dgv_CellClick
         ' The placeholder must be loaded before the CellFormatting handler below is attached,
         ' because that handler returns it for rows with no usable preview.
-        Dim noPreviewImg As String = apppath & "\Img\noPLpreview.jpg"
+        Dim noPreviewImg As String = apppath & "/Img/noPLpreview.jpg"
         noPreviewImage = New Bitmap(noPreviewImg)
 
         AddHandler DGV.CellFormatting, AddressOf Me.DGV_CellFormatting

@@ -23,9 +23,9 @@ Public Class DGVSchedules
 
         ' get the relative path
         Dim appPath As String = Application.StartupPath
-        Dim deleteImg As String = appPath & "\Img\delete_icon.png"
-        Dim editImg As String = appPath & "\Img\edit_icon.png"
-        Dim copyImg As String = appPath & "\Img\copy_icon.png"
+        Dim deleteImg As String = appPath & "/Img/delete_icon.png"
+        Dim editImg As String = appPath & "/Img/edit_icon.png"
+        Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
         ' Uses the shared scaler from DGVPlaylists at 70%.
         deleteImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(deleteImg))

@@ -24,15 +24,15 @@ Public Class DGVTemplates
 
         ' get the relative path
         Dim appPath As String = Application.StartupPath
-        Dim deleteImg As String = appPath & "\Img\delete_icon.png"
-        Dim editImg As String = appPath & "\Img\edit_icon.png"
-        Dim copyImg As String = appPath & "\Img\copy_icon.png"
+        Dim deleteImg As String = appPath & "/Img/delete_icon.png"
+        Dim editImg As String = appPath & "/Img/edit_icon.png"
+        Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
         deleteImage = ScaleImage(0.7, New Bitmap(deleteImg))
         editImage = ScaleImage(0.7, New Bitmap(editImg))
         copyImage = ScaleImage(0.7, New Bitmap(copyImg))
 
-        Dim noPreviewImg As String = appPath & "\Img\nopreview.gif"
+        Dim noPreviewImg As String = appPath & "/Img/nopreview.gif"
         ' Loaded before the CellFormatting handler is attached, because that handler returns
         ' it for rows without a preview id.
         noPreviewImage = New Bitmap(noPreviewImg)

@@ -34,7 +34,7 @@ Public Class DGVVideos
 
         ' get the relative path
         Dim appPath As String = Application.StartupPath
-        Dim noPreviewImg As String = appPath & "\Img\nopreview.gif"
+        Dim noPreviewImg As String = appPath & "/Img/nopreview.gif"
         ' Loaded after InitDGV but before the formatting handler is attached, because that
         ' handler returns it for rows without a preview id.
         noPreviewImage = New Bitmap(noPreviewImg)

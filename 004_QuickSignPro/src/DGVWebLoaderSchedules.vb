@@ -35,9 +35,9 @@ Public Class DGVWebLoaderSchedules
         ' get the relative path
         Dim tbl_schedules As String = "tbl_web_loader_schedules"
         Dim appPath As String = Application.StartupPath
-        Dim deleteImg As String = appPath & "\Img\delete_icon.png"
-        Dim editImg As String = appPath & "\Img\edit_icon.png"
-        Dim copyImg As String = appPath & "\Img\copy_icon.png"
+        Dim deleteImg As String = appPath & "/Img/delete_icon.png"
+        Dim editImg As String = appPath & "/Img/edit_icon.png"
+        Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
         deleteImage = ScaleImage(0.7, New Bitmap(deleteImg))
         editImage = ScaleImage(0.7, New Bitmap(editImg))

@@ -307,7 +307,7 @@ Public Class DialogButtonUSBLoader
                         ' and added to filelist, so it is copied to the drive root with the media.
                         ' If writing fails, it is silently left out.
                         If (FileUtils.StringToFile(abody, qs400Dir + "\" + htmlObjStartupFN.ToLower(), "")) Then
-                            filelist.Add(qs400Dir + "\" + htmlObjStartupFN.ToLower())
+                            filelist.Add(qs400Dir + "/" + htmlObjStartupFN.ToLower())
                         End If
 
                     End If
@@ -473,7 +473,7 @@ Public Class DialogButtonUSBLoader
                         ' The idle loop entry never carries a duration.
                         abody += "ENTRY1 = BROWSER, " + htmlWebsiteStartupFN + vbNewLine
                         If (FileUtils.StringToFile(abody, qs400Dir + "\" + htmlObjStartupFN.ToLower(), "")) Then
-                            filelist.Add(qs400Dir + "\" + htmlObjStartupFN.ToLower())
+                            filelist.Add(qs400Dir + "/" + htmlObjStartupFN.ToLower())
                         End If
                     End If
                 End If
@@ -481,8 +481,8 @@ Public Class DialogButtonUSBLoader
         End If
 
         'Gather browser related web site files
-        If System.IO.Directory.Exists(qs400Dir + "\browser") Then
-            Dim Dir As New DirectoryInfo(qs400Dir + "\browser")
+        If System.IO.Directory.Exists(qs400Dir + "/browser") Then
+            Dim Dir As New DirectoryInfo(qs400Dir + "/browser")
             ' Only files directly in the browser folder are gathered; they are copied flat into
             ' \browser on the drive.
             Dim browserFileList As System.IO.FileInfo() = Dir.GetFiles("*.*", SearchOption.TopDirectoryOnly)
@@ -678,7 +678,7 @@ Public Class DialogButtonUSBLoader
         Next
 
         'Copy handle browser related web site files
-        browseSubDir = destdir + "\browser"
+        browseSubDir = destdir + "/browser"
         If Not System.IO.Directory.Exists(browseSubDir) Then
             Try
                 'CreateDirectory also creates all subdirectories on that path

@@ -99,7 +99,7 @@ Public Class DialogFormatFlashCard
             UD.players = list 'this is the list of players to upgrade
             UD.serverPort = My.Settings.httpServerPort
             UD.IsFirmware = False
-            UD.fileName = Application.StartupPath & "\browser\bp415M_ce.tar"
+            UD.fileName = Application.StartupPath & "/browser/bp415M_ce.tar"
             ' Auto-IP mode sends an empty server IP and lets the loader detect it. Otherwise the
             ' session IP is used.
             If (Main.IsAutoIP()) Then
@@ -114,7 +114,7 @@ Public Class DialogFormatFlashCard
             Dim splash As New TNETLoader.loadSPLASH
             splash.player = p
             splash.serverPort = My.Settings.httpServerPort
-            splash.splashFile = Application.StartupPath & "\browser\splashscreen.jpg"
+            splash.splashFile = Application.StartupPath & "/browser/splashscreen.jpg"
             splash.splash_passcode = "YOUR_SPLASH_PASSCODE"
             If Main.IsAutoIP = True Then
                 splash.serverIP = ""

@@ -286,7 +286,7 @@ Public Class DialogLayoutDesigner
             Dim lc As LayoutCanvas = Nothing
             ' The parent of UserAppDataPath drops its last folder, the product version, so every
             ' version reads and writes the same myLayouts folder. SaveLayout builds the same path.
-            Dim dr As DialogResult = DialogLayoutList.ShowLayoutList(IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\myLayouts", lc)
+            Dim dr As DialogResult = DialogLayoutList.ShowLayoutList(IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/myLayouts", lc)
             If dr = Windows.Forms.DialogResult.OK AndAlso Not IsNothing(lc) Then
                 OpenLayoutCanvas(lc)
                 ' Opened layouts start locked, so a click does not move zones by accident. Unlock
@@ -1008,7 +1008,7 @@ Public Class DialogLayoutDesigner
             MsgBox.Show(Me, "Invalid characters in layout name: " + layoutName, "")
             Return False
         End If
-        Dim directoryPath As String = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\myLayouts"
+        Dim directoryPath As String = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/myLayouts"
 
         Dim d As DirectoryInfo = Nothing
         Try

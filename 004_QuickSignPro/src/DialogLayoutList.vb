@@ -225,7 +225,7 @@ Public Class DialogLayoutList
 
         If CheckBoxShowSamples.Checked Then
             Try
-                di = New System.IO.DirectoryInfo(System.Windows.Forms.Application.StartupPath & "\templates")
+                di = New System.IO.DirectoryInfo(System.Windows.Forms.Application.StartupPath & "/templates")
             Catch ex As Exception
                 CodeProject.Dialog.MsgBox.Show(Me, "Invalid application path!", "")
                 Close()

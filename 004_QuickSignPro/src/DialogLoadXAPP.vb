@@ -132,7 +132,7 @@ Public Class DialogLoadXAPP
             End If
             ' FileName is taken relative to the XAPP folder under the startup path, the folder
             ' whose definitions filled the standard list.
-            xappFilePath = Application.StartupPath & "\XAPP\" & x.xd.FileName
+            xappFilePath = Application.StartupPath & "/XAPP/" & x.xd.FileName
         Else
             If tbApplicationFile.Text.Length = 0 Then
                 MsgBox.Show(Me, "Please select a valid application file!", "")
@@ -376,7 +376,7 @@ Public Class DialogLoadXAPP
         Dim fil() As FileInfo
         Try
             ' If the folder cannot be used, a message is shown and the standard list stays empty.
-            xappDirInfo = New DirectoryInfo(Application.StartupPath & "\XAPP")
+            xappDirInfo = New DirectoryInfo(Application.StartupPath & "/XAPP")
         Catch ex As Exception
             MsgBox.Show(Me, "Invalid path!", "")
             Return

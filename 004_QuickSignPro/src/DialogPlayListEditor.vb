@@ -109,7 +109,7 @@ Public Class DialogPlayListEditor
         mDataManager = dm
         bNewItem = newItem
         bCopyItem = False
-        Dim p As String = Application.StartupPath & "\Img\television.png"
+        Dim p As String = Application.StartupPath & "/Img/television.png"
         ' The Bitmap constructor throws if the file is missing, so the dialog cannot be built
         ' without Img\television.png beside the executable.
         mChannelPreview = New Bitmap(p)

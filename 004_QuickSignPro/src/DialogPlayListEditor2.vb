@@ -61,7 +61,7 @@ Public Class DialogPlayListEditor2
         bNewItem = newItem
         bCopyItem = False
 
-        Dim strChannelImgPath As String = Application.StartupPath & "\Img\television.png"
+        Dim strChannelImgPath As String = Application.StartupPath & "/Img/television.png"
         mChannelPreview = New Bitmap(strChannelImgPath)
     End Sub
 #End Region
@@ -1335,8 +1335,8 @@ Public Class DialogPlayListEditor2
         Dim plrow As DataRow = dm.DataTablePlaylistInfo.Table.Rows.Find(plname)
         If IsNothing(plrow) Then Return False
 
-        Dim channelimage As Bitmap = New Bitmap(Application.StartupPath & "\Img\television.png")
-        Dim nopreview As Bitmap = New Bitmap(Application.StartupPath & "\Img\nopreview.gif")
+        Dim channelimage As Bitmap = New Bitmap(Application.StartupPath & "/Img/television.png")
+        Dim nopreview As Bitmap = New Bitmap(Application.StartupPath & "/Img/nopreview.gif")
 
         ' create a list of bitmaps to pass to the layout
         Dim bmplist As New List(Of Bitmap)
@@ -1404,11 +1404,11 @@ Public Class DialogPlayListEditor2
     ''' </summary>
     Private Shared Function CreatePlaylistPreview(ByVal bList As List(Of Bitmap), ByVal bkcolor As Color) As Bitmap
         Dim applicationFolder As String = Application.StartupPath
-        Dim plcontinue As Bitmap = New Bitmap(applicationFolder & "\Img\plcontinue.jpg")
+        Dim plcontinue As Bitmap = New Bitmap(applicationFolder & "/Img/plcontinue.jpg")
         Dim count As Integer
         If bList.Count = 0 Then
             ' set the preview image to the default "no playlist" preview image
-            Dim NoPlaylistPreviewPath As String = Application.StartupPath & "\Img\noPLpreview.jpg"
+            Dim NoPlaylistPreviewPath As String = Application.StartupPath & "/Img/noPLpreview.jpg"
             Dim nopl As Bitmap = New Bitmap(NoPlaylistPreviewPath)
             Return nopl
         End If

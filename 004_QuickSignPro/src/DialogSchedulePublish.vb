@@ -315,7 +315,7 @@ Public Class DialogSchedulePublish
         ' Images are copied flat into DestDir\image and overwrite existing files. Two sources with
         ' the same file name leave only the last one.
         If (imageFiles.Count <> 0) Then
-            Dim imagedir As String = String.Format("{0}\image", DestDir)
+            Dim imagedir As String = String.Format("{0}/image", DestDir)
             If Not System.IO.Directory.Exists(imagedir) Then
                 Try
                     System.IO.Directory.CreateDirectory(imagedir)
@@ -353,7 +353,7 @@ Public Class DialogSchedulePublish
         Dim di As System.IO.DirectoryInfo
 
         Try
-            di = New System.IO.DirectoryInfo(topdir + "\browser")
+            di = New System.IO.DirectoryInfo(topdir + "/browser")
             fileInfos = di.GetFiles("*.*", System.IO.SearchOption.TopDirectoryOnly)
 
             For Each dfile As System.IO.FileInfo In fileInfos

@@ -59,7 +59,7 @@ Public Class DialogSelectLayout
         'Read files from Template folder
         Dim di1 As DirectoryInfo = Nothing
         Try
-            di1 = New DirectoryInfo(Application.StartupPath & "\templates")
+            di1 = New DirectoryInfo(Application.StartupPath & "/templates")
         Catch ex As Exception
             CodeProject.Dialog.MsgBox.Show(Me, "Invalid application path!", "")
             Me.Close()
@@ -82,7 +82,7 @@ Public Class DialogSelectLayout
         Try
             ' GetDirectoryName drops the last folder of UserAppDataPath, so myLayouts sits one
             ' level above it.
-            di2 = New DirectoryInfo(System.IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\myLayouts")
+            di2 = New DirectoryInfo(System.IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/myLayouts")
         Catch ex As Exception
             di2 = Nothing
         End Try

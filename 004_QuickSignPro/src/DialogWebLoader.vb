@@ -934,7 +934,7 @@ Public Class DialogWebLoader
         ' Any exception returns False. fileList may already hold some of the names by then.
         Try
             Dim fi() As FileInfo
-            Dim di As New IO.DirectoryInfo(topdir & "\browser")
+            Dim di As New IO.DirectoryInfo(topdir & "/browser")
             fi = di.GetFiles("*.*", SearchOption.TopDirectoryOnly)
             For Each f As FileInfo In fi
                 fileList.Add(f.FullName)

@@ -138,7 +138,7 @@ Public Class FFmpegPreviewer
             previewArgs += " -vframes 1"
             previewArgs += " -s 100x" & height_100
 
-            previewArgs += " """ + tempPath + "\" & tempFileName & """"
+            previewArgs += " """ + tempPath + "/" & tempFileName & """"
 
             runMplayerProcess(previewArgs)
 

@@ -47,7 +47,7 @@ Public Class HTTPRedirector
             ' when IsString is True.
             Return (ri.FilePathOrData)
         Else
-            Dim basePath As String = Me.m_DefaultRootDir & "\"
+            Dim basePath As String = Me.m_DefaultRootDir & "/"
             Dim candidate As String = basePath & request_file
             Try
                 Dim fullBase As String = System.IO.Path.GetFullPath(basePath)

@@ -11,7 +11,7 @@ Public Class LayoutImportExport
         ofile.Filter = "Zipped Layout | *.zip"
         ofile.Multiselect = False
         ' Starts in the bundled Samples folder and otherwise works like PerformImport.
-        ofile.InitialDirectory = Application.StartupPath + "\Samples"
+        ofile.InitialDirectory = Application.StartupPath + "/Samples"
         If ofile.ShowDialog <> Windows.Forms.DialogResult.OK Then
             ' Cancel is reported as a failure, and callers can tell it apart only by the message.
             errmsg = "import canceled"
@@ -112,7 +112,7 @@ Public Class LayoutImportExport
         End If
 
         'if files list is not empty import images
-        Dim ImportImagesDir As String = Path.GetDirectoryName(Application.UserAppDataPath) + "\import"
+        Dim ImportImagesDir As String = Path.GetDirectoryName(Application.UserAppDataPath) + "/import"
         ' The import folder is the parent of UserAppDataPath, so it is shared by all versions of
         ' the app. With an empty FileList nothing is copied, and every ordinal ref is out of range
         ' and stays unchanged.
@@ -138,8 +138,8 @@ Public Class LayoutImportExport
                     errmsg = "Invalid image file name in package: " & fn
                     Return False
                 End If
-                Dim importedDest As String = ImportImagesDir + "\" + fn
-                Dim importedSource As String = ImportTempDir + "\" + fn
+                Dim importedDest As String = ImportImagesDir + "/" + fn
+                Dim importedSource As String = ImportTempDir + "/" + fn
                 Dim finalDest As String = ""
                 ' CopyImportedFile may rename the copy. fn is then passed ByRef to AddFileToDB as
                 ' finalFullFileName, so it comes back as a full path, not the short name from the

@@ -179,7 +179,7 @@ Public Class LayoutUtils
   Public Shared Function SetImagesPathsForLayoutSamples() As Boolean
 
     'Need to locate the .XM_ files under templates
-    Dim pathTemplates As String = System.Windows.Forms.Application.StartupPath & "\templates"
+    Dim pathTemplates As String = System.Windows.Forms.Application.StartupPath & "/templates"
     Dim dia As System.IO.DirectoryInfo
     Try
       ' The constructor does not require the folder to exist. A missing folder throws in GetFiles

@@ -147,7 +147,7 @@ Public Class Main
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' --------- BEGIN INITIALIZATION CODE --------------
-        mDBFullName = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\qsp600.vdb3"
+        mDBFullName = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/qsp600.vdb3"
         Dim upgraded As Boolean = False
 
 
@@ -175,7 +175,7 @@ Public Class Main
         If Not IO.File.Exists(mDBFullName) Then
             ' Look for 1.1
             Dim qsp100path As String = IO.Path.GetDirectoryName(Application.UserAppDataPath)
-            Dim qsp100name As String = qsp100path & "\qs400p.vdb3"
+            Dim qsp100name As String = qsp100path & "/qs400p.vdb3"
             ' Ok we found an older db, copy it over and mark it as upgraded
             If IO.File.Exists(qsp100name) Then
                 upgraded = True
@@ -188,13 +188,13 @@ Public Class Main
                 If upgraded Then
                     ' Copy over preview dirs
                     Try
-                        Dim dir As String = qsp100path & "\previews"
-                        Dim backdir As String = qsp100path & "\previewsOLD"
+                        Dim dir As String = qsp100path & "/previews"
+                        Dim backdir As String = qsp100path & "/previewsOLD"
                         ' Copies the old previews and myLayouts folders to "...OLD" folders beside
                         ' them. A failure here is ignored and does not undo the import.
                         Util.CopyDirectory(dir, backdir, True)
-                        dir = qsp100path & "\myLayouts"
-                        backdir = qsp100path & "\myLayoutsOLD"
+                        dir = qsp100path & "/myLayouts"
+                        backdir = qsp100path & "/myLayoutsOLD"
                         Util.CopyDirectory(dir, backdir, True)
                     Catch ex As Exception
                         ' Ok, previews aren't critical, so don't worry
@@ -254,7 +254,7 @@ Public Class Main
         PDataObj.SetData(mDataManager)
 
         ' start up the preview manager
-        Dim nopreviewItem As String = Application.StartupPath & "\Img\nopreview.gif"
+        Dim nopreviewItem As String = Application.StartupPath & "/Img/nopreview.gif"
 
         Dim mpath As String = MPlayerPath()
         PreviewManager.Instance.Initialize(GetPreviewDir(), nopreviewItem, mpath)
@@ -275,7 +275,7 @@ Public Class Main
 
                 ' And load my layouts
 
-                Dim templatePath As String = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\myLayouts"
+                Dim templatePath As String = IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/myLayouts"
                 If Not CanvasConverter.UpdateMyLayouts(templatePath, errList) Then
                     Dim s As String = "Some errors occurred with import:" & vbCrLf
                     For Each str As String In errList
@@ -1183,7 +1183,7 @@ Public Class Main
     End Sub
 #End Region
     Private Function GetPreviewDir() As String
-        Return IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\previews"
+        Return IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/previews"
     End Function
 
     Public Sub PlaylistDeleteRows(ByVal dgv As DGVPlaylists, ByVal lst As List(Of DataGridViewRow))
@@ -1324,7 +1324,7 @@ Public Class Main
 
         ' MIB files are loaded from the MIBDL folder under the install directory, after the SNMP
         ' settings above are applied.
-        mPC.Initialize(Application.StartupPath & "\MIBDL")
+        mPC.Initialize(Application.StartupPath & "/MIBDL")
     End Sub
 
     Private Sub PlayerSearchToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayerSearchToolStripMenuItem.Click

@@ -408,7 +408,7 @@ Public Class PreviewManager
         For Each filename As String In oFileList
             If Not (mPreviewList.ContainsKey(filename)) Then
                 Try
-                    File.Delete(PreviewDir + "\" + filename)
+                    File.Delete(PreviewDir + "/" + filename)
                 Catch exception As Exception
                 End Try
             End If
@@ -442,7 +442,7 @@ Public Class PreviewManager
 
         Dim seamlessImageCount As Integer = 0
         NewName = GenerateUniquePreviewFileName()
-        outpath = pathPreviews + "\" + NewName
+        outpath = pathPreviews + "/" + NewName
 
         Try
             bmp.Save(outpath, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -535,7 +535,7 @@ Public Class PreviewManager
         End If
         Dim seamlessImageCount As Integer = 0
         NewName = GenerateUniquePreviewFileName()
-        outpath = pathPreviews + "\" + NewName
+        outpath = pathPreviews + "/" + NewName
 
         Dim thumb As Bitmap = bmp
         ' save the image as JPEG
@@ -585,7 +585,7 @@ Public Class PreviewManager
             End Try
         End If
         NewName = GenerateUniquePreviewFileName()
-        outpath = pathPreviews + "\" + NewName
+        outpath = pathPreviews + "/" + NewName
         Try
             bmap.Save(outpath, System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch exception As Exception

@@ -26,7 +26,7 @@ Public Class SchedulerUtil
       content.servers.server_items.Add(New CelabsAPI.server_item_element(0, "$CCMSERVER$/$FILE$"))
 
       ' Make a data dir where the layout html and swf files are located
-      Dim subDirName As String = String.Format("{0}\browser", DestDir)
+      Dim subDirName As String = String.Format("{0}/browser", DestDir)
       ' A failure here only adds an error; the later copies and the content file write into this
       ' folder then fail and add their own errors.
       If (Directory.Exists(subDirName) = False) Then
@@ -148,7 +148,7 @@ Public Class SchedulerUtil
 
       ' Build all the data for each layout
       ' Make a data dir where the layout html and swf files are located
-      subDirName = String.Format("{0}\browser", DestDir)
+      subDirName = String.Format("{0}/browser", DestDir)
       If (Directory.Exists(subDirName) = False) Then
          Try
             Directory.CreateDirectory(subDirName)
@@ -450,7 +450,7 @@ Public Class SchedulerUtil
    Private Shared Function GetLayoutFileList(ByVal topdir As String, ByRef fileList As List(Of String)) As Boolean
       Dim ret As Boolean = False
       Try
-         Dim di As New DirectoryInfo(topdir & "\browser")
+         Dim di As New DirectoryInfo(topdir & "/browser")
          Dim fi As IO.FileInfo() = di.GetFiles("*.*", SearchOption.TopDirectoryOnly)
          For Each f As FileInfo In fi
             fileList.Add(f.FullName)

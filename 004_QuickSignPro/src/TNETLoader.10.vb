@@ -215,7 +215,7 @@ Partial Public Class TNETLoader
                 If (obj.serverCopyFiles = False) Then
                     Call server.Add(fli.Name, fli.FullName, False)
                 Else
-                    newfn = obj.serverFilePath + "\" + fli.Name
+                    newfn = obj.serverFilePath + "/" + fli.Name
                     newfi = New FileInfo(newfn)
                     ' Copies only when the server folder has no file of that name or its size
                     ' differs. A copy error is reported, but the file stays in the target list.
@@ -232,7 +232,7 @@ Partial Public Class TNETLoader
             RaiseET_command_progress(((playerCount - 1) * 100) + 10, PBMax)
 
             ' copy the browser folder items to the media folder
-            dirInfo = New IO.DirectoryInfo(Data.schedulePublishDir + "\browser")
+            dirInfo = New IO.DirectoryInfo(Data.schedulePublishDir + "/browser")
             For Each fi In dirInfo.GetFiles("*.*", SearchOption.TopDirectoryOnly)
                 sfi = New SmartFileItem(fi.FullName, fi.Length)
                 sfi.Tag = ExistingListObj.MP500FileTypes.Browser

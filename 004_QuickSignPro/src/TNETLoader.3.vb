@@ -492,7 +492,7 @@ Partial Public Class TNETLoader
         Dim fileOnClientList As New HTTPRedirector("")
 
         ' Only the name info.jpg is sent to the player.
-        Dim infoScreen As String = Application.UserAppDataPath & "\" & "info.jpg"
+        Dim infoScreen As String = Application.UserAppDataPath & "/" & "info.jpg"
         Dim fileInfo As New FileInfo(infoScreen)
 
         fileOnClientList.Add(fileInfo.Name, fileInfo.FullName, False)

@@ -140,7 +140,7 @@ Partial Public Class TNETLoader
                 If Not obj.serverCopyFiles Then
                     filehandler.Add(fi.Name, fi.FullName, False)
                 Else
-                    destPath = obj.serverFilePath & "\" & fi.Name
+                    destPath = obj.serverFilePath & "/" & fi.Name
                     Dim fi_dest As New FileInfo(destPath)
                     If Not fi_dest.Exists OrElse fi_dest.Length <> fi.Length Then
                         Try
@@ -198,7 +198,7 @@ Partial Public Class TNETLoader
                     Continue For
                 End If
 
-                Dim dirinfo_Browser As New System.IO.DirectoryInfo(destPath_template & "\browser")
+                Dim dirinfo_Browser As New System.IO.DirectoryInfo(destPath_template & "/browser")
                 Dim arrFiles As System.IO.FileInfo() = dirinfo_Browser.GetFiles("*.*", System.IO.SearchOption.TopDirectoryOnly)
                 For Each fi As System.IO.FileInfo In arrFiles
                     Dim smartFile As New SmartFileItem(fi.FullName, fi.Length)

@@ -375,7 +375,7 @@ Partial Public Class TNETLoader
                         Continue For
                     End If
 
-                    di = New DirectoryInfo(tempPath & "\browser")
+                    di = New DirectoryInfo(tempPath & "/browser")
                     fiAry = di.GetFiles("*.*", System.IO.SearchOption.TopDirectoryOnly)
                     For Each fi In fiAry
                         sfi2 = New SmartFileItem(fi.FullName, fi.Length)

@@ -203,7 +203,7 @@ Public Class UCVideoPanel
                 ' becomes C:\media\my_clip.mp4. File.Move throws if that name already exists, and
                 ' the item then fails with False.
                 FileName = FileName.Replace(" "c, "_"c)
-                filepath = String.Format("{0}\{1}", Path.GetDirectoryName(filepath), FileName)
+                filepath = String.Format("{0}/{1}", Path.GetDirectoryName(filepath), FileName)
                 Dim bError1 As Boolean = False
                 Try
                     System.IO.File.Move(oldfilename, filepath)
@@ -527,7 +527,7 @@ Public Class UCVideoPanel
                 'rename the file with underscore
                 Dim oldfilename As String = filepath
                 FileName = FileName.Replace(" "c, "_"c)
-                filepath = String.Format("{0}\{1}", Path.GetDirectoryName(filepath), FileName)
+                filepath = String.Format("{0}/{1}", Path.GetDirectoryName(filepath), FileName)
                 Dim bError1 As Boolean = False
                 Try
                     System.IO.File.Move(oldfilename, filepath)
