@@ -57,35 +57,35 @@ Public Class MP500Website
             errMsg = "Directory not found"
             Return False
         End If
-        If Not Directory.Exists(TopLevelDir & "\video") Then
+        If Not Directory.Exists(Path.Combine(TopLevelDir, "video")) Then
             Try
-                Directory.CreateDirectory(TopLevelDir & "\video")
+                Directory.CreateDirectory(Path.Combine(TopLevelDir, "video"))
             Catch ex As Exception
                 errMsg = "Failed to create video directory: " & ex.Message
                 Return False
 
             End Try
         End If
-        If Not Directory.Exists(TopLevelDir & "\image") Then
+        If Not Directory.Exists(Path.Combine(TopLevelDir, "image")) Then
             Try
-                Directory.CreateDirectory(TopLevelDir & "\image")
+                Directory.CreateDirectory(Path.Combine(TopLevelDir, "image"))
             Catch ex As Exception
                 errMsg = "Failed to create image directory: " & ex.Message
                 Return False
             End Try
         End If
-        If Not Directory.Exists(TopLevelDir & "\playlist") Then
+        If Not Directory.Exists(Path.Combine(TopLevelDir, "playlist")) Then
             Try
-                Directory.CreateDirectory(TopLevelDir & "\playlist")
+                Directory.CreateDirectory(Path.Combine(TopLevelDir, "playlist"))
             Catch ex As Exception
                 errMsg = "Failed to create playlist directory: " & ex.Message
                 Return False
             End Try
         End If
 
-        If Not Directory.Exists(TopLevelDir & "\browser") Then
+        If Not Directory.Exists(Path.Combine(TopLevelDir, "browser")) Then
             Try
-                Directory.CreateDirectory(TopLevelDir & "\browser")
+                Directory.CreateDirectory(Path.Combine(TopLevelDir, "browser"))
             Catch ex As Exception
                 errMsg = "Failed to create browser directory: " & ex.Message
                 Return False
@@ -95,7 +95,7 @@ Public Class MP500Website
 
         AdditionalFilesList = New List(Of WebFile)
         htmlText = GenerateWebPage(LC, baseName, AdditionalFilesList, HtmlTitle)
-        htmlFilename = TopLevelDir & "\browser\" & baseName & ".html"
+        htmlFilename = Path.Combine(TopLevelDir, "browser", baseName & ".html")
         If Not FileUtils.StringToFile(htmlText, htmlFilename, errMsg) Then
             errMsg = "Failed to write file " & htmlFilename
             Return False
@@ -110,7 +110,7 @@ Public Class MP500Website
             ' folder next to the page. This matches the bare relative urls the page uses, such as
             ' the background image url.
             justFilename = Path.GetFileName(webf.OutputFileName)
-            outFilename = TopLevelDir & "\browser\" & justFilename
+            outFilename = Path.Combine(TopLevelDir, "browser", justFilename)
             If webf.FileDataType = WebFile.fileDataTypes.string_data Then
                 If Not (FileUtils.StringToFile(webf.StringData, outFilename, "")) Then
                     errMsg &= "Failed to write " & outFilename & vbNewLine

@@ -41,5 +41,6 @@ Public Class LayoutTests
         Assert.Contains("Hello there", html)
         Assert.Contains("left: 50px", html)
         Assert.EndsWith("</html>" & vbCrLf, html)
+        Directory.Delete(dir, True)
     End Sub
 End Class
