@@ -43,6 +43,12 @@ Public Class MP400ACommander
         apply_network_settings
         test_download_and_play_video
         run_script
+        ' Names the 004 dialogs write for commands this commander never runs.
+        DeleteFile
+        get_id
+        poll_extract_file
+        poll_get_file
+        poll_player
     End Enum
 
     ''' <summary>
@@ -114,6 +120,34 @@ Public Class MP400ACommander
         sc_file_deleted
         sc_script_message
         sc_script_exit_result
+        ' The names the 004 dialogs write for the codes above.
+        poll_started = sc_command_initiated
+        delete_failed = sc_command_complete_with_error
+        completed_error = sc_command_complete_with_error
+        http_get_failed = sc_command_complete_no_error
+        cancelled = sc_command_error
+        run_snmp_get_command_command_complete = sc_snmp_get_result
+        success_with_values = sc_snmp_get_result
+        ' Codes of other commands that this commander never sends.
+        download_to_cf_started = 100
+        http_get_extract_file_present
+        http_get_downloading
+        download_to_cf_downloading
+        extract_to_mem_card_commanded
+        display_started
+        download_to_cf_failed
+        extract_to_mem_card_failed
+        get_id_command_failed
+        get_id_command_process_command_failed
+        run_snmp_get_command_command_failed
+        checkDestinationFailed
+        ping_start_failed
+        run_snmp_get_command_process_command_failed
+        run_snmp_set_command_command_complete
+        run_snmp_set_command_command_failed
+        run_snmp_set_command_process_command_failed
+        imageGalleryCreated
+        imageGalleryCreateInProgress
     End Enum
 
     Public Enum PlayerState
