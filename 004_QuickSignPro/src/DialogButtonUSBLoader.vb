@@ -122,7 +122,7 @@ Public Class DialogButtonUSBLoader
             If buttonConfig.Enabled = False Then Continue For
 
             If cfg.ButtonSourceType(buttonIdx) = MP500ButtonConfiguration.MP500SourceTypes.video Then
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 ' The source value is the media table key; the value read from column 1 replaces
                 ' it and is used as the source file path. A key with no row is skipped without
                 ' error.
@@ -137,7 +137,7 @@ Public Class DialogButtonUSBLoader
                     End If
                 End If
             ElseIf cfg.ButtonSourceType(buttonIdx) = MP500ButtonConfiguration.MP500SourceTypes.playlist Then
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 Dim pl As String
                 Dim RowP As DataRow
                 ' An empty source value skips the playlist entirely.
@@ -190,7 +190,7 @@ Public Class DialogButtonUSBLoader
                 layout = ""
                 duration = 0
 
-                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue()
+                tempVal = cfg.ButtonConfigurationList(buttonIdx).SourceValue
                 ' pl, layout and duration start empty or zero, so a part the parser leaves unset
                 ' is skipped below.
                 MP500ButtonConfiguration.ParsePlaylistLayoutString(tempVal, pl, layout, duration)
@@ -307,7 +307,7 @@ Public Class DialogButtonUSBLoader
                         ' and added to filelist, so it is copied to the drive root with the media.
                         ' If writing fails, it is silently left out.
                         If (FileUtils.StringToFile(abody, qs400Dir + "\" + htmlObjStartupFN.ToLower(), "")) Then
-                            filelist.Add(qs400Dir + "\" + htmlObjStartupFN.ToLower())
+                            filelist.Add(qs400Dir + "/" + htmlObjStartupFN.ToLower())
                         End If
 
                     End If
@@ -318,7 +318,7 @@ Public Class DialogButtonUSBLoader
         'Process Idle Loop
         If cfg.IdleLoopConfiguration.Enabled Then
             If cfg.IdleLoopSourceType() = MP500ButtonConfiguration.MP500SourceTypes.video Then
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 DR = DTM.Table.Rows.Find(tempVal)
                 If Not IsNothing(DR) Then
                     tempVal = CType(DTM.GetData(DR, 1, tempVal), String)
@@ -327,7 +327,7 @@ Public Class DialogButtonUSBLoader
                     End If
                 End If
             ElseIf cfg.IdleLoopSourceType() = MP500ButtonConfiguration.MP500SourceTypes.playlist Then
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 Dim pl As String
                 Dim RowP As DataRow
                 If tempVal.Length Then
@@ -376,7 +376,7 @@ Public Class DialogButtonUSBLoader
                 layout = ""
                 duration = 0
 
-                tempVal = cfg.IdleLoopConfiguration.SourceValue()
+                tempVal = cfg.IdleLoopConfiguration.SourceValue
                 MP500ButtonConfiguration.ParsePlaylistLayoutString(tempVal, pl, layout, duration)
 
                 'Handle playlist part
@@ -473,7 +473,7 @@ Public Class DialogButtonUSBLoader
                         ' The idle loop entry never carries a duration.
                         abody += "ENTRY1 = BROWSER, " + htmlWebsiteStartupFN + vbNewLine
                         If (FileUtils.StringToFile(abody, qs400Dir + "\" + htmlObjStartupFN.ToLower(), "")) Then
-                            filelist.Add(qs400Dir + "\" + htmlObjStartupFN.ToLower())
+                            filelist.Add(qs400Dir + "/" + htmlObjStartupFN.ToLower())
                         End If
                     End If
                 End If
@@ -481,8 +481,8 @@ Public Class DialogButtonUSBLoader
         End If
 
         'Gather browser related web site files
-        If System.IO.Directory.Exists(qs400Dir + "\browser") Then
-            Dim Dir As New DirectoryInfo(qs400Dir + "\browser")
+        If System.IO.Directory.Exists(qs400Dir + "/browser") Then
+            Dim Dir As New DirectoryInfo(qs400Dir + "/browser")
             ' Only files directly in the browser folder are gathered; they are copied flat into
             ' \browser on the drive.
             Dim browserFileList As System.IO.FileInfo() = Dir.GetFiles("*.*", SearchOption.TopDirectoryOnly)
@@ -678,7 +678,7 @@ Public Class DialogButtonUSBLoader
         Next
 
         'Copy handle browser related web site files
-        browseSubDir = destdir + "\browser"
+        browseSubDir = destdir + "/browser"
         If Not System.IO.Directory.Exists(browseSubDir) Then
             Try
                 'CreateDirectory also creates all subdirectories on that path

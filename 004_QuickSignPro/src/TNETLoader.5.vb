@@ -24,7 +24,7 @@ Partial Public Class TNETLoader
         Dim filelist_on_player_not_in_playlist As New SmartFileList
         Dim missing_files As New SmartFileList
         Dim filelist_media_not_on_player As New SmartFileList
-        Dim filehandler As New CLWebServer.HTTPRedirector(obj.serverFilePath)
+        Dim filehandler As New HTTPRedirector(obj.serverFilePath)
         Dim error_list As New List(Of String)
         Dim idata As String = ""
         Dim destPath As String
@@ -140,7 +140,7 @@ Partial Public Class TNETLoader
                 If Not obj.serverCopyFiles Then
                     filehandler.Add(fi.Name, fi.FullName, False)
                 Else
-                    destPath = obj.serverFilePath & "\" & fi.Name
+                    destPath = obj.serverFilePath & "/" & fi.Name
                     Dim fi_dest As New FileInfo(destPath)
                     If Not fi_dest.Exists OrElse fi_dest.Length <> fi.Length Then
                         Try
@@ -198,7 +198,7 @@ Partial Public Class TNETLoader
                     Continue For
                 End If
 
-                Dim dirinfo_Browser As New System.IO.DirectoryInfo(destPath_template & "\browser")
+                Dim dirinfo_Browser As New System.IO.DirectoryInfo(destPath_template & "/browser")
                 Dim arrFiles As System.IO.FileInfo() = dirinfo_Browser.GetFiles("*.*", System.IO.SearchOption.TopDirectoryOnly)
                 For Each fi As System.IO.FileInfo In arrFiles
                     Dim smartFile As New SmartFileItem(fi.FullName, fi.Length)
