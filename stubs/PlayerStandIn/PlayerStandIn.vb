@@ -100,7 +100,8 @@ Module PlayerStandIn
             m.PduType = Snmp.Message.Response
             Dim r As Byte() = m.Encode()
             pl.Socket.Send(r, r.Length, ep)
-            Console.WriteLine(pl.IP & " " & how & kind & " " & Mib.Lookup(m.Oid) & " = " & m.Value.ToString())
+            Dim shown As String = If(m.Value.Tag = 4 AndAlso m.Value.Data.Any(Function(x) x < 32 OrElse x > 126), BitConverter.ToString(m.Value.Data), m.Value.ToString())
+            Console.WriteLine(pl.IP & " " & how & kind & " " & Mib.Lookup(m.Oid) & " = " & shown)
         Catch ex As Exception
             Console.WriteLine(pl.IP & " bad request from " & ep.ToString() & ": " & ex.Message)
         End Try
