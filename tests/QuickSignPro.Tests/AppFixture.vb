@@ -1,0 +1,55 @@
+Imports System.Threading
+
+' The program's main window for the tests, made as the program makes it (My.Forms.Main) and run on a
+' UI thread of its own, over a fresh user data folder, with no player scan or update check at start.
+' Tests run code on its thread with OnUI.
+Public Class AppFixture
+    Private Shared mMain As QuickSignPro.Main
+    Private Shared ReadOnly mLock As New Object
+
+    Public Shared ReadOnly Property Main As QuickSignPro.Main
+        Get
+            SyncLock mLock
+                If mMain Is Nothing Then Start()
+            End SyncLock
+            Return mMain
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property UserData As String =
+        IO.Path.Combine(IO.Path.GetTempPath(), "qsptest_" & Guid.NewGuid().ToString("N"))
+
+    Private Shared Sub Start()
+        ' Under the test host, Application.StartupPath is the host's folder; the program reads its files
+        ' (Img, MIBDL, ...) beside itself, and they are copied beside the tests: point it there.
+        mono_runtime_set_main_args(1, {IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QuickSignPro.exe")})
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", UserData)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", UserData)
+        QuickSignPro.My.Settings.ScanOnStartup = False
+        QuickSignPro.My.Settings.bCheckForUpdates = False
+        QuickSignPro.My.Settings.Save()
+        Dim shown As New ManualResetEvent(False)
+        Dim ui As New Thread(Sub()
+                                 Dim m As QuickSignPro.Main = QuickSignPro.My.Forms.Main
+                                 AddHandler m.Shown, Sub() shown.Set()
+                                 mMain = m
+                                 Application.Run(m)
+                             End Sub)
+        ui.IsBackground = True
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        If Not shown.WaitOne(120000) Then Throw New TimeoutException("the main window did not open")
+    End Sub
+
+    <Runtime.InteropServices.DllImport("__Internal")>
+    Private Shared Function mono_runtime_set_main_args(argc As Integer, argv As String()) As Integer
+    End Function
+
+    Public Shared Function OnUI(Of T)(f As Func(Of T)) As T
+        Return CType(Main.Invoke(f), T)
+    End Function
+
+    Public Shared Sub OnUI(a As Action)
+        Main.Invoke(a)
+    End Sub
+End Class
