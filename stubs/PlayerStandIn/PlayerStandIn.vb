@@ -46,6 +46,8 @@ Module PlayerStandIn
             pl.Values(Key("system.36.0")) = New Universal(If(p.Length > 2, p(2), ""))
             pl.Values(Key("monitor.videoDisplayResolution.0")) = New Universal(8)
             pl.Values(Key("system.timeZone.0")) = New Universal(0)
+            pl.Values(Key("system.modulatorPresence.0")) = New Universal(1)
+            pl.Values(Key("system.modulatorChannel.0")) = New Universal(0)
             pl.Values(Key("system.currentClockTicks.0")) = New Universal(CInt((Date.UtcNow - New Date(1970, 1, 1)).TotalSeconds))
             players.Add(pl)
             Start(Sub() Serve(pl))
