@@ -38,7 +38,6 @@ Public Class Dialog6ButtonCfg2
         ' The guard keeps the seven rows from being added twice if Load runs again. The player
         ' list and button states below are refreshed on every Load.
         If Not mbInitialized Then
-            DataGridView1.EditMode = DataGridViewEditMode.EditOnEnter
 
             'build default table
             Dim b As Boolean = False
@@ -89,6 +88,9 @@ Public Class Dialog6ButtonCfg2
             anotherList.Add(btnTunerText)
             anotherList.Add(btnClearText)
             DataGridView1.Rows.Add(anotherList.ToArray)
+            ' Set once the rows hold their values: under Mono, rows added in this mode leave cell
+            ' (0,0) editing False, which the first click into the grid commits.
+            DataGridView1.EditMode = DataGridViewEditMode.EditOnEnter
 
             Dim comboCell As DataGridViewComboBoxCell
             For Each row As DataGridViewRow In DataGridView1.Rows

@@ -51,6 +51,7 @@ Public Class DialogUSBLoader
         Dim playlistname As String
         Dim trow As DataRow
         Dim templateName As String
+        cboxPlaylist.Items.Clear()
         For Each prow In dm.DataTablePlaylistInfo.Table.Rows
             playlistname = MakeFriendlyPLName(dm.DataTablePlaylistInfo, prow)
             cboxPlaylist.Items.Add(playlistname)

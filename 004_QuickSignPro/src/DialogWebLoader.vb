@@ -805,7 +805,7 @@ Public Class DialogWebLoader
                         day_item.mode = IIf(dayObj.OnMode, "on", "off")
                         ' Worked example: Seconds = 30000 gives iHour 8 and iMin (30000 - 28800) /
                         ' 60 = 20, written as "8:20".
-                        Dim iHour As Integer = CInt(dayObj.Seconds / 3600)
+                        Dim iHour As Integer = dayObj.Seconds \ 3600
                         Dim iMin As Integer = CInt((dayObj.Seconds - (iHour * 3600)) / 60)
                         day_item.time = String.Format("{0}:{1:00}", iHour, iMin)
                         sie.day_items.Add(day_item)
