@@ -770,9 +770,8 @@ Public Class Dialog6ButtonCfg2
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Dim helpType As HelpNavigator = HelpNavigator.Topic
         ' Opens the help topic for this dialog inside the main window's help file.
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, helpType, "tool_6_button_setup.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tool_6_button_setup.htm")
     End Sub
 
     ''' <summary>

@@ -954,8 +954,7 @@ Public Class DialogBasicControls
     End Sub
 
     Private Sub btnBasicControlHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBasicControlHelp.Click
-        Dim HC As HelpNavigator = HelpNavigator.Topic
 
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, HC, "tools_basic_control.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tools_basic_control.htm")
     End Sub 
 End Class

@@ -751,7 +751,7 @@ Public Class DialogButtonUSBLoader
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         Dim pgName As String = "tools_6_Button_USB_loader.htm"
-        Call Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, HelpNavigator.Topic, pgName)
+        Call Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, pgName)
     End Sub
 
 

@@ -49,7 +49,7 @@ Public Class DialogFormatFlashCard
     End Sub
 
     Private Sub btnHelp_Click(sender As Object, e As EventArgs) Handles btnHelp.Click
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, HelpNavigator.Topic, "tools_format_cf_card.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tools_format_cf_card.htm")
     End Sub
 
     Dim Loader As TNETLoader

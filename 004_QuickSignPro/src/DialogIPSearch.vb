@@ -171,8 +171,7 @@ Public Class DialogIPSearch
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         Dim str As String = "player_search_utility.htm" 'help file name
-        Dim helpTopic As HelpNavigator = HelpNavigator.Topic
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, helpTopic, str)
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, str)
     End Sub
 
     Private Sub btnAddPlayers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddPlayers.Click

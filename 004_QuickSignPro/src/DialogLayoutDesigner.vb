@@ -1225,10 +1225,9 @@ Public Class DialogLayoutDesigner
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         'put up help dialog
-        Dim helparg As HelpNavigator = HelpNavigator.Topic
         ' The help file path comes from the main form's HelpProvider, so that form must exist when
         ' Help is clicked.
-        Help.ShowHelp(Me, My.Forms.Main.HelpProvider1.HelpNamespace, helparg, "layout_designer.htm")
+        Help.ShowHelp(Me, My.Forms.Main.HelpProvider1.HelpNamespace, "layout_designer.htm")
     End Sub
 
     Private Function MakeLayoutCanvas(ByVal layoutName As String) As LayoutCanvas

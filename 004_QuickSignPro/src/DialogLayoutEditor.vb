@@ -27,8 +27,7 @@ Public Class DialogLayoutEditor
 
     Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click
 
-        Dim h As HelpNavigator = HelpNavigator.Topic
-        Windows.Forms.Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, h, "player_create_edit_layout.htm")
+        Windows.Forms.Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "player_create_edit_layout.htm")
 
 
     End Sub

@@ -222,8 +222,7 @@ Public Class DialogSchedulePublish
     End Function
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Dim HelpNavigator1 As HelpNavigator = HelpNavigator.Topic
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, HelpNavigator1, "tools_USB_loader.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tools_USB_loader.htm")
     End Sub
     Public Sub DoPublish(ByVal DestDir As String)
         Dim errList As New List(Of String)

@@ -502,7 +502,6 @@ Public Class DialogUSBLoader
     End Function
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Dim hns As HelpNavigator = HelpNavigator.Topic
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, hns, "tools_USB_loader.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tools_USB_loader.htm")
     End Sub
 End Class

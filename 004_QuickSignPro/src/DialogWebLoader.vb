@@ -1084,9 +1084,7 @@ Public Class DialogWebLoader
     End Sub
 
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
-        Dim hn As System.Windows.Forms.HelpNavigator
-        hn = HelpNavigator.Topic
-        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, hn, "tools_Web_Loader.htm")
+        Help.ShowHelp(Me, Main.HelpProvider1.HelpNamespace, "tools_Web_Loader.htm")
     End Sub
 
 End Class

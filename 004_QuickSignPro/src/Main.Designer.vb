@@ -343,7 +343,8 @@ Partial Class Main
         '
         'HelpProvider1
         '
-        Me.HelpProvider1.HelpNamespace = "HelpFiles\QSPRO.chm"
+        ' .NET finds a relative help file beside the program (the application base), Mono in the working folder.
+        Me.HelpProvider1.HelpNamespace = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HelpFiles\QSPRO.chm")
         '
         'ToolStrip1
         '
