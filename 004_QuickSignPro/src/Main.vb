@@ -1882,6 +1882,7 @@ Public Class Main
             MsgBox.Show(Me, "Successfully added player " & pname)
             PopulateTreeView()
             SelectTreeNode(selectMAC)
+            ReloadIdleStatusMonitor()
         End If
 
     End Sub
