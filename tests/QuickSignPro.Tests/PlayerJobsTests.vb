@@ -234,23 +234,22 @@ Public Class PlayerJobsTests
             Assert.Equal({"127.0.0.53", QuickSignPro.Main.MakePlayerNameFromMAC("0016e8000053")}, {Stored("0016e8000053").IPAddress, Stored("0016e8000053").PlayerName})
             Assert.NotNull(Node("0016e8000053"))
             Assert.Null(Node("0016e8000051"))
+            ' Its OK saved the settings: those it did not touch read back as they were.
+            QuickSignPro.My.Settings.Reload()
+            Assert.Equal("7898", QuickSignPro.My.Settings.httpServerPort)
         Finally
             StopStandIn(standIn)
             Forget("0016e80000a2", "0016e8000053")
         End Try
     End Sub
 
-    ' The idle loop's icons: VideoOn while the stand-in plays, VideoOff once it is stopped (playMode
-    ' 1, as Stop sets it), NoComm once the stand-in is gone.
+    ' The idle loop's icons for a player just added: VideoOn while the stand-in plays, VideoOff once
+    ' it is stopped (playMode 1, as Stop sets it), NoComm once the stand-in is gone.
     <Fact>
     Public Sub LiveStatusFollowsTheStandIn()
         Dim standIn As Process = StartStandIn("127.0.0.54=0016E8000054")
-        Store("0016e8000054=127.0.0.54")
         Try
-            AppFixture.OnUI(Sub()
-                                M.SelectTreeNode("0016e8000054")
-                                M.ReloadIdleStatusMonitor()
-                            End Sub)
+            RunJob(Sub() M.AddPlayerToolStripMenuItem.PerformClick(), AddDialog("0016e8000054", "127.0.0.54"), Press(DialogResult.OK))
             Dim icon As Func(Of Integer) = Function() Node("0016e8000054").ImageIndex
             Assert.True(WaitUntil(Function() icon() = QuickSignPro.Main.TreeNodeImgIndex.VideoOn))
             Assert.False(M.MP400ACommander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", "127.0.0.54", 161, "public", 1, PlayerMP400Av2.ISNMPCommander.Type.stInteger).snmpError)
