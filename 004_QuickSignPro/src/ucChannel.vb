@@ -11,7 +11,7 @@ Public Class UCChannel
 
         ' Rows are copied into a list, so ChannelDeleteRows receives a snapshot rather than the
         ' live Rows collection.
-        For Each dgvr In Main.DGVPlaylists.DGV.Rows
+        For Each dgvr In Main.DGVChannels.DGV.Rows
             lDgvr.Add(dgvr)
         Next
 
@@ -23,7 +23,7 @@ Public Class UCChannel
         Dim lDgvr As New List(Of DataGridViewRow)
 
         ' Only selected rows are collected. With no selection, an empty list is passed.
-        For Each dgvr In Main.DGVPlaylists.DGV.Rows
+        For Each dgvr In Main.DGVChannels.DGV.Rows
             If dgvr.Selected Then
                 lDgvr.Add(dgvr)
             End If
