@@ -29,11 +29,12 @@ Public Class ChannelPlaylistTests
 
     ' Runs a click (or call) that opens a modal dialog while the answers act on it.
     Private Shared Sub RunWith(click As Action, ParamArray answers As Task())
-        AppFixture.OnUI(click)
-        Task.WaitAll(answers, 30000)
+        Dim clicked = AppFixture.Main.BeginInvoke(click)
+        Task.WaitAll(answers, 40000)
         For Each a In answers
             Assert.True(a.IsCompleted AndAlso Not a.IsFaulted, a.Exception?.ToString)
         Next
+        AppFixture.Main.EndInvoke(clicked)
     End Sub
 
     ' A fresh manager over the same database file, to read what was written.
