@@ -1,5 +1,8 @@
 Imports System.Threading
 
+' All test classes share the one main window, so they run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The program's main window for the tests, made as the program makes it (My.Forms.Main) and run on a
 ' UI thread of its own, over a fresh user data folder, with no player scan or update check at start.
 ' Tests run code on its thread with OnUI.
