@@ -3,13 +3,7 @@ Imports System.Threading
 Imports Xunit
 
 ' Player jobs of the main window (issue 10) run as its menus run them, with the player stand-in on
-' 127.0.0.5x. They add and delete players of the shared window and scan the loopback subnet, so
-' they run alone, after the tests that run in parallel.
-<CollectionDefinition("Player jobs", DisableParallelization:=True)>
-Public Class PlayerJobsCollection
-End Class
-
-<Collection("Player jobs")>
+' 127.0.0.5x; the test answers the dialogs they open.
 Public Class PlayerJobsTests
 
     Private Shared ReadOnly Property M As QuickSignPro.Main
