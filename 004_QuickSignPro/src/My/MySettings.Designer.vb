@@ -24,11 +24,6 @@ Namespace My
     End Sub
 #End If
 #End Region
-
-        ' Mono writes a setting still at its default as an empty value (read back as ""): give each its value first.
-        Private Sub MySettings_SettingsSaving(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
-            For Each v As Global.System.Configuration.SettingsPropertyValue In PropertyValues : v.PropertyValue = v.PropertyValue : Next
-        End Sub
         
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
