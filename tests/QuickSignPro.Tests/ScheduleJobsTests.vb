@@ -7,9 +7,6 @@ Imports Xunit
 ' Schedule jobs (issue 12) as the main window runs them: the test answers the editors and message boxes
 ' as a user would, then reads the database, the published folder or the player stand-in's log. The
 ' stand-in plays two players on 127.0.0.121 (with the Scheduler X-App) and 127.0.0.122 (without).
-<CollectionDefinition("Schedule jobs", DisableParallelization:=True)>
-Public Class ScheduleJobsCollection
-End Class
 
 ' A video, an image, a playlist of both and a layout with a video zone, as the program stores them.
 Public Class ScheduleData
@@ -54,7 +51,6 @@ Public Class ScheduleData
     End Sub
 End Class
 
-<Collection("Schedule jobs")>
 Public Class ScheduleJobsTests
     Implements IClassFixture(Of ScheduleData)
     Private Const PL As String = ScheduleData.PL
@@ -286,7 +282,6 @@ Public Class ScheduleJobsTests
         AddSchedule("Test Sched Load", "")
         Dim s = StartStandIn()
         Try
-            AppFixture.OnUI(Sub() QuickSignPro.My.Settings.AutoDetect = True)
             Dim text = RunOnPlayers(Sub(pc, players) pc.LoadSchedule(players, "Test Sched Load"))
             Assert.Contains("Schedule loaded", text)
             Assert.Contains("Sched B: ERROR: Player must have Scheduler X-App loaded", text)
