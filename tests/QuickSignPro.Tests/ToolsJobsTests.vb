@@ -49,7 +49,6 @@ Public Class ToolsRig
                                 PlayerDataObj.Instance().DeletePlayer(Mac(ip))
                             Next
                             AppFixture.Main.PopulateTreeView()
-                            AppFixture.Main.ReloadIdleStatusMonitor()
                         End Sub)
     End Sub
 End Class
@@ -220,5 +219,220 @@ Public Class ToolsJobsTests
         Until(Function() d.btnApplyModulator.Enabled AndAlso d.tbCurrentModulator.Text = "Modulator: Enabled, Channel=20")
         Assert.True(mRig.Has(ip & " SET enterprises.nordalia.tnet300.system.modulatorOutputControl.0 = 0"))
         UI(AddressOf d.btnCancel.PerformClick)
+    End Sub
+
+    ' Clicks a button cell of the 6-button grid (the pickers open from it).
+    Private Shared Sub CellClick(g As DataGridView, column As String, row As Integer)
+        Post(Sub() GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {New DataGridViewCellEventArgs(g.Columns(column).Index, row)}))
+    End Sub
+
+    <Fact>
+    Public Sub SixButtonSetupPicksSavesMakesTheLoaderSendsRemovesAndOpens()
+        Dim ip = ToolsRig.IPs(3)
+        UI(Sub()
+               ' The preview and first frame the program stores with a video it adds.
+               Dim clip = AppFixture.Main.DataManager.DataTableMedia.Table.Rows.Find("sched_clip.mpg")
+               clip(11) = PreviewManager.Instance.NoPreviewID
+               clip(12) = 0
+               Dim tv = CType(GetType(QuickSignPro.Main).GetField("TreeView1", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(AppFixture.Main), TreeView)
+               tv.SelectedNode = tv.Nodes.Cast(Of TreeNode)().SelectMany(Function(r) r.Nodes.Cast(Of TreeNode)()).First(Function(n) TypeOf n.Tag Is PlayerObj AndAlso CType(n.Tag, PlayerObj).IPAddress = ip)
+           End Sub)
+        Dim d = Open(Of Dialog6ButtonCfg2)(AppFixture.Main.ButtonSetupToolStripMenuItem)
+        Dim g = d.DataGridView1
+        Dim cells = Function(r As Integer) AppFixture.OnUI(Function() CStr(g.Rows(r).Cells(2).Value) & ": " & CStr(g.Rows(r).Cells(3).Value))
+        CellClick(g, "colBtnTuner", 0)
+        Dim t = Shown(Of DialogSelectTuner)()
+        UI(Sub()
+               t.Channel = "7-1"
+               t.Duration = "45"
+               t.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() CStr(g.Rows(0).Cells(2).Value) = "tuner")
+        CellClick(g, "colBtnPlaylistPlusLayout", 1)
+        Dim pk = Shown(Of DialogSelectPlaylistAndLayout)()
+        Pick(pk.cboxPlaylist, PL)
+        Pick(pk.cboxLayout, LO)
+        UI(AddressOf pk.OK_Button.PerformClick)
+        Until(Function() CStr(g.Rows(1).Cells(2).Value) = "playlist+layout")
+        CellClick(g, "colBtnVideo", 2)
+        Dim v = Shown(Of DialogSelectVideo)()
+        UI(Sub()
+               v.ListView1.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "sched_clip.mpg").Selected = True
+               v.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() CStr(g.Rows(2).Cells(2).Value) = "video")
+        CellClick(g, "colBtnPlaylist", 3)
+        Dim p = Shown(Of DialogSelectPlaylist)()
+        UI(Sub()
+               p.ListBox1.SelectedItem = PL
+               p.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() CStr(g.Rows(3).Cells(2).Value) = "playlist")
+        Assert.Equal({"tuner: " & TUNER, "playlist+layout: " & PL & "+" & LO, "video: sched_clip.mpg", "playlist: " & PL, "<not set>: <not set>"}, Enumerable.Range(0, 5).Select(cells))
+
+        Post(AddressOf d.btnSave.PerformClick)
+        Dim sv = Shown(Of DialogSaveButtonConfig)()
+        UI(Sub()
+               sv.ConfigurationName = "Test Tools Cfg"
+               sv.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() d.Label1.Text = "Button Configuration: Test Tools Cfg")
+        Dim saved = MP500ButtonConfiguration.DeSerialize(AppFixture.OnUI(Function() CStr(AppFixture.Main.DataManager.DataTableButtonConfig.Table.Rows.Find("Test Tools Cfg")(2))))
+        Assert.Equal(PL & "+" & LO, saved.ButtonConfigurationList(1).SourceValue)
+
+        ' The loader folder: media and playlists (h + button number + 2) at the top, the layout page
+        ' with its browser playlist (h + button number + 9), xappcfg.txt under browser.
+        Dim dir = NewDir()
+        Post(AddressOf d.btnUSBFlashDriveLoader.PerformClick)
+        Dim u = Shown(Of DialogButtonUSBLoader)()
+        CallPrivate(u, "DoCopy", dir)
+        AnswerOK()
+        UI(AddressOf u.Button1.PerformClick)
+        Dim f = Function(name As String) IO.Path.Combine(dir, name)
+        Assert.Equal(IO.File.ReadAllBytes(mData.Clip), IO.File.ReadAllBytes(f("sched_clip.mpg")))
+        Assert.Equal(IO.File.ReadAllBytes(mData.Pic), IO.File.ReadAllBytes(f("sched_pic.png")))
+        Assert.Equal({"h11", "h4", "h6"}, IO.Directory.GetFiles(dir, "h*").Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n))
+        Assert.Contains("ENTRY1 = BROWSER, Test_Sched_Layout2.html", IO.File.ReadAllText(f("h11")))
+        Assert.True(IO.File.Exists(f("browser/Test_Sched_Layout2.html")))
+        Assert.Contains("VIDEO, sched_clip.mpg", IO.File.ReadAllText(f("h6")))
+        Assert.Equal("video1=tuner,7-1,45|video2=H11|video3=sched_clip.mpg|video4=H6|video5=|video6=|loopVideo=|", IO.File.ReadAllText(f("browser/xappcfg.txt")).Replace(vbCrLf, "|"))
+        Assert.Equal("CopyMode,smartCopy" & vbCrLf, IO.File.ReadAllText(f("USB.CONF")))
+
+        ' Sent with the tuner button only, the player fetches just xappcfg.txt and reboots.
+        For Each r In {1, 2, 3}
+            CellClick(g, "colBtnClear", r)
+        Next
+        Until(Function() CStr(g.Rows(3).Cells(2).Value) = "<not set>")
+        Post(AddressOf d.btnSetVideos.PerformClick)
+        Dim st = Shown(Of DialogStatus)(Function(x) x.OK_Button.Enabled)
+        Assert.Contains("Set 6 button configuration completed successfully", AppFixture.OnUI(Function() st.tbMessages.Text))
+        UI(AddressOf st.OK_Button.PerformClick)
+        Assert.True(mRig.Has(ip & " fetched http://", "/xappcfg.txt: "))
+        Assert.True(mRig.Has(ip & " SET enterprises.nordalia.tnet300.system.rebootSystem.0 = 1"))
+        Post(AddressOf d.btnDisable6Button.PerformClick)
+        st = Shown(Of DialogStatus)(Function(x) x.OK_Button.Enabled)
+        Assert.Contains("Disable 6 button interface completed successfully", AppFixture.OnUI(Function() st.tbMessages.Text))
+        UI(AddressOf st.OK_Button.PerformClick)
+        Assert.True(mRig.Has(ip & " SET enterprises.nordalia.tnet300.media.deleteMediaFile.0 = xappcfg.txt"))
+
+        Post(AddressOf d.btnOpen.PerformClick)
+        Dim op = Shown(Of DialogOpenButtonConfig)()
+        UI(Sub()
+               op.ListBox1.SelectedItem = "Test Tools Cfg"
+               op.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() CStr(g.Rows(3).Cells(2).Value) = "playlist")
+        Assert.Equal("playlist+layout: " & PL & "+" & LO, cells(1))
+        ScheduleJobsTests.Remove(AppFixture.Main.DataManager.DataTableButtonConfig, "Test Tools Cfg")
+        UI(AddressOf d.OK_Button.PerformClick)
+    End Sub
+
+    <Fact>
+    Public Sub XappcfgLinesFollowEachButtonsSourceAndPlayMode()
+        Dim cfg As New MP500ButtonConfiguration
+        Dim b = Sub(enabled As Boolean, type As String, value As String, mode As String) cfg.ButtonConfigurationList.Add(New MP500SingleButtonConfig With {.Enabled = enabled, .SourceType = type, .SourceValue = value, .PlayMode = mode})
+        b(False, "video", "a.mpg", "loop")
+        b(True, "tuner", "5-1, play always", "play once")
+        b(True, "playlist", PL, "loop")
+        b(True, "playlist+layout", PL & "+" & LO, "loop")
+        b(True, "video", "<not set>", "play once")
+        b(True, "tuner", "9-2, 30 seconds", "loop")
+        cfg.IdleLoopConfiguration = New MP500IdleLoopConfig With {.Enabled = True, .SourceType = "tuner", .SourceValue = "3-1, 20 seconds"}
+        Assert.Equal({"video1=", "video2=tuner,5-1,0", "mode2=1", "video3=H5", "mode3=1", "video4=H13", "video5=", "video6=tuner,9-2,30", "mode6=1", "loopVideo=tuner,3-1", ""},
+                     cfg.MakeConfigFile().Split({vbCrLf}, StringSplitOptions.None))
+        cfg.IdleLoopConfiguration = New MP500IdleLoopConfig With {.Enabled = True, .SourceType = "playlist+layout", .SourceValue = PL & "+" & LO}
+        Assert.EndsWith("loopVideo=H8" & vbCrLf, cfg.MakeConfigFile())
+    End Sub
+
+    <Fact>
+    Public Sub UsbLoaderWritesMediaThePlaylistAndTheLayoutPageIntoTheFolder()
+        Dim d = Open(Of DialogUSBLoader)(AppFixture.Main.USBFlashDriveLoaderToolStripMenuItem)
+        Pick(d.cboxPlaylist, PL)
+        Pick(d.cboxTemplate, LO)
+        Dim dir = NewDir()
+        CallPrivate(d, "DoCopy", dir)
+        AnswerOK()
+        Dim f = Function(name As String) IO.Path.Combine(dir, name)
+        Assert.Equal({"USB.CONF", "h2", "h5", "sched_clip.mpg", "sched_pic.png"}, IO.Directory.GetFiles(dir).Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal(IO.File.ReadAllBytes(mData.Clip), IO.File.ReadAllBytes(f("sched_clip.mpg")))
+        Dim h2 = IO.File.ReadAllText(f("h2"))
+        Assert.Contains("ENTRY1 = VIDEO, sched_clip.mpg", h2)
+        Assert.Contains("ENTRY2 = PICTURE, sched_pic.png, xleft=0, yupper=0, xsize=100, ysize=100, duration=10", h2)
+        Assert.Equal("[Control]|PlaylistVersion = 2.0|LayerType = Browser|[List]|ENTRY1 = BROWSER,Test_Sched_Layout.html|", IO.File.ReadAllText(f("h5")).Replace(vbCrLf, "|"))
+        Assert.True(IO.File.Exists(f("browser/Test_Sched_Layout.html")))
+        Assert.Equal("DeleteButtonConfig|CopyMode,smartCopy|PlayPlaylist,h5|", IO.File.ReadAllText(f("USB.CONF")).Replace(vbCrLf, "|"))
+
+        ' Playlist only: no page, and the player starts h2.
+        Dim dir2 = NewDir()
+        UI(Sub() d.chkbPlaylistOnly.Checked = True)
+        CallPrivate(d, "DoCopy", dir2)
+        AnswerOK()
+        UI(Sub() d.chkbPlaylistOnly.Checked = False)
+        Assert.False(IO.File.Exists(IO.Path.Combine(dir2, "h5")))
+        Assert.EndsWith("PlayPlaylist,h2" & vbCrLf, IO.File.ReadAllText(IO.Path.Combine(dir2, "USB.CONF")))
+        UI(AddressOf d.Cancel_Button.PerformClick)
+    End Sub
+
+    <Fact>
+    Public Sub WebLoaderSavesOpensAndPublishesItsProject()
+        Dim d = Open(Of DialogWebLoader)(AppFixture.Main.WebLoaderToolStripMenuItem)
+        Dim dir = NewDir(), proj = IO.Path.Combine(NewDir(), "project.xml")
+        Pick(d.cbDefaultPL, PL)
+        Pick(d.cbDefaultLayout, LO)
+        Post(AddressOf d.btnNewSchedule.PerformClick)
+        Dim s = Shown(Of DialogWLSchedule)()
+        Pick(s.cbPlaylistName, PL)
+        Pick(s.cbLayoutName, LO)
+        UI(Sub()
+               s.dtpStartDate.Value = #1/7/2030#
+               s.dtpStopDate.Value = #1/13/2030#
+               s.chkbEnableDaily.Checked = True
+               s.btnWeekDays.PerformClick()
+               s.tbMonday.Text = "start,8:45a" & vbCrLf & "stop,5:15p"
+               s.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() d.DataGridView1.Rows.Count = 1)
+        UI(Sub()
+               d.tbWebFolderURL.Text = "http://127.0.0.1/web"
+               d.tbOutputFolder.Text = dir
+               d.tbProjectFile.Text = proj
+               d.SaveToolStripMenuItem.PerformClick()
+           End Sub)
+        Dim x = XDocument.Load(proj).Root
+        Assert.Equal({"http://127.0.0.1/web", dir, PL, LO}, {x.<url>.Value, x.<output_folder>.Value, x.<default_pl>.Value, x.<default_layout>.Value})
+        Dim sx = x.<schedule>.Single()
+        Assert.Equal({PL, LO, "true", "true", "true", "false"}, {sx.<plname>.Value, sx.<layout_name>.Value, sx.<daily_enabled>.Value, sx.@m, sx.@f, sx.@su})
+        Assert.StartsWith("2030-01-07T00:00:00", sx.@start)
+        Assert.StartsWith("2030-01-13T23:59:00", sx.@end)
+        Assert.Equal("start,8:45a" & vbLf & "stop,5:15p", sx.<t1>.Value)
+
+        UI(AddressOf d.NewToolStripMenuItem.PerformClick)
+        Assert.Equal({"", "0"}, AppFixture.OnUI(Function() {d.tbOutputFolder.Text, CStr(d.DataGridView1.Rows.Count)}))
+        CallPrivate(d, "OpenProjectFile", proj)
+        Until(Function() d.tbOutputFolder.Text = dir AndAlso d.DataGridView1.Rows.Count = 1 AndAlso d.cbDefaultLayout.Text = LO)
+
+        ' Publish writes the descriptor first, so it always asks before copying over.
+        Post(AddressOf d.btnPublish.PerformClick)
+        AnswerOK()
+        AnswerOK()
+        Until(Function() d.btnPublish.Enabled)
+        Assert.Equal({"Test_Sched_Layout.html", "USB.CONF", "command.txt", "content.xml", "sched_clip.mpg", "sched_pic.png"},
+                     IO.Directory.GetFiles(dir).Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
+        Dim html = IO.Path.Combine(dir, "Test_Sched_Layout.html")
+        Dim c = XDocument.Load(IO.Path.Combine(dir, "content.xml")).Root
+        Dim files = c.<files>.<f_items>.<file_item_element>
+        Assert.Equal({"vid sched_clip.mpg 5000", "img sched_pic.png " & New IO.FileInfo(mData.Pic).Length, "html Test_Sched_Layout.html " & New IO.FileInfo(html).Length},
+                     files.Select(Function(e) e.<type>.Value & " " & e.<file>.Value & " " & e.<size>.Value))
+        Using md5 = System.Security.Cryptography.MD5.Create(), fs = IO.File.OpenRead(html)
+            Assert.Equal(BitConverter.ToString(md5.ComputeHash(fs)).Replace("-", "").Substring(0, 4).ToLower(), files(2).<hash>.Value)
+        End Using
+        Assert.Matches("^[0-9a-fA-F]{32}$", c.<id>.Value)
+        Assert.Equal("contentId," & c.<id>.Value & vbCrLf, IO.File.ReadAllText(IO.Path.Combine(dir, "command.txt")))
+        Assert.Equal("callHomeAddress,http://127.0.0.1/web|callHomeInterval,900|", IO.File.ReadAllText(IO.Path.Combine(dir, "USB.CONF")).Replace(vbCrLf, "|"))
+        Dim item = c.<schedule>.<sched_items>.<sched_item_element>.Single()
+        Assert.Equal({"0", "0", "0", "0"}, {c.<schedule>.<default_pindex>.Value, c.<schedule>.<default_lindex>.Value, item.<pindex>.Value, item.<lindex>.Value})
+        Assert.Equal({"mon on 8:45", "mon off 17:15"}, item.<day_items>.<day_item_element>.Select(Function(e) e.<day>.Value & " " & e.<mode>.Value & " " & e.<time>.Value))
+        Post(AddressOf d.Cancel_Button.PerformClick)
+        Until(Function() Not d.Visible)
     End Sub
 End Class
