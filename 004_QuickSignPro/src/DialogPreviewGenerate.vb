@@ -137,7 +137,8 @@ Public Class DialogPreviewGenerate
             pb.BackgroundImageLayout = ImageLayout.Center
             pb.Tag = pbTag
             AddHandler pb.Click, AddressOf PictureBoxClick
-            pb.Image = pm.GetTempPreview(tpFile)
+            ' A 32-bit copy: Mono's PictureBox leaves the 24-bit JPEG frame blank when added at run time.
+            pb.Image = New Bitmap(pm.GetTempPreview(tpFile))
             FlowLayoutPanel1.Controls.Add(pb)
         Next
         mPreviewSet = mPreviewSet + 1
