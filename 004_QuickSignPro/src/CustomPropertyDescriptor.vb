@@ -8,7 +8,8 @@ Public Class CustomPropertyDescriptor
     Inherits PropertyDescriptor
 
     Public Sub New(ByRef myProperty As CustomProperty, ByVal attrs As Attribute())
-        MyBase.New(myProperty.Name, attrs)
+        ' Mono's grid files rows by Name, so same-named rows of other categories need names of their own.
+        MyBase.New(myProperty.Category & "|" & myProperty.Name, attrs)
         m_Property = myProperty
     End Sub
 
@@ -49,7 +50,8 @@ Public Class CustomPropertyDescriptor
 
     Public Overrides ReadOnly Property Category() As String
         Get
-            Return Me.m_Property.Category
+            ' Mono's grid drops a category holding a row of the same name ("Image", "Text").
+            Return If(m_Property.Category = m_Property.Name, m_Property.Category & " Options", m_Property.Category)
         End Get
     End Property
 
