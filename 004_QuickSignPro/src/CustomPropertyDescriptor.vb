@@ -50,8 +50,9 @@ Public Class CustomPropertyDescriptor
 
     Public Overrides ReadOnly Property Category() As String
         Get
-            ' Mono's grid drops a category holding a row of the same name ("Image", "Text").
-            Return If(m_Property.Category = m_Property.Name, m_Property.Category & " Options", m_Property.Category)
+            ' Mono's grid looks categories up among row labels, so a category named like a row
+            ' ("Image", "Text") is lost; the trailing space keeps the two apart.
+            Return Me.m_Property.Category & " "
         End Get
     End Property
 
