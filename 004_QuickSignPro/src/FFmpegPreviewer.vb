@@ -142,7 +142,7 @@ Public Class FFmpegPreviewer
 
             runMplayerProcess(previewArgs)
 
-            start_time = step_time
+            start_time += step_time
 
         Next
 
