@@ -35,10 +35,13 @@ Public Class ToolsRig
         Return "0016e8000" & ip.Split("."c)(3)
     End Function
 
+    ' Whether the stand-in logged a line with all the parts; it logs after it answers, so this waits a while.
     Public Function Has(ParamArray parts As String()) As Boolean
-        SyncLock mLog
-            Return mLog.Any(Function(l) parts.All(Function(p) l.Contains(p)))
-        End SyncLock
+        Return SpinWait.SpinUntil(Function()
+                                      SyncLock mLog
+                                          Return mLog.Any(Function(l) parts.All(Function(p) l.Contains(p)))
+                                      End SyncLock
+                                  End Function, 10000)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -49,6 +52,7 @@ Public Class ToolsRig
                                 PlayerDataObj.Instance().DeletePlayer(Mac(ip))
                             Next
                             AppFixture.Main.PopulateTreeView()
+                            AppFixture.Main.ReloadIdleStatusMonitor()
                         End Sub)
     End Sub
 End Class
@@ -131,25 +135,27 @@ Public Class ToolsJobsTests
                                                                                 Dim i = Enumerable.Range(0, all.Count).Where(Function(k) TypeOf all(k) Is Label AndAlso all(k).Text = label).ElementAt(nth)
                                                                                 Return {all(i + 1), all(i + 2)}
                                                                             End Function)
-        ' A click is done once done() holds and the dialog has left its busy state.
-        Dim click = Sub(c As Control(), done As Func(Of Boolean))
+        ' A getter's click is done once its box shows a value, a setter's once the stand-in logged the
+        ' SET; both once the dialog has left its busy state.
+        Dim click = Sub(c As Control(), logged As String)
                         Post(AddressOf CType(c(1), Button).PerformClick)
-                        Until(Function() done() AndAlso d.OK_Button.Enabled)
+                        If logged IsNot Nothing Then Assert.True(mRig.Has(ip & " SET", logged))
+                        Until(Function() d.OK_Button.Enabled AndAlso (logged IsNot Nothing OrElse c(0).Text <> ""))
                     End Sub
         Dim read = Function(label As String) As String
                        Dim c = row(label, 0)
                        UI(Sub() c(0).Text = "")
-                       click(c, Function() c(0).Text <> "")
+                       click(c, Nothing)
                        Return AppFixture.OnUI(Function() c(0).Text)
                    End Function
 
         Assert.Equal("HDMI (1080p60)", read("Resolution"))
         Assert.Equal("0", read("Time zone (UTC offset)"))
         Pick(CType(row("Time zone (UTC Offset)", 0)(0), ComboBox), "-5")
-        click(row("Time zone (UTC Offset)", 0), Function() mRig.Has(ip & " SET", "configSave.0 = 1"))
+        click(row("Time zone (UTC Offset)", 0), "configSave.0 = 1")
         Assert.Equal("-5", read("Time zone (UTC offset)"))
         UI(Sub() row("Primary time server", 1)(0).Text = "ntp.example.test")
-        click(row("Primary time server", 1), Function() mRig.Has(ip & " SET", "priTimeServer.0 = ntp.example.test"))
+        click(row("Primary time server", 1), "priTimeServer.0 = ntp.example.test")
         Assert.Equal("ntp.example.test", read("Primary time server"))
         Assert.Equal("15.9 GB", read("Free space"))
         Assert.Equal("Scheduler", read("XAPP version"))
