@@ -126,10 +126,12 @@ Module PlayerStandIn
         Select Case parts(parts.Length - 2).ToLowerInvariant()
             Case "storevideofile", "storeimagefile", "storebrowserfile", "storeplaylistfile"
                 ' The simulator lists the file once the fetch is done (storeVideoFile stands for all three kinds).
-                Dim isPlaylist As Boolean = name.EndsWith("storePlaylistFile.0")
-                Dim simName As String = If(isPlaylist, name, "enterprises.technovare.tsiHD.media.storeVideoFile.0")
-                Dim simValue As String = If(isPlaylist, text, Uri.UnescapeDataString(text))
-                Fetch(pl, text, "255", Nothing, "134", Sub() Sim.SNMPSet(simName, pl.IP, 161, "public", simValue, ISNMPCommander.Type.StringValue))
+                ' A playlist is not listed: the simulator's playlist step would fetch it a second time.
+                If name.EndsWith("storePlaylistFile.0") Then
+                    Fetch(pl, text, "255", "1", "134", Nothing)
+                Else
+                    Fetch(pl, text, "255", Nothing, "134", Sub() Sim.SNMPSet("enterprises.technovare.tsiHD.media.storeVideoFile.0", pl.IP, 161, "public", Uri.UnescapeDataString(text), ISNMPCommander.Type.StringValue))
+                End If
             Case "firmwareupgradeaddress", "softwareupgradeaddress"
                 Fetch(pl, text, "241", "240", "245", Nothing)
             Case "80"
