@@ -8,7 +8,8 @@ Public Class CustomPropertyDescriptor
     Inherits PropertyDescriptor
 
     Public Sub New(ByRef myProperty As CustomProperty, ByVal attrs As Attribute())
-        MyBase.New(myProperty.Name, attrs)
+        ' Mono's grid files rows by Name, so same-named rows of other categories need names of their own.
+        MyBase.New(myProperty.Category & "|" & myProperty.Name, attrs)
         m_Property = myProperty
     End Sub
 
@@ -49,7 +50,9 @@ Public Class CustomPropertyDescriptor
 
     Public Overrides ReadOnly Property Category() As String
         Get
-            Return Me.m_Property.Category
+            ' Mono's grid looks categories up among row labels, so a category named like a row
+            ' ("Image", "Text") is lost; the trailing space keeps the two apart.
+            Return Me.m_Property.Category & " "
         End Get
     End Property
 
