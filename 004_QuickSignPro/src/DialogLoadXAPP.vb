@@ -514,6 +514,7 @@ Public Class DialogLoadXAPP
                 args_run_snmp_get_command = ud.args
                 AddMessage("Got version for " & cbPlayer.Text & ": " & o.snmpResult)
                 tbXAPPVersion.Text = o.snmpResult
+                EnableItems(EnableState.es_load_app_success)
         End Select
 
     End Sub

@@ -4,8 +4,9 @@
 ' player's own address. Objects HostSIMULATOR covers (current item, transfer control, free space,
 ' file listing, playlists, layers, play mode, config save) use its per-player state through
 ' SNMPCommanderSIMULATOR; other objects keep the value last SET or a plain default. Told to store a
-' file (store*File, firmware/software upgrade address, the X-App command on system.80.0) it fetches
-' the URL over HTTP and lists the file afterwards; on ftpPut it uploads the named file to the FTP
+' file (store*File, firmware/software upgrade address, the X-App and splash commands on system.80.0)
+' it fetches the URL over HTTP and lists the file afterwards; erasexapp clears the X-App version;
+' formatMedia starts a format that mediaStatus reports; on ftpPut it uploads the named file to the FTP
 ' server named. One line is printed per request handled.
 '   mono PlayerStandIn.exe 127.0.0.2=0016E8000002 127.0.0.3=0016E8000003=Scheduler
 ' (address=MAC[=X-App version reported on system.36.0]; UDP 161 needs root.)
@@ -24,6 +25,8 @@ Module PlayerStandIn
         ''' <summary>transferControl while the stand-in itself transfers; Nothing defers to the simulator.</summary>
         Public Transfer As String
         Public Files As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
+        ''' <summary>When formatMedia was last set; mediaStatus follows the format from then.</summary>
+        Public Formatted As Date
     End Class
 
     Private Sim As New SNMPCommanderSIMULATOR
@@ -110,6 +113,11 @@ Module PlayerStandIn
     Private Function GetValue(ByVal pl As Player, ByVal oid As UInteger()) As Universal
         Dim name As String = Mib.Lookup(oid)
         If name.EndsWith("transferControl.0") AndAlso pl.Transfer IsNot Nothing Then Return New Universal(CInt(pl.Transfer))
+        If name.EndsWith("mediaStatus.0") AndAlso pl.Formatted <> Date.MinValue Then
+            ' Eight digits, the hex percent, the state: formatting (7) for about 7 s, then done (B).
+            Dim pc As Integer = Math.Min(100, CInt((Date.Now - pl.Formatted).TotalSeconds * 15))
+            Return New Universal("00000000" & pc.ToString("X2") & If(pc < 100, "7", "B"))
+        End If
         Dim r As SNMPResult = Sim.SNMPGet(name, pl.IP, 161, "public")
         Dim num As Integer
         If Not r.snmpError Then Return If(Integer.TryParse(r.resultMessage, num), New Universal(num), New Universal(r.resultMessage))
@@ -131,12 +139,22 @@ Module PlayerStandIn
                 Dim simValue As String = If(isPlaylist, text, Uri.UnescapeDataString(text))
                 Fetch(pl, text, "255", Nothing, "134", Sub() Sim.SNMPSet(simName, pl.IP, 161, "public", simValue, ISNMPCommander.Type.StringValue))
             Case "firmwareupgradeaddress", "softwareupgradeaddress"
-                Fetch(pl, text, "241", "240", "245", Nothing)
+                ' Fetched, the file burns (242) for a few seconds, then the upgrade is done (240).
+                Fetch(pl, text, "241", "242", "245", Sub() Start(Sub()
+                                                                     Threading.Thread.Sleep(6000)
+                                                                     pl.Transfer = "240"
+                                                                 End Sub))
             Case "80"
                 Dim cmd As String() = text.Split(";"c)
                 If cmd.Length > 2 AndAlso cmd(1) = "downloadxapp" Then
                     Fetch(pl, cmd(2), "145", "144", "146", Sub() pl.Values(Key("system.36.0")) = New Universal(IO.Path.GetFileNameWithoutExtension(cmd(2))))
+                ElseIf cmd.Length > 2 AndAlso cmd(1) = "downloadsplash" Then
+                    Fetch(pl, cmd(2), "255", "1", "134", Nothing)
+                ElseIf cmd.Length > 1 AndAlso cmd(1) = "erasexapp" Then
+                    pl.Values(Key("system.36.0")) = New Universal("")
                 End If
+            Case "formatmedia"
+                pl.Formatted = Date.Now
             Case "ftpput"
                 ' "VIDEO,name,ftp://server": the bytes fetched for name (none for the simulator's own files).
                 Dim f As String() = text.Split(","c)
