@@ -224,9 +224,10 @@ Partial Public Class TNETLoader
     'These perform various preliminary checks before completing the request. 
     Private Function PreChecks(ByVal Action As String, ByVal ActionData As Object) As Object
         'Check for validity 
-        If IsBusy() Then
+        If IsBusy() AndAlso Action <> "START_IDLE_LOOP" Then
             ' Busy is only a snapshot. Two callers may both pass, but the queue still runs their
-            ' commands one at a time.
+            ' commands one at a time. START_IDLE_LOOP is queued even then (the loader may be busy
+            ' with the SET_HOT_PLAYER a tree selection just queued), so the new list is not lost.
             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "ERROR: Loader is busy", New CompleteStatus(1, False))
             Return False
         End If
