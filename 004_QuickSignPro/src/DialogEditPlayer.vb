@@ -25,5 +25,6 @@ Public Class DialogEditPlayer
         p.IPAddress = tbIPAddress.Text
         p.Description = tbDescription.Text
         Main.UpdateTreeViewNode(p)
+        Main.ReloadIdleStatusMonitor()
     End Sub
 End Class

@@ -67,6 +67,7 @@ Public Class DialogSelectPlayer
         Dim dm As DataManagerQS = Main.DataManager ' get access to the data
 
         ' fill the playlists on the interface
+        Me.cboxPlaylist.Items.Clear()
         For Each dr As DataRow In dm.DataTablePlaylistInfo.Table.Rows
             Dim PlaylistNameFriendlyName As String = MakeFriendlyPLName(dm.DataTablePlaylistInfo, dr)
             Me.cboxPlaylist.Items.Add(PlaylistNameFriendlyName)

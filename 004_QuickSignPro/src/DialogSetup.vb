@@ -79,7 +79,7 @@ Public Class DialogSetup
 
         Dim files As New List(Of String)
 
-        fileDialog.Filter = "FFmpeg Executable | ffmpeg.exe"
+        fileDialog.Filter = "FFmpeg Executable | ffmpeg.exe;ffmpeg"
         fileDialog.Multiselect = False
         fileDialog.InitialDirectory = Path.GetDirectoryName(Main.FFmpegPath())
 
@@ -91,7 +91,7 @@ Public Class DialogSetup
 
         ' String.Compare here is case-sensitive, so a file named with other casing leaves the path
         ' unchanged without any message.
-        If String.Compare(file, "ffmpeg.exe") = 0 Then
+        If String.Compare(file, "ffmpeg.exe") = 0 OrElse String.Compare(file, "ffmpeg") = 0 Then
             tbFFmpegPath.Text = fileDialog.FileName
         End If
     End Sub

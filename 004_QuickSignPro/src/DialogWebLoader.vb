@@ -75,12 +75,15 @@ Public Class DialogWebLoader
     End Sub
 
     Private Sub DialogWebLoader_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        mDT = New DTWebLoaderSchedule
-        mDGV = New DGVWebLoaderSchedules(DataGridView1, mDT)
-        mDGV.DGV.Dock = DockStyle.None
-        AddHandler mDGV.EditEvent, AddressOf ScheduleEditEvent
-        AddHandler mDGV.DeleteEvent, AddressOf ScheduleDeleteEvent
-        AddHandler mDGV.CopyEvent, AddressOf ScheduleCopyEvent
+        ' The form is shown again after closing: its grid is wrapped once.
+        If mDGV Is Nothing Then
+            mDT = New DTWebLoaderSchedule
+            mDGV = New DGVWebLoaderSchedules(DataGridView1, mDT)
+            mDGV.DGV.Dock = DockStyle.None
+            AddHandler mDGV.EditEvent, AddressOf ScheduleEditEvent
+            AddHandler mDGV.DeleteEvent, AddressOf ScheduleDeleteEvent
+            AddHandler mDGV.CopyEvent, AddressOf ScheduleCopyEvent
+        End If
 
         Me.ProgressBar1.Value = 0
 

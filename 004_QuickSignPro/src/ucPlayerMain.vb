@@ -304,7 +304,7 @@ Public Class UCPlayerMain
 
         For Each row As DataRow In Main.DataManager.DataTableTemplateInfo.Table.Rows
             Dim layoutName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.cIndex.template_name, "?"))
-            Dim templateName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.cIndex.template_data, ""))
+            Dim templateName As String = CStr(Main.DataManager.DataTableTemplateInfo.GetData(row, DTTemplateInfo.cIndex.preview_id, ""))
             Dim friendlyName As String = MakeFriendlyLayoutName(Main.DataManager.DataTableTemplateInfo, row)
 
             Dim previewImage As Bitmap = PreviewManager.Instance.GetPreview(templateName)

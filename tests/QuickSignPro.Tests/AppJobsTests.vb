@@ -62,22 +62,29 @@ Public Class AppJobsTests
         Dim forms = Answering(Sub() M.ToolStripMenuItem5.PerformClick(),
                               Function(f)
                                   Dim d = TryCast(f, DialogSetup)
-                                  If d Is Nothing Then Return False
+                                  If d Is Nothing Then
+                                      ' Browse: Mono's file dialog, given Debian's ffmpeg.
+                                      f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = "/usr/bin/ffmpeg"
+                                      f.BeginInvoke(New Action(AddressOf f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick))
+                                      Return True
+                                  End If
                                   d.txtPort.Text = "7901"
                                   d.rbUseSpecific.Checked = True
                                   d.cbIPaddress.Text = "127.0.0.5"
-                                  d.tbFFmpegPath.Text = "/opt/ffmpeg/ffmpeg.exe"
-                                  d.OK_Button.PerformClick()
+                                  d.BeginInvoke(Sub()
+                                                    d.btnFFmpegBrowse.PerformClick()
+                                                    d.OK_Button.PerformClick()
+                                                End Sub)
                                   Return True
                               End Function)
-        Assert.Single(forms)
+        Assert.Equal(2, forms.Count)
         Try
             ' Read back from the saved file, as the next start does; an untouched default must survive too.
             Settings.Reload()
             Assert.Equal("7901", Settings.httpServerPort)
             Assert.False(Settings.AutoDetect)
             Assert.Equal("127.0.0.5", Settings.HTTPServerIP)
-            Assert.Equal("/opt/ffmpeg/ffmpeg.exe", Settings.UserFFmpegPath)
+            Assert.Equal("/usr/bin/ffmpeg", Settings.UserFFmpegPath)
             Assert.Equal("qspro", Settings.UpdateID)
         Finally
             Settings.httpServerPort = "7898"

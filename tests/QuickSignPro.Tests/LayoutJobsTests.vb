@@ -166,7 +166,14 @@ Public Class LayoutJobsTests
         NewLayout("T15 New", "Image", "Text Ticker")
         Try
             Assert.Equal({"LZVideoMP500", "LZImage", "LZTextTicker"}, Typed("T15 New").LayoutZones.Select(Function(z) z.GetType().Name).ToArray())
-            Assert.NotEqual("", CStr(Row("T15 New")(DTTemplateInfo.cIndex.preview_id)))
+            Dim pv = PreviewManager.Instance.GetPreview(CStr(Row("T15 New")(DTTemplateInfo.cIndex.preview_id)))
+            Assert.NotSame(PreviewManager.Instance.GetPreview(""), pv)
+            ' Chosen on the Player Control tab, it shows that preview.
+            Dim pc = PlayerControlTests.Panel
+            Assert.Same(pv, AppFixture.OnUI(Function()
+                                                pc.cboxTemplate.SelectedIndex = pc.cboxTemplate.FindString("T15 New")
+                                                Return pc.pnlLayoutPreview.BackgroundImage
+                                            End Function))
         Finally
             Remove(Templates, "T15 New")
         End Try

@@ -251,6 +251,14 @@ Public Class PlayerControlTests
             Next
             Assert.Contains(ip & " SET enterprises.nordalia.tnet300.player.playMode.0 = 1", log)
         Next
+        ' Opened again, it lists each playlist once.
+        Dim count As Integer = 0
+        RunWith(Sub() AppFixture.Main.LoadAllPlayersToolStripMenuItem.PerformClick(),
+                Sub() Act(ready, Sub(d)
+                                     count = d.cboxPlaylist.Items.Count
+                                     d.OK_Button.PerformClick()
+                                 End Sub))
+        Assert.Equal(AppFixture.OnUI(Function() AppFixture.Main.DataManager.DataTablePlaylistInfo.Table.Rows.Count), count)
     End Sub
 
     ' The smart file list is read only from the player it is meant for: a stored MAC the address

@@ -238,7 +238,8 @@ Public Class PlayerJobsTests
     End Sub
 
     ' The idle loop's icons for a player just added: VideoOn while the stand-in plays, VideoOff once
-    ' it is stopped (playMode 1, as Stop sets it), NoComm once the stand-in is gone.
+    ' it is stopped (playMode 1, as Stop sets it), NoComm once its address is edited to one where
+    ' nothing answers.
     <Fact>
     Public Sub LiveStatusFollowsTheStandIn()
         Dim standIn As Process = StartStandIn("127.0.0.54=0016E8000054")
@@ -248,7 +249,14 @@ Public Class PlayerJobsTests
             Assert.True(WaitUntil(Function() icon() = QuickSignPro.Main.TreeNodeImgIndex.VideoOn))
             Assert.False(M.MP400ACommander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", "127.0.0.54", 161, "public", 1, PlayerMP400Av2.ISNMPCommander.Type.stInteger).snmpError)
             Assert.True(WaitUntil(Function() icon() = QuickSignPro.Main.TreeNodeImgIndex.VideoOff))
-            StopStandIn(standIn)
+            ' Edited to an address where nothing answers, it is polled there at once.
+            AppFixture.OnUI(Sub() M.SelectTreeNode("0016e8000054"))
+            RunJob(Sub() M.EditNameToolStripMenuItem.PerformClick(),
+                   Function(f)
+                       CType(f, DialogEditPlayer).tbIPAddress.Text = "127.0.0.55"
+                       CType(f, DialogEditPlayer).OK_Button.PerformClick()
+                       Return True
+                   End Function)
             Assert.True(WaitUntil(Function() icon() = QuickSignPro.Main.TreeNodeImgIndex.NoComm))
         Finally
             If Not standIn.HasExited Then StopStandIn(standIn)

@@ -438,6 +438,12 @@ Public Class ToolsJobsTests
         Dim item = c.<schedule>.<sched_items>.<sched_item_element>.Single()
         Assert.Equal({"0", "0", "0", "0"}, {c.<schedule>.<default_pindex>.Value, c.<schedule>.<default_lindex>.Value, item.<pindex>.Value, item.<lindex>.Value})
         Assert.Equal({"mon on 8:45", "mon off 17:15"}, item.<day_items>.<day_item_element>.Select(Function(e) e.<day>.Value & " " & e.<mode>.Value & " " & e.<time>.Value))
+        Dim columns = AppFixture.OnUI(Function() d.DataGridView1.Columns.Count)
+        Post(AddressOf d.Cancel_Button.PerformClick)
+        Until(Function() Not d.Visible)
+        ' Opened again, it shows each column once.
+        Assert.Same(d, Open(Of DialogWebLoader)(AppFixture.Main.WebLoaderToolStripMenuItem))
+        Assert.Equal(columns, AppFixture.OnUI(Function() d.DataGridView1.Columns.Count))
         Post(AddressOf d.Cancel_Button.PerformClick)
         Until(Function() Not d.Visible)
     End Sub
