@@ -139,6 +139,9 @@ Public Class AppJobsTests
                       End Function)
             Dim chm As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HelpFiles", "QSPRO.chm")
             Assert.True(IO.File.Exists(chm))
+            ' A compiled help file (ITSF) holding the dialog's topic page.
+            Dim b As String = Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(chm))
+            Assert.True(b.StartsWith("ITSF") AndAlso b.Contains("/tools_format_cf_card.htm"))
             Assert.True(SpinWait.SpinUntil(Function() IO.File.Exists(dir & "/calls") AndAlso IO.File.ReadAllLines(dir & "/calls").Length = 2, 10000))
             Assert.Equal({chm, chm & "::/tools_format_cf_card.htm"}, IO.File.ReadAllLines(dir & "/calls").OrderBy(Function(s) s.Length))
         Finally
