@@ -658,8 +658,8 @@ Public Class LayoutImportExport
     ''' <summary>
     ''' Images are keyed by short file name. If the full path is the same, the row is refreshed
     ''' without asking. If the path differs but the content is the same, nothing is added and the
-    ''' imported path is returned. If the content differs, "_n" is appended to the path and the
-    ''' lookup repeats.
+    ''' imported path is returned. If the content differs, the file is copied to a name with "_n"
+    ''' before the extension (a.png to a_0.png) and the lookup repeats with it.
     ''' </summary>
     Private Shared Function AddFileToDB(ByVal importedFullName As String, ByRef finalFullFileName As String, Optional ByVal newNameCount As Integer = 0) As Boolean
 
@@ -684,9 +684,10 @@ Public Class LayoutImportExport
                     Return True
                 Else
                     'add a new item
-                    'create a new filename
-                    Dim newImportedFullName As String = importedFullName + "_" + newNameCount.ToString
-                    'check if there is a file with that name
+                    'create a new filename, "_n" before the extension so it stays an image
+                    Dim newImportedFullName As String = Path.ChangeExtension(importedFullName, Nothing) + "_" + newNameCount.ToString + Path.GetExtension(importedFullName)
+                    'copy the file there (CopyImportedFile gives the path used), then check if there is a file with that name
+                    If Not CopyImportedFile(importedFullName, newImportedFullName, newImportedFullName, "") Then Return False
                     Return AddFileToDB(newImportedFullName, finalFullFileName, newNameCount + 1)
                 End If
             End If

@@ -102,7 +102,8 @@ Partial Public Class TNETLoader
             Dim strPlayerName As String
 
 
-            embedded_filepath = "identify.html"
+            ' one page per player, as the server keeps the first page added under a name
+            embedded_filepath = "identify_" + serialNo + ".html"
             ErrInfo = ""
             Content = Me.GetEmbeddedFile("identify_html.txt", ErrInfo)
             If ErrInfo.Length <> 0 Then
@@ -162,7 +163,7 @@ Partial Public Class TNETLoader
             ' play layer 
             ' =================================================================================
 
-            Dim identify_url As String = "ide::browser://identify.html"
+            Dim identify_url As String = "ide::browser://" + embedded_filepath
 
             ' stop current from playing 
             Threading.Thread.Sleep(1000)

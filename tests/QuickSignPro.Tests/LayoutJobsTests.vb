@@ -248,15 +248,33 @@ Public Class LayoutJobsTests
     Public Sub ImportOfAnExportedLayoutWhoseNameExistsSavesTheSameLayoutAsACopy()
         GetSample()
         Dim zip = IO.Path.Combine(AppFixture.UserData, "t15import.zip")
+        ' Images' logo.png is made a different image elsewhere: the imported one goes beside it as logo_0.png.
+        Dim images = M.DataManager.DataTableImages
+        Dim logo = AppFixture.OnUI(Function() images.Table.Rows.Find("logo.png"))
+        Dim imported = CStr(logo(1))
+        Dim renamed = imported.Replace("logo.png", "logo_0.png")
+        Dim other = IO.Path.Combine(AppFixture.UserData, "logo.png")
         Try
             Export(Sample, zip)
+            Using b As New Drawing.Bitmap(2, 2)
+                b.Save(other)
+            End Using
+            AppFixture.OnUI(Sub() logo(1) = other)
+            Save(images)
             RunJob(AddressOf Panel.btnImport.PerformClick, PickFile(zip),
                    Function(f)
                        Assert.Equal("Copy 1 of " & Sample, CType(f, DialogLayoutEditor).tbTemplateName.Text)
                        Return Click(CType(f, DialogLayoutEditor).OK_Button)
                    End Function)
-            Assert.Equal(Typed(Sample).Serialize(), Typed("Copy 1 of " & Sample).Serialize())
+            Assert.Equal(Typed(Sample).Serialize().Replace(imported, renamed), Typed("Copy 1 of " & Sample).Serialize())
+            Assert.Equal(other, CStr(AppFixture.OnUI(Function() images.Table.Rows.Find("logo.png")(1))))
+            Assert.Equal(renamed, CStr(AppFixture.OnUI(Function() images.Table.Rows.Find("logo_0.png")(1))))
+            Assert.True(IO.File.Exists(renamed))
         Finally
+            AppFixture.OnUI(Sub() logo(1) = imported)
+            Save(images)
+            Remove(images, "logo_0.png")
+            IO.File.Delete(renamed)
             Remove(Templates, Sample, "Copy 1 of " & Sample)
             IO.File.Delete(zip)
         End Try

@@ -8,6 +8,8 @@ Imports Xunit
 Public Class MaintenanceJobsTests
     Private Const Mac As String = "0016e8000071"
     Private Const Ip As String = "127.0.0.71"
+    Private Const Mac2 As String = "0016e8000072"
+    Private Const Ip2 As String = "127.0.0.72"
     Private ReadOnly mLog As New List(Of String)
 
     Private Shared ReadOnly Property M As QuickSignPro.Main
@@ -18,11 +20,12 @@ Public Class MaintenanceJobsTests
 
     ''' <summary>
     ''' Runs job on the stand-in's player (its X-App version xapp) stored in the program: open shows the
-    ''' dialog as a click does, work acts on it once shown; the dialog is closed after.
+    ''' dialog as a click does, work acts on it once shown; the dialog is closed after. two adds a
+    ''' second player, Maint2 on Ip2.
     ''' </summary>
-    Private Sub Run(Of T As Form)(ByVal xapp As String, ByVal open As Action, ByVal work As Action(Of T))
+    Private Sub Run(Of T As Form)(ByVal xapp As String, ByVal open As Action, ByVal work As Action(Of T), Optional ByVal two As Boolean = False)
         Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "PlayerStandIn", "bin", "Debug", "net48", "PlayerStandIn.exe")
-        Dim p As New Process With {.StartInfo = New ProcessStartInfo("mono", """" & exe & """ " & Ip & "=" & Mac & "=" & xapp) With {.UseShellExecute = False, .RedirectStandardOutput = True}}
+        Dim p As New Process With {.StartInfo = New ProcessStartInfo("mono", """" & exe & """ " & Ip & "=" & Mac & "=" & xapp & If(two, " " & Ip2 & "=" & Mac2, "")) With {.UseShellExecute = False, .RedirectStandardOutput = True}}
         AddHandler p.OutputDataReceived, Sub(s, e)
                                              SyncLock mLog
                                                  If e.Data IsNot Nothing Then mLog.Add(e.Data)
@@ -31,9 +34,10 @@ Public Class MaintenanceJobsTests
         p.Start()
         p.BeginOutputReadLine()
         AppFixture.OnUI(Sub() PlayerDataObj.Instance().AddPlayer(Mac, Ip, "Maint", PlayerDataObj.AddPlayerOpt.OVERWRITE_IF_EXISTING))
+        If two Then AppFixture.OnUI(Sub() PlayerDataObj.Instance().AddPlayer(Mac2, Ip2, "Maint2", PlayerDataObj.AddPlayerOpt.OVERWRITE_IF_EXISTING))
         Dim d As T = Nothing
         Try
-            Assert.True(SpinWait.SpinUntil(Function() Logged("player " & Ip), 20000), "the stand-in did not start")
+            Assert.True(SpinWait.SpinUntil(Function() Logged("player " & If(two, Ip2, Ip)), 20000), "the stand-in did not start")
             Dim opened As IAsyncResult = M.BeginInvoke(open)
             Assert.True(SpinWait.SpinUntil(Function()
                                                d = AppFixture.OnUI(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible))
@@ -46,6 +50,7 @@ Public Class MaintenanceJobsTests
             p.Kill()
             p.WaitForExit()
             AppFixture.OnUI(Sub() PlayerDataObj.Instance().DeletePlayer(Mac))
+            If two Then AppFixture.OnUI(Sub() PlayerDataObj.Instance().DeletePlayer(Mac2))
         End Try
     End Sub
 
@@ -177,30 +182,39 @@ Public Class MaintenanceJobsTests
     Private Shared Sub CheckOnly(ByVal d As DialogInfoScreen)
         AppFixture.OnUI(Sub()
                             For i As Integer = 0 To d.clbPlayers.Items.Count - 1
-                                d.clbPlayers.SetItemChecked(i, CType(d.clbPlayers.Items(i), PlayerObj).MACAddress = Mac)
+                                d.clbPlayers.SetItemChecked(i, {Mac, Mac2}.Contains(CType(d.clbPlayers.Items(i), PlayerObj).MACAddress))
                             Next
                         End Sub)
     End Sub
 
     <Fact>
-    Public Sub IdentifyScreenServesThePlayersPageAndPlaysIt()
-        Dim page As String = Nothing
+    Public Sub IdentifyScreenServesEachPlayerItsOwnPageAndPlaysIt()
+        Dim pages As New List(Of String)
         Run(Of DialogInfoScreen)("", Sub() M.IdentifyScreenToolStripMenuItem.PerformClick(),
                                  Sub(d)
                                      CheckOnly(d)
                                      Dim mark As Integer = Click(d.btnLoadInfo, d.tbMessage)
-                                     ' The page is served while the player fetches it.
-                                     Assert.True(SpinWait.SpinUntil(Function() Logged("storeBrowserFile.0 = "), 30000))
-                                     SyncLock mLog
-                                         page = mLog.First(Function(l) l.Contains("storeBrowserFile.0 = ")).Split(" "c).Last()
-                                     End SyncLock
-                                     page = New Net.WebClient With {.Proxy = Nothing}.DownloadString(page)
+                                     ' Each player's page is served while the job runs.
+                                     For Each p As String In {Ip, Ip2}
+                                         Dim sent As String = Nothing
+                                         Assert.True(SpinWait.SpinUntil(Function()
+                                                                            SyncLock mLog
+                                                                                sent = mLog.FirstOrDefault(Function(l) l.StartsWith(p & " SET ") AndAlso l.Contains("storeBrowserFile.0 = "))
+                                                                            End SyncLock
+                                                                            Return sent IsNot Nothing
+                                                                        End Function, 30000))
+                                         pages.Add(New Net.WebClient With {.Proxy = Nothing}.DownloadString(sent.Split(" "c).Last()))
+                                     Next
                                      WaitFor(d.tbMessage, mark, "Identify screen completed successfully")
-                                 End Sub)
-        Assert.Contains("MAC Address: 0016E8000071", page)
-        Assert.Contains("IP Address: " & Ip, page)
-        Assert.Contains("Player Name: Maint", page)
-        Assert.True(Logged("playLayer.0 = ide::browser://identify.html"))
+                                 End Sub, True)
+        Assert.Contains("MAC Address: 0016E8000071", pages(0))
+        Assert.Contains("IP Address: " & Ip, pages(0))
+        Assert.Contains("Player Name: Maint", pages(0))
+        Assert.Contains("MAC Address: 0016E8000072", pages(1))
+        Assert.Contains("IP Address: " & Ip2, pages(1))
+        Assert.Contains("Player Name: Maint2", pages(1))
+        Assert.True(Logged("playLayer.0 = ide::browser://identify_0016E8000071.html"))
+        Assert.True(Logged("playLayer.0 = ide::browser://identify_0016E8000072.html"))
     End Sub
 
     <Fact>
