@@ -44,8 +44,12 @@ Public Class MaintenanceJobsTests
                                                Return d IsNot Nothing
                                            End Function, 30000), GetType(T).Name & " did not open")
             work(d)
-            AppFixture.OnUI(Sub() d.Close())
-            Assert.True(SpinWait.SpinUntil(Function() opened.IsCompleted, 10000), "the dialog did not close")
+            ' The dialog allows closing just after its last message.
+            Assert.True(SpinWait.SpinUntil(Function()
+                                               AppFixture.OnUI(Sub() If d.Visible Then d.Close())
+                                               Thread.Sleep(200)
+                                               Return opened.IsCompleted
+                                           End Function, 10000), "the dialog did not close")
         Finally
             p.Kill()
             p.WaitForExit()
