@@ -64,9 +64,7 @@ Public Class AppJobsTests
                                   Dim d = TryCast(f, DialogSetup)
                                   If d Is Nothing Then
                                       ' Browse: Mono's file dialog, given Debian's ffmpeg.
-                                      f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = "/usr/bin/ffmpeg"
-                                      f.BeginInvoke(New Action(AddressOf f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick))
-                                      Return True
+                                      Return LayoutJobsTests.PickFile("/usr/bin/ffmpeg")(f)
                                   End If
                                   d.txtPort.Text = "7901"
                                   d.rbUseSpecific.Checked = True

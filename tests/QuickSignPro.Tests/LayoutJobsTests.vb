@@ -67,7 +67,7 @@ Public Class LayoutJobsTests
     End Function
 
     ' Types a path into Mono's file dialog and presses Open or Save.
-    Private Shared Function PickFile(path As String) As Func(Of Form, Boolean)
+    Friend Shared Function PickFile(path As String) As Func(Of Form, Boolean)
         Return Function(f)
                    f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                    Return Click(f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save"))
