@@ -22,9 +22,9 @@ Public Class ColorUtils
     Return CType(cc.ConvertFromString(HexVal), Color)
   End Function
   Public Shared Function GetContrastingColor(ByVal bgcol As Drawing.Color, ByVal Dark As Color, ByVal Light As Color) As Color
-    ' Only the red channel is tested, so green and blue never affect the choice; red of 128 or
+    ' The perceived brightness of red, green and blue is tested; a brightness of 128 or
     ' more picks Dark.
-    If bgcol.R > 127 Then
+    If (CInt(bgcol.R) * 299 + CInt(bgcol.G) * 587 + CInt(bgcol.B) * 114) \ 1000 > 127 Then
       Return Dark
     Else
       Return Light
