@@ -33,10 +33,10 @@ Public Class EmbeddedResource
           Return c
         Catch ex As Exception
           ErrInfo = ex.Message
-          Return New System.Drawing.Bitmap(0, 0)
+          Return New System.Drawing.Bitmap(1, 1)
         End Try
       End If
     Next
-    Return New System.Drawing.Bitmap(0, 0)
+    Return New System.Drawing.Bitmap(1, 1)
   End Function
 End Class
