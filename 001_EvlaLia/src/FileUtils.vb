@@ -6,7 +6,7 @@ Public Class FileUtils
   'write string to file, 
   'return true if written, false if there was an error
   'make sure the target directory exists first
-  Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+  Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
     Dim bAns As Boolean = False
     Try
       ' This StreamWriter constructor overwrites any existing file and writes UTF-8.
