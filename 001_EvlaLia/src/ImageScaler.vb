@@ -7,8 +7,7 @@ Public Class ImageScaler
     Dim newSize As New Size(Width, Height)
     Dim result As Boolean = True
     Try
-      Dim origImage As Image
-      origImage = Image.FromFile(OriginalImagePath)
+      Using origImage As Image = Image.FromFile(OriginalImagePath)
       'strip format so a new bitmap can be added the graph lib
       Dim fmt As PixelFormat = origImage.PixelFormat
       ' GDI+ cannot create a Graphics object on an indexed pixel format, so such images are drawn
@@ -16,9 +15,9 @@ Public Class ImageScaler
       If (fmt.ToString.Contains("Indexed")) Then
         fmt = PixelFormat.Format24bppRgb
       End If
-      Dim target As New Bitmap(newSize.Width, newSize.Height, fmt)
+      Using target As New Bitmap(newSize.Width, newSize.Height, fmt)
 
-      Dim graphic As Graphics = Graphics.FromImage(target)
+      Using graphic As Graphics = Graphics.FromImage(target)
       graphic.SmoothingMode = SmoothingMode.AntiAlias
       graphic.InterpolationMode = InterpolationMode.HighQualityBicubic
       graphic.PixelOffsetMode = PixelOffsetMode.HighQuality
@@ -28,6 +27,9 @@ Public Class ImageScaler
       ' The image is saved in the source's own format, so the extension of NewImagePath does not
       ' choose the encoding.
       target.Save(NewImagePath, origImage.RawFormat)
+      End Using
+      End Using
+      End Using
     Catch ex As Exception
       result = False
     End Try
@@ -36,9 +38,9 @@ Public Class ImageScaler
   Public Shared Function ScaleImage(ByVal sourceFile As String, ByVal destFile As String, ByVal newWidth As Int32, ByVal newHeight As Int32) As Boolean
     Dim bSuccess As Boolean = True
     Try
-      Dim fullSizeImage As Image = Image.FromFile(sourceFile)
+      Using fullSizeImage As Image = Image.FromFile(sourceFile)
       Dim resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
-      Dim graphicImage As Graphics = Graphics.FromImage(resizedImage)
+      Using graphicImage As Graphics = Graphics.FromImage(resizedImage)
 
       ' This draws one pixel past the right and bottom edges so the scaled image covers the whole
       ' bitmap; the overflow is clipped.
@@ -53,6 +55,8 @@ Public Class ImageScaler
       Else
         resizedImage.Save(destFile, Imaging.ImageFormat.Jpeg)
       End If
+      End Using
+      End Using
     Catch
       bSuccess = False
     End Try
@@ -61,19 +65,21 @@ Public Class ImageScaler
   Public Shared Function ScaleImageByFactor(ByVal sourceFile As String, ByVal destFile As String, ByVal widthFactor As Single, ByVal heightFactor As Single) As Boolean
     Dim bSuccess As Boolean = True
     Try
-      Dim fullSizeImage As Image = Image.FromFile(sourceFile)
+      Using fullSizeImage As Image = Image.FromFile(sourceFile)
 
       ' A 640 by 480 image with factors 0.5 and 0.25 gives 320 by 120.
       Dim newWidth As Integer = CInt(Math.Round(Convert.ToSingle(fullSizeImage.Width) * widthFactor, 0))
       Dim newHeight As Integer = CInt(Math.Round(Convert.ToSingle(fullSizeImage.Height) * heightFactor, 0))
 
       Dim resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
-      Dim graphicImage As Graphics = Graphics.FromImage(resizedImage)
+      Using graphicImage As Graphics = Graphics.FromImage(resizedImage)
 
       graphicImage.DrawImage(fullSizeImage, 0, 0, resizedImage.Width + 1, resizedImage.Height + 1)
 
       ' Always saved as JPEG, whatever the source or destination extension.
       resizedImage.Save(destFile, Imaging.ImageFormat.Jpeg)
+      End Using
+      End Using
     Catch
       bSuccess = False
     End Try
@@ -93,8 +99,9 @@ Public Class ImageScaler
     newWidth = If(newWidth <= 0, 1, newWidth)
     newHeight = If(newHeight <= 0, 1, newHeight)
     Dim bm_dest As New Bitmap(newWidth, newHeight)
-    Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+    Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
     gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+    End Using
     Return bm_dest
   End Function
   
