@@ -148,7 +148,7 @@ Public Class LZCurrentWeather
             End If
         ElseIf Me.WeatherFeedFile.Length <> 0 Then
             ' A local feed file is copied into the output under the prefix.
-            wfile = WebFile.CreateWebFile(Me.WeatherFeedFile, outputFilePrefix + Me.WeatherFeedFile)
+            wfile = WebFile.CreateWebFile(Me.WeatherFeedFile, outputFilePrefix + IO.Path.GetFileName(Me.WeatherFeedFile))
             flist.Add(wfile)
         End If
         Return flist
@@ -202,7 +202,7 @@ Public Class LZCurrentWeather
         Else
             ' For a feed that is not http, the script is given only the file name, without the
             ' directory.
-            feedurl = IO.Path.GetFileName(Me.WeatherFeedFile)
+            feedurl = outputFilePrefix + IO.Path.GetFileName(Me.WeatherFeedFile)
         End If
         jsstring = jsstring.Replace("$WPC_NAME$", wpname)
         jsstring = jsstring.Replace("$RSS_URL$", feedurl)
@@ -250,7 +250,7 @@ Public Class LZCurrentWeather
 
         '-- Handle background image if speccified.  Assume full width...
         If Me.BackgroundImage.FileName.Length <> 0 Then
-            fileName = outputFilePrefix + Me.BackgroundImage.FileName
+            fileName = outputFilePrefix + IO.Path.GetFileName(Me.BackgroundImage.FileName)
             If Me.BackgroundImagePadding.All = 0 Then
                 bgstyle = String.Format("background-image:url({0}); background-repeat:no-repeat; background-color:{1};", fileName, Me.BackgroundColor.ToHTMLHex)
             Else
