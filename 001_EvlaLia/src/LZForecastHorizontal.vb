@@ -79,7 +79,7 @@ Public Class LZForecastHorizontal
 			' add the weather feed xml file if not an internet feed.  We don't edit it here.
 			If WeatherFeedFile.Length <> 0 AndAlso Not WeatherFeedFile.StartsWith("http://") Then
 				' The file is copied as it is, without rewriting any paths inside it.
-				newFile = WebFile.CreateWebFile(WeatherFeedFile, outputFilePrefix & WeatherFeedFile)
+				newFile = WebFile.CreateWebFile(WeatherFeedFile, outputFilePrefix & System.IO.Path.GetFileName(WeatherFeedFile))
 				list.Add(newFile)
 			End If
 		End If
