@@ -90,7 +90,7 @@ Public Class LZForecastVertical
             End If
 
         ElseIf (WeatherFeedFile.Length <> 0 AndAlso WeatherFeedFile.StartsWith("http://") = False) Then
-            wf = WebFile.CreateWebFile(WeatherFeedFile, outputFilePrefix & WeatherFeedFile)
+            wf = WebFile.CreateWebFile(WeatherFeedFile, outputFilePrefix & System.IO.Path.GetFileName(WeatherFeedFile))
             ret.Add(wf)
         End If
 
@@ -206,15 +206,8 @@ Public Class LZForecastVertical
         ' VB "/" divides as Double, and storing the result in an Integer rounds half to even. So
         ' 725 gives 72 and 735 gives 74, not a truncated tenth.
         cityAreaHeight = layoutHeight / 10
-        Dim widthOffset As Integer = 0
         Dim defaultRowHeight As Integer
         Dim extraHeight As Integer
-
-        ' widthOffset is 1 only when layoutHeight is odd. It widens each HiLo rect by one pixel in
-        ' the wide branch only.
-        If (layoutHeight Mod 2) Then
-            widthOffset = 1
-        End If
 
         currentTop = 0
 
@@ -250,7 +243,7 @@ Public Class LZForecastVertical
             ' splitter. At width 300 that gives icon 0-145, splitter 145-155 and hi/lo 155-300.
             rects.todayIcon = New Rectangle(0, currentTop, layoutWidth / 2 - 5, defaultRowHeight)
             rects.todaySplit = New Rectangle(layoutWidth / 2 - 5, currentTop, 10, defaultRowHeight)
-            rects.todayHiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth / 2 - 5 + widthOffset, defaultRowHeight)
+            rects.todayHiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth - CInt(layoutWidth / 2 + 5), defaultRowHeight)
             currentTop += defaultRowHeight
 
             rects.tomDay = New Rectangle(0, currentTop, layoutWidth, minRowInfoHeight)
@@ -258,7 +251,7 @@ Public Class LZForecastVertical
 
             rects.tomIcon = New Rectangle(0, currentTop, layoutWidth / 2 - 5, defaultRowHeight)
             rects.tomSplit = New Rectangle(layoutWidth / 2 - 5, currentTop, 10, defaultRowHeight)
-            rects.tomHiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth / 2 - 5 + widthOffset, defaultRowHeight)
+            rects.tomHiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth - CInt(layoutWidth / 2 + 5), defaultRowHeight)
             currentTop += defaultRowHeight
 
             rects.day1Day = New Rectangle(0, currentTop, layoutWidth, minRowInfoHeight)
@@ -266,7 +259,7 @@ Public Class LZForecastVertical
 
             rects.day1Icon = New Rectangle(0, currentTop, layoutWidth / 2 - 5, defaultRowHeight)
             rects.day1Split = New Rectangle(layoutWidth / 2 - 5, currentTop, 10, defaultRowHeight)
-            rects.day1HiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth / 2 - 5 + widthOffset, defaultRowHeight)
+            rects.day1HiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth - CInt(layoutWidth / 2 + 5), defaultRowHeight)
             currentTop += defaultRowHeight
 
             rects.day2Day = New Rectangle(0, currentTop, layoutWidth, minRowInfoHeight)
@@ -274,7 +267,7 @@ Public Class LZForecastVertical
 
             rects.day2Icon = New Rectangle(0, currentTop, layoutWidth / 2 - 5, defaultRowHeight)
             rects.day2Split = New Rectangle(layoutWidth / 2 - 5, currentTop, 10, defaultRowHeight)
-            rects.day2HiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth / 2 - 5 + widthOffset, defaultRowHeight)
+            rects.day2HiLo = New Rectangle(layoutWidth / 2 + 5, currentTop, layoutWidth - CInt(layoutWidth / 2 + 5), defaultRowHeight)
             currentTop += defaultRowHeight
         Else
             rects.todayDay = New Rectangle(0, currentTop, layoutWidth, minRowInfoHeight)
@@ -445,8 +438,8 @@ Public Class LZForecastVertical
         ret += "vertical-align:middle;" & vbCrLf
         ret += "font-family:sans-serif;" & vbCrLf
         ret += "font-size:48px;" & vbCrLf
-        ret += "font-weight:normal;" & vbCrLf
-        ret += "font-style:Bold;" & vbCrLf
+        ret += "font-weight:Bold;" & vbCrLf
+        ret += "font-style:normal;" & vbCrLf
         ret += "}" & vbCrLf & vbCrLf
 
         Return ret
