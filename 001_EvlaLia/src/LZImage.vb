@@ -131,19 +131,20 @@ Public Class LZImage
                 ' drawn in the preview.
                 Try
                     Dim scz As LayoutSize
-                    Dim img As New System.Drawing.Bitmap(ImageFile.filename)
+                    Using img As New System.Drawing.Bitmap(ImageFile.filename)
                     ' The image's pixel size is scaled from a 1024x768 space to cc.NewSize. This
                     ' gives the panel size when the image is not resized to fit.
                     scz = New LayoutSize(1024, 768)
                     Dim cc2 As New CoordConvert(scz, cc.NewSize)
                     h = cc2.ConvertHeight(img.Height)
                     w = cc2.ConvertWidth(img.Width)
+                    End Using
                     gp.AddImagePanelWithBorder(x, y, w, h, ImageFile, LayoutGraphicsPanel.imageResizeMode.width_and_height, LayoutGraphicsPanel.imageAlign.center, BackgroundColor.ToSystemColor, r, bw, Opacity)
                 Catch ex As Exception
                 End Try
             End If
         Else
-            gp.AddPanelWithBorder(x, y, w, h, BackgroundColor.ToSystemColor, r, BorderSize, Opacity)
+            gp.AddPanelWithBorder(x, y, w, h, BackgroundColor.ToSystemColor, r, bw, Opacity)
         End If
     End Sub
     Public Function GetWebsiteComponents(website As MP500Website, cc As CoordConvert, outputFilePrefix As String) As MP500Website.WebsiteComponents Implements IMP500Website.GetWebsiteComponents
