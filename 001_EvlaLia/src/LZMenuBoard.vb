@@ -602,13 +602,13 @@ Public Class LZMenuBoard
         ' whitespace text node, as in indented XML. If null colN fields are omitted from the XML,
         ' a row with fewer than four fields shifts these indices. textContent shows the cell as
         ' plain text, so markup in the data is not parsed.
-        indiv_item_setcode = "document.getElementById('$WPC_NAME$'+(a)).textContent = decodeText_$WPC_NAME$(x[a].childNodes[1].textContent);" & vbCrLf
+        indiv_item_setcode = "document.getElementById('$WPC_NAME$'+(a)).textContent = decodeText_$WPC_NAME$((x[a].childNodes[1] || {}).textContent || '');" & vbCrLf
         If num_cols > 1 Then
-            indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'a').textContent = decodeText_$WPC_NAME$(x[a].childNodes[3].textContent);" & vbCrLf
+            indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'a').textContent = decodeText_$WPC_NAME$((x[a].childNodes[3] || {}).textContent || '');" & vbCrLf
             If num_cols > 2 Then
-                indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'b').textContent = decodeText_$WPC_NAME$(x[a].childNodes[5].textContent);" & vbCrLf
+                indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'b').textContent = decodeText_$WPC_NAME$((x[a].childNodes[5] || {}).textContent || '');" & vbCrLf
                 If num_cols > 3 Then
-                    indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'c').textContent = decodeText_$WPC_NAME$(x[a].childNodes[7].textContent);" & vbCrLf
+                    indiv_item_setcode += code_indentstr & "document.getElementById('$WPC_NAME$'+(a)+'c').textContent = decodeText_$WPC_NAME$((x[a].childNodes[7] || {}).textContent || '');" & vbCrLf
                 End If
             End If
         End If
@@ -1044,6 +1044,7 @@ Public Class LZMenuBoard
         Dim li As list = list.DeSerialize(xmlstr)
         Dim datlist As List(Of String) = New List(Of String)
         Dim str As String
+        If li.items Is Nothing Then Return datlist
 
         ' convert the List(Of item) to List(of String) with comma-delimited string
         For Each itm As item In li.items
@@ -1129,7 +1130,7 @@ Public Class LZMenuBoard
                 ' try to convert - abort if unconvertible (then we keep this as a string)
                 If Not Integer.TryParse(numchar, value) Then Exit Do
                 ' replace &#123; with (Chr)value
-                instr = instr.Replace(fullstr, Chr(value))
+                instr = instr.Replace(fullstr, ChrW(value))
                 ' Replace changed every copy of that reference, so the search restarts from the
                 ' beginning.
                 pos = instr.IndexOf("&#")
@@ -1139,11 +1140,11 @@ Public Class LZMenuBoard
         pos = instr.IndexOf("&")
         If pos <> -1 Then
             ' Only these five names are resolved. Others, such as &nbsp;, stay as written.
-            instr = instr.Replace("&amp;", "&")
             instr = instr.Replace("&lt;", "<")
             instr = instr.Replace("&gt;", ">")
             instr = instr.Replace("&quot;", """")
             instr = instr.Replace("&apos;", "'")
+            instr = instr.Replace("&amp;", "&")
         End If
         Return instr
     End Function
