@@ -135,7 +135,7 @@ Public Class LZPanel
                 w = cc.ConvertWidth(Me.Width)
             End If
             ' Height is passed before width.
-            wf = WebFile.CreateResizableImageWebFile(Me.BackgroundImage.FileName, outputFilePrefix & Me.BackgroundImage.FileName, h, w)
+            wf = WebFile.CreateResizableImageWebFile(Me.BackgroundImage.FileName, outputFilePrefix & System.IO.Path.GetFileName(Me.BackgroundImage.FileName), h, w)
             afiles.Add(wf)
         End If
         Return afiles
