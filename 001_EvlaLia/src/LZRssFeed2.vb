@@ -266,7 +266,7 @@ Public Class LZRssFeed2
                 ' Double result is rounded when stored in the Integer.
                 startPos = (pos(a) * (Me.Height - (Me.BorderSize * 2)) / 100)
                 If (a <> 3) Then
-                    thisHeight = ((pos(a) * (Me.Height - (Me.BorderSize * 2)) / 100) - startPos)
+                    thisHeight = ((pos(a + 1) * (Me.Height - (Me.BorderSize * 2)) / 100) - startPos)
                 Else
                     ' The lowest field runs to the bottom of the inner area. With offset 75 in the
                     ' example above, that is 180 - 135 = 45.
@@ -280,13 +280,13 @@ Public Class LZRssFeed2
             sbText.AppendLine("{")
             sbText.AppendLine(" padding: 0px;")
             If (startPos <> -1) Then
-                sbText.AppendLine($" top: {cc.ConvertWidth(startPos)}px;")
+                sbText.AppendLine($" top: {cc.ConvertHeight(startPos)}px;")
                 sbText.AppendLine($" left: {0}px;")
                 sbText.AppendLine($" width: {tw}px;")
                 If (a = 3) Then
                     sbText.AppendLine($" height: {cc.ConvertHeight(thisHeight)}px;")
                 Else
-                    sbText.AppendLine($" height: {cc.ConvertHeight((pos(a + 1) - startPos))}px;")
+                    sbText.AppendLine($" height: {cc.ConvertHeight(thisHeight)}px;")
                 End If
             Else
                 ' A disabled field gets a zero-size box at the zone origin.
@@ -798,7 +798,7 @@ Public Class LZRssFeed2
         ' The site type passed here only affects how GeneratedStyles sizes the zone when it has a
         ' border.
         wsc.styles = GeneratedStyles(cc, outputFilePrefix,
-                WebsiteCreator.WebSiteTypes.WEBSITE_MP500
+                WebsiteCreator.WebSiteTypes.WEBSITE_MP700
                 )
 
         '' Generate Javascript components
