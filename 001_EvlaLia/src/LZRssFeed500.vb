@@ -236,7 +236,7 @@ Public Class LZRssFeed500
     End If
     ' Opacity is written only below 1.0, so a fully opaque zone emits no rule.
     If Me.Opacity < 1 Then
-      sb.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+      sb.AppendLine(String.Format(" opacity: {0};", Me.Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
     End If
     sb.AppendLine("}")
     sb.AppendLine()
@@ -297,14 +297,14 @@ Public Class LZRssFeed500
       sb.AppendLine("{")
       sb.AppendLine(" padding: 0px;")
       If currentY <> -1 Then
-        sb.AppendLine(String.Format(" top: {0}px;", cc.ConvertWidth(currentY)))
+        sb.AppendLine(String.Format(" top: {0}px;", cc.ConvertHeight(currentY)))
         sb.AppendLine(String.Format(" left: {0}px;", 0))
         sb.AppendLine(String.Format(" width: {0}px;", width))
         ' Index 3 is the last of the four sorted fields, so it takes the remaining height.
         If i = 3 Then
           sb.AppendLine(String.Format(" height: {0}px;", cc.ConvertHeight(lineHeight)))
         Else
-          sb.AppendLine(String.Format(" height: {0}px;", cc.ConvertHeight(sortArray(i + 1) - currentY)))
+          sb.AppendLine(String.Format(" height: {0}px;", cc.ConvertHeight(CInt((sortArray(i + 1) * (Me.Height - (BorderSize * 2))) / 100) - currentY)))
         End If
 
       Else
