@@ -76,9 +76,9 @@ Public Class LZSlideShow
                 sbStyle.AppendLine(" padding: 0px;")
                 ' Length is used as a Boolean, so any non-empty file name counts as true.
                 If li.FileName.Length Then
-                    ' Only the file name part is kept. Two images with the same name in different
-                    ' folders therefore share one output path.
-                    fpath = outputFilePrefix + System.IO.Path.GetFileName(li.FileName)
+                    ' The image index is put before the file name part, so two images with the same
+                    ' name in different folders get separate output paths.
+                    fpath = outputFilePrefix + ind.ToString() + "_" + System.IO.Path.GetFileName(li.FileName)
                     sbStyle.Append(WebsiteUtil.MakeCSSBackgroundWithImageStyle(fpath, BackgroundColor, New LayoutPadding(0)))
 
                 Else
@@ -261,6 +261,7 @@ Public Class LZSlideShow
         Dim fpath As String = ""
         Dim imgHeight As Integer = 0
         Dim imgWidth As Integer = 0
+        Dim ind As Integer = 0
         For Each li As LayoutImage In ImageList
             ' adjust height and width for border and / or padding
 
@@ -273,7 +274,8 @@ Public Class LZSlideShow
                 imgWidth = cc.ConvertWidth(Width)
             End If
 
-            fpath = outputFilePrefix + System.IO.Path.GetFileName(li.FileName)
+            fpath = outputFilePrefix + ind.ToString() + "_" + System.IO.Path.GetFileName(li.FileName)
+            ind += 1
             If ResizeToFit Then
                 ' Arguments are height then width.
                 wf = WebFile.CreateResizableImageWebFile(li.FileName, fpath, imgHeight, imgWidth)
@@ -320,11 +322,12 @@ Public Class LZSlideShow
 
             Else
                 Try
-                    Dim bmImage As New System.Drawing.Bitmap(ImageList(0).FileName)
-                    Dim ogSize As New LayoutSize(1024, 768)
-                    Dim tcc As New CoordConvert(ogSize, cc.NewSize)
-                    iheight = tcc.ConvertHeight(bmImage.Height)
-                    iwidth = tcc.ConvertWidth(bmImage.Width)
+                    Using bmImage As New System.Drawing.Bitmap(ImageList(0).FileName)
+                        Dim ogSize As New LayoutSize(1024, 768)
+                        Dim tcc As New CoordConvert(ogSize, cc.NewSize)
+                        iheight = tcc.ConvertHeight(bmImage.Height)
+                        iwidth = tcc.ConvertWidth(bmImage.Width)
+                    End Using
 
                     gp.AddImagePanelWithBorder(left, top, iwidth, iheight, ImageList(0), LayoutGraphicsPanel.imageResizeMode.width_and_height, LayoutGraphicsPanel.imageAlign.center,
                                                BackgroundColor.ToSystemColor(), bradius, bwidth, Opacity)
@@ -334,7 +337,7 @@ Public Class LZSlideShow
             End If
 
         Else
-            gp.AddPanelWithBorder(left, top, iwidth, iheight, BackgroundColor.ToSystemColor, bradius, BorderSize, Opacity)
+            gp.AddPanelWithBorder(left, top, iwidth, iheight, BackgroundColor.ToSystemColor, bradius, bwidth, Opacity)
         End If
     End Sub
 
