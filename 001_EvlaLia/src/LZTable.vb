@@ -76,7 +76,7 @@ Public Class LZTable
         PropList.Add(New LayoutZoneProperty("Row Count", "Table Structure", GetType(Integer), NumberOfRows, "Number of rows in the table."))
         PropList.Add(New LayoutZoneProperty("Column Count", "Table Structure", GetType(Integer), NumberOfCols, "Number of columns in the table."))
         PropList.Add(New LayoutZoneProperty("Table Padding", "Table Properties", GetType(LayoutPadding), TablePadding, "Padding for table area. Background not affected."))
-        PropList.Add(New LayoutZoneProperty("Text Padding", "Table Properties", GetType(LayoutPadding), TablePadding, "Padding of text in each cell."))
+        PropList.Add(New LayoutZoneProperty("Text Padding", "Table Properties", GetType(LayoutPadding), TextPadding, "Padding of text in each cell."))
         PropList.Add(New LayoutZoneProperty("Font Family", "Table Properties", GetType(String), TextProperties.FontFamily, "Default font to use for text."))
         PropList.Add(New LayoutZoneProperty("Font Style", "Table Properties", GetType(String), TextProperties.FontStyle, "Default font style either Normal or Italic."))
         PropList.Add(New LayoutZoneProperty("Font Weight", "Table Properties", GetType(String), TextProperties.FontWeight, "Default font weight either Normal or Bold."))
@@ -369,7 +369,7 @@ Public Class LZTable
 
             js = js.Replace("$SHORT_RESET$", SHORT_RESET)
             js = js.Replace("$UPDATE_MINUTES$", AutoLoadUpdateMinutes)
-            If strXMLFile.Contains("http://") Then
+            If strXMLFile.Contains("http://") OrElse strXMLFile.Contains("https://") Then
                 js = js.Replace("$COMMENT_UPDATE$", "")
             Else
                 js = js.Replace("$COMMENT_UPDATE$", "//")
@@ -492,7 +492,7 @@ Public Class LZTable
                             cellStyle = cellStyle & String.Format(" width:{0}{1}", IIf(lt.WidthUnit = LayoutTableColumnWidth.WidthUnitTypes.pixels, cc.ConvertWidth(lt.Width), lt.Width), IIf(lt.WidthUnit = LayoutTableColumnWidth.WidthUnitTypes.pixels, "px", "%"))
                         End If
                     End If
-                    rowHtml = rowHtml & String.Format(vbTab & vbTab & "<td style=""{0}"" ><input id=""i{1}_{2}_{3}"" style=""{4}"" type=""Text"" value=""{5}""></td>" & vbCrLf, cellStyle, zoneName, row, col, cssTextStyle, uniqueText)
+                    rowHtml = rowHtml & String.Format(vbTab & vbTab & "<td style=""{0}"" ><input id=""i{1}_{2}_{3}"" style=""{4}"" type=""Text"" value=""{5}""></td>" & vbCrLf, cellStyle, zoneName, row, col, cssTextStyle, uniqueText.Replace("""", "&quot;"))
 
 
                 Else
