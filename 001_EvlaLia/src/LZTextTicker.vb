@@ -91,7 +91,7 @@ Public Class LZTextTicker
         ' The index starts at 0 because the page first shows TextList(0) as static text, so the
         ' first tick moves on to item 1.
         jsv.AddVar(vName + "_currentItem", "0")
-        ' Builds the JS array literal by hand: each item goes between double quotes as it stands,
+        ' Builds the JS array literal by hand: each item is escaped and goes between double quotes,
         ' and items are joined by "," plus a newline. For example, {"A", "B"} becomes
         ' ["A",<newline>"B"]. An empty TextList still yields [""], an array of length one.
         Dim cmd As String = "["""
@@ -102,7 +102,7 @@ Public Class LZTextTicker
             Else
                 cmd = cmd & """," & ControlChars.NewLine & """"
             End If
-            cmd = cmd & s
+            cmd = cmd & s.Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(ChrW(&H2028), "\u2028").Replace(ChrW(&H2029), "\u2029")
         Next
         cmd = cmd & """]"
         jsv.AddVar(vName + "_entries", cmd)
@@ -259,6 +259,10 @@ Public Class LZTextTicker
         lt.Opacity = Me.Opacity
         lt.BorderRadius = Me.BorderRadius
         lt.BorderSize = Me.BorderSize
+        lt.GradientEnable = Me.GradientEnable
+        lt.GradientFirstColor = Me.GradientFirstColor
+        lt.GradientLastColor = Me.GradientLastColor
+        lt.GradientMode = Me.GradientMode
 
         Dim wc As MP700Website.WebsiteComponents
         wc = lt.GetWebsiteComponents(website, cc, outputFilePrefix)
