@@ -420,9 +420,12 @@ Public Class LayoutGraphicsPanel
                             img = ImageScaler.ResizeImage(cwidth, cheight, sp.spImage)
                             ' Any nonzero radius counts as true here.
                             If tradius Then
-                                img = RoundCorners(img, tradius, Color.Transparent)
+                                Dim imgResized As Bitmap = img
+                                img = RoundCorners(imgResized, tradius, Color.Transparent)
+                                If imgResized IsNot sp.spImage Then imgResized.Dispose()
                             End If
                             gSuper.DrawImage(img, sp.borderSize, sp.borderSize)
+                            If img IsNot sp.spImage Then img.Dispose()
                         ElseIf sp.resize = imageResizeMode.none Then
                             ' With resize none, only center alignment draws the image. Other
                             ' alignments leave just the bgcolor fill.
@@ -437,22 +440,30 @@ Public Class LayoutGraphicsPanel
 
                         img = CreateGradientImage(cwidth, cheight, sp.spLinearGradient)
                         If tradius Then
-                            img = RoundCorners(img, tradius, Color.Transparent)
+                            Dim imgGradient As Bitmap = img
+                            img = RoundCorners(imgGradient, tradius, Color.Transparent)
+                            imgGradient.Dispose()
                         End If
                         gSuper.DrawImage(img, sp.borderSize, sp.borderSize)
+                        img.Dispose()
                     End If
                     ' The outer rounding uses the full radius on the whole panel, border included.
                     ' Its corners become transparent, so the canvas shows through.
+                    gSuper.Dispose()
                     If sp.borderRadius Then
-                        bmpSuper = RoundCorners(bmpSuper, sp.borderRadius, Color.Transparent)
+                        Dim bmpSquare As Bitmap = bmpSuper
+                        bmpSuper = RoundCorners(bmpSquare, sp.borderRadius, Color.Transparent)
+                        bmpSquare.Dispose()
                     End If
                     ' An opacity of exactly 1 skips the extra bitmap copy.
                     If sp.opacity <> 1 Then
                         Dim nimg As Bitmap = ChangeOpacity(bmpSuper, sp.opacity)
                         g.DrawImage(nimg, sp.XLoc, sp.YLoc)
+                        nimg.Dispose()
                     Else
                         g.DrawImage(bmpSuper, sp.XLoc, sp.YLoc)
                     End If
+                    bmpSuper.Dispose()
 
                 Case subPanelType.super_text
                     If sp.Width = 0 OrElse sp.Height = 0 Then Continue For
@@ -532,7 +543,7 @@ Public Class LayoutGraphicsPanel
                             ' bgcolor, not made transparent.
                             Dim imgRounded As Bitmap = RoundCorners(img, sp.borderRadius, sp.bgcolor)
                             If sp.opacity <> 1 Then
-                                Dim nimg As Bitmap = ChangeOpacity(imgRounded, 0.5)
+                                Dim nimg As Bitmap = ChangeOpacity(imgRounded, sp.opacity)
                                 g.DrawImage(nimg, sp.XLoc, sp.YLoc)
                             Else
                                 g.DrawImage(imgRounded, sp.XLoc, sp.YLoc)
@@ -618,21 +629,31 @@ Public Class LayoutGraphicsPanel
                     End Select
                     tpadding = sp.textP.textPadding
                     trectf = New RectangleF(0 + tpadding.Left, 0 + tpadding.Top, sp.Width - (tpadding.Right + tpadding.Left), sp.Height - (tpadding.Top + tpadding.Bottom))
+                    Dim tbrush As New SolidBrush(sp.fgcolor)
                     If sp.textP.AutoWrap Then
-                        gText.DrawString(sp.textP.text, tf, New SolidBrush(sp.fgcolor), trectf, tsf)
+                        gText.DrawString(sp.textP.text, tf, tbrush, trectf, tsf)
                     Else
                         tsf.FormatFlags = StringFormatFlags.NoWrap
-                        gText.DrawString(sp.textP.text, tf, New SolidBrush(sp.fgcolor), trectf, tsf)
+                        gText.DrawString(sp.textP.text, tf, tbrush, trectf, tsf)
                     End If
+                    tbrush.Dispose()
+                    tsf.Dispose()
+                    tf.Dispose()
+                    gText.Dispose()
                     g.DrawImage(bmpText, sp.XLoc, sp.YLoc)
+                    bmpText.Dispose()
             End Select
         Next
+        g.Dispose()
+        brush.Dispose()
         ' When the output matches the layout size, the canvas bitmap itself is returned without a
         ' resize pass.
         If outputWidth = mWidth AndAlso outputHeight = mHeight Then
             Return bmp
         Else
-            Return ImageScaler.ResizeImage(outputWidth, outputHeight, bmp)
+            Dim resized As Bitmap = ImageScaler.ResizeImage(outputWidth, outputHeight, bmp)
+            bmp.Dispose()
+            Return resized
 
         End If
     End Function
@@ -689,6 +710,9 @@ Public Class LayoutGraphicsPanel
         gp.AddArc(0 + RoundedImage.Width - CornerRadius, 0 + RoundedImage.Height - CornerRadius, CornerRadius, CornerRadius, 0, 90)
         gp.AddArc(0, 0 + RoundedImage.Height - CornerRadius, CornerRadius, CornerRadius, 90, 90)
         g.FillPath(brush, gp)
+        gp.Dispose()
+        brush.Dispose()
+        g.Dispose()
         Return RoundedImage
     End Function
     ''' <summary>
