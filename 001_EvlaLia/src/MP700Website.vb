@@ -113,6 +113,10 @@ Public Class MP700Website
                     outImage.Save(outputFilePath, System.Drawing.Imaging.ImageFormat.Jpeg)
                 Catch ex As Exception
                     bitMapError = ex.Message
+                Finally
+                    If (outImage IsNot extraFile.BitmapObj) Then
+                        outImage.Dispose()
+                    End If
                 End Try
                 If (bitMapError.Length <> 0) Then
                     errMsg = "Failed to write " + outputFilePath + vbNewLine
@@ -141,10 +145,9 @@ Public Class MP700Website
                     End If
                 Else 'file is a video or not resizeable image
                     Try
-                        ' File.Copy is called without overwrite, so it throws when the target
-                        ' already exists. Generating again into a folder that already holds
-                        ' the file therefore counts as a failure.
-                        File.Copy(extraFile.ExistingFileName, outputFilePath)
+                        ' File.Copy is called with overwrite, so generating again into a folder
+                        ' that already holds the file replaces it.
+                        File.Copy(extraFile.ExistingFileName, outputFilePath, True)
                     Catch ex As Exception
                         errMsg = errMsg & "Failed to copy image " & extraFile.ExistingFileName & vbNewLine
                         ret = False
