@@ -80,6 +80,9 @@ Public Class WebsiteCreator
                 Catch ex As Exception
                     strError = ex.Message
                 End Try
+                If bmp IsNot wf.BitmapObj Then
+                    bmp.Dispose()
+                End If
                 If strError.Length <> 0 Then
                     errMsg = "Failed to write " & fullFileName & vbCrLf
                     res = False
@@ -105,9 +108,9 @@ Public Class WebsiteCreator
                     End If
                 Else
                     Try
-                        ' File.Copy without overwrite throws if the target already exists, so a
-                        ' repeated name fails here.
-                        IO.File.Copy(wf.ExistingFileName, fullFileName)
+                        ' File.Copy with overwrite replaces an existing target, so a repeated
+                        ' name replaces the earlier file.
+                        IO.File.Copy(wf.ExistingFileName, fullFileName, True)
                     Catch ex As Exception
                         errMsg = errMsg & "Failed to copy image " & wf.ExistingFileName & vbCrLf
                         res = False
