@@ -85,6 +85,7 @@ Public Class LZVideoMP500
         Dim txtzone As New LZText
         txtzone.BackgroundColor = BackgroundColor
         txtzone.BackgroundImage = BackgroundImage
+        txtzone.BackgroundImagePadding = BackgroundImagePadding
         txtzone.ForegroundColor = ForegroundColor
         txtzone.Height = Height
         txtzone.LeftX = LeftX
@@ -126,7 +127,7 @@ Public Class LZVideoMP500
         JSC_sharedvars.AddVar(wname + "_xSize", """.1.3.6.1.4.1.27276.3.3.26.0 i """)
         JSC_sharedvars.AddVar(wname + "_ySize", """.1.3.6.1.4.1.27276.3.3.27.0 i """)
         JSC_sharedvars.AddVar(wname + "_playLayer", """.1.3.6.1.4.1.27276.3.3.32.0 s """)
-        JSC_sharedvars.AddVar(wname + "_playMode", """.1.3.6.1.4.1.27276..3.3.9.0 i """)
+        JSC_sharedvars.AddVar(wname + "_playMode", """.1.3.6.1.4.1.27276.3.3.9.0 i """)
         JSClist.Add(JSC_sharedvars)
 
         ' Create Javascript Functions
