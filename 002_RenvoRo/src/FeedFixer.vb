@@ -30,7 +30,8 @@ Public Class FeedFixer
 
             Next
         Catch ex As Exception
-
+            ErrMsg = ex.Message
+            Return False
         End Try
     End Function
 End Class
