@@ -45,13 +45,14 @@ Public Class FileUtils
         Dim myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
         For Each sContName As String In myAssembly.GetManifestResourceNames()
             If sContName.IndexOf(FileName) > -1 Then
-                Dim myTextStreamReader As New StreamReader(myAssembly.GetManifestResourceStream(sContName))
+                Using myTextStreamReader As New StreamReader(myAssembly.GetManifestResourceStream(sContName))
                 While myTextStreamReader.Peek() > -1
                     Dim Line As String = myTextStreamReader.ReadLine()
                     Dim MyRow As DataRow = DataTable.NewRow()
                     MyRow.Item(FileName) = Line
                     DataTable.Rows.Add(MyRow)
                 End While
+                End Using
             End If
         Next
     End Sub
