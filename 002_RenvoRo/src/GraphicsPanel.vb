@@ -132,6 +132,7 @@ Public Class GraphicsPanel
     Dim mSubPanels As Generic.List(Of SubPanel)
 
     Public Sub New(ByVal title As String, ByVal width As Integer, ByVal height As Integer)
+        mName = title
         mWidth = width
         mHeight = height
         mSubPanels = New Generic.List(Of SubPanel)
@@ -165,12 +166,14 @@ Public Class GraphicsPanel
                         ' ResizeImage takes a Bitmap, so spImage must be a Bitmap at run time.
                         Dim bmpScaled As Bitmap = ImageScaler.ResizeImage(sp.Width, sp.Height, sp.spImage)
                         g.DrawImage(bmpScaled, sp.XLoc, sp.YLoc)
+                        If bmpScaled IsNot sp.spImage Then bmpScaled.Dispose()
                     ElseIf sp.resize = GraphicsPanel.imageResizeMode.none Then
                         If sp.align = GraphicsPanel.imageAlign.center Then
                             'fill a rectangle with the background color to make sure that when the image is centered
                             'the background is the same as the image.
                             Dim bg As New SolidBrush(sp.bgcolor)
                             g.FillRectangle(bg, sp.XLoc, sp.YLoc, sp.Width, sp.Height)
+                            bg.Dispose()
 
                             ' Each offset is half the leftover space, and the Double from / is
                             ' rounded to even on conversion: (100 - 51) / 2 = 24.5 gives 24. A
@@ -186,6 +189,7 @@ Public Class GraphicsPanel
                     Dim bg As New SolidBrush(sp.bgcolor)
 
                     g.FillRectangle(bg, sp.XLoc, sp.YLoc, sp.Width, sp.Height)
+                    bg.Dispose()
                 Case GraphicsPanel.subPanelType.text
                     If sp.Width = 0 Then Continue For
                     If sp.Height = 0 Then Continue For
@@ -230,6 +234,7 @@ Public Class GraphicsPanel
                         If sp.resize = GraphicsPanel.imageResizeMode.width_and_height Then
                             Dim bmpScaled As Bitmap = ImageScaler.ResizeImage(sp.Width, sp.Height, sp.spImage)
                             g2.DrawImage(bmpScaled, 0, 0)
+                            If bmpScaled IsNot sp.spImage Then bmpScaled.Dispose()
                         End If
 
                     Else
@@ -263,13 +268,21 @@ Public Class GraphicsPanel
                     ' 10). Padding larger than the pane gives a negative size.
                     Dim r As RectangleF = New RectangleF(xOff + pad.Left, yOff + pad.Top, sp.Width - (pad.Right + pad.Left), sp.Height - (pad.Top + pad.Bottom))
 
-                    g2.DrawString(sp.textP.text, objFont, New SolidBrush(sp.fgcolor), r, format)
+                    Dim fgBrush As New SolidBrush(sp.fgcolor)
+                    g2.DrawString(sp.textP.text, objFont, fgBrush, r, format)
+                    fgBrush.Dispose()
+                    format.Dispose()
+                    objFont.Dispose()
+                    g2.Dispose()
                     g.DrawImage(bmpTextPane, sp.XLoc, sp.YLoc)
+                    bmpTextPane.Dispose()
 
             End Select
 
         Next
 
+        brsBG.Dispose()
+        g.Dispose()
         Return bmpRet
     End Function
 
@@ -347,6 +360,7 @@ Public Class GraphicsPanel
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
 
+        gr_dest.Dispose()
         Return bm_dest
     End Function
 
