@@ -9,18 +9,22 @@ Public Class ImageScaler
         Dim bRet As Boolean = True
         Try
 
-            Dim sourceImage As Drawing.Image = Drawing.Image.FromFile(sourceFile)
-            Dim bm_dest As New Bitmap(newWidth, newHeight)
+            Using sourceImage As Drawing.Image = Drawing.Image.FromFile(sourceFile)
+            Using bm_dest As New Bitmap(newWidth, newHeight)
 
             ' Scale the image.
-            Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+            Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
             ' The rectangle is one pixel larger than the bitmap; the extra row and column are
             ' clipped.
             gr_dest.DrawImage(sourceImage, 0, 0,
                               bm_dest.Width + 1,
                               bm_dest.Height + 1)
+            End Using
 
+            sourceImage.Dispose()
             bm_dest.Save(destFile, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
+            End Using
         Catch ex As Exception
             bRet = False
         End Try
@@ -31,20 +35,24 @@ Public Class ImageScaler
         Dim bRet As Boolean = True
         Try
 
-            Dim sourceImage As Drawing.Image = Drawing.Image.FromFile(sourceFile)
+            Using sourceImage As Drawing.Image = Drawing.Image.FromFile(sourceFile)
 
             ' Math.Round rounds halves to even: 333 x 0.5 = 166.5 gives 166.
             Dim newWidth% = Math.Round(Convert.ToSingle(sourceImage.Width) * widthFactor, 0)
             Dim newHeight% = Math.Round(Convert.ToSingle(sourceImage.Height) * heightFactor, 0)
-            Dim bm_dest As New Bitmap(newWidth, newHeight)
+            Using bm_dest As New Bitmap(newWidth, newHeight)
 
             ' Scale the image.
-            Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+            Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
             gr_dest.DrawImage(sourceImage, 0, 0,
                               bm_dest.Width + 1,
                               bm_dest.Height + 1)
+            End Using
 
+            sourceImage.Dispose()
             bm_dest.Save(destFile, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
+            End Using
         Catch ex As Exception
             bRet = False
         End Try
@@ -60,10 +68,11 @@ Public Class ImageScaler
             CInt(bm_source.Height * scale_factor))
 
         ' Scale the image.
-        Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+        Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        End Using
 
         Return bm_dest
     End Function
@@ -76,10 +85,11 @@ Public Class ImageScaler
         Dim bm_dest As New Bitmap(newWidth, newHeight)
 
         ' Scale the image.
-        Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+        Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        End Using
 
         Return bm_dest
     End Function
