@@ -325,19 +325,20 @@ Public Class MP500Playlist
                     resultPlayList += ", xleft=" + Me.LeftX.ToString
                     resultPlayList += ", yupper=" + Me.TopY.ToString
                     resultPlayList += ", xsize=" + Me.Width.ToString
-                    resultPlayList += ", ysize=" + Me.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + Me.Height.ToString
                 Else
                     resultPlayList += ", xleft=" + peBrowser.Location.LeftX.ToString
                     resultPlayList += ", yupper=" + peBrowser.Location.TopY.ToString
                     resultPlayList += ", xsize=" + peBrowser.Location.Width.ToString
-                    resultPlayList += ", ysize=" + peBrowser.Location.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + peBrowser.Location.Height.ToString
                 End If
                 If peBrowser.durationSeconds <> 0 Then
-                    resultPlayList += ", duration=" + peBrowser.durationSeconds.ToString + vbCrLf
+                    resultPlayList += ", duration=" + peBrowser.durationSeconds.ToString
                 End If
                 If peBrowser.alphaNumber <> 255 Then
-                    resultPlayList += ", alpha=" + peBrowser.alphaNumber.ToString + vbCrLf
+                    resultPlayList += ", alpha=" + peBrowser.alphaNumber.ToString
                 End If
+                resultPlayList += vbCrLf
 
             ElseIf ple.entryType = PlaylistEntryTypes.etPicture Then
                 Dim pePicture As PlaylistEntryPicture
@@ -349,19 +350,20 @@ Public Class MP500Playlist
                     resultPlayList += ", xleft=" + Me.LeftX.ToString
                     resultPlayList += ", yupper=" + Me.TopY.ToString
                     resultPlayList += ", xsize=" + Me.Width.ToString
-                    resultPlayList += ", ysize=" + Me.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + Me.Height.ToString
                 Else
                     resultPlayList += ", xleft=" + pePicture.Location.LeftX.ToString
                     resultPlayList += ", yupper=" + pePicture.Location.TopY.ToString
                     resultPlayList += ", xsize=" + pePicture.Location.Width.ToString
-                    resultPlayList += ", ysize=" + pePicture.Location.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + pePicture.Location.Height.ToString
                 End If
                 If pePicture.durationSeconds <> 0 Then
-                    resultPlayList += ", duration=" + pePicture.durationSeconds.ToString + vbCrLf
+                    resultPlayList += ", duration=" + pePicture.durationSeconds.ToString
                 End If
                 If pePicture.alphaNumber <> 255 Then
-                    resultPlayList += ", alpha=" + pePicture.alphaNumber.ToString + vbCrLf
+                    resultPlayList += ", alpha=" + pePicture.alphaNumber.ToString
                 End If
+                resultPlayList += vbCrLf
 
             ElseIf ple.entryType = PlaylistEntryTypes.etLoop Then
                 Dim peLoop As PlaylistEntryLoop
@@ -394,19 +396,20 @@ Public Class MP500Playlist
                     resultPlayList += ", xleft=" + Me.LeftX.ToString
                     resultPlayList += ", yupper=" + Me.TopY.ToString
                     resultPlayList += ", xsize=" + Me.Width.ToString
-                    resultPlayList += ", ysize=" + Me.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + Me.Height.ToString
                 Else
                     resultPlayList += ", xleft=" + peVideo.Location.LeftX.ToString
                     resultPlayList += ", yupper=" + peVideo.Location.TopY.ToString
                     resultPlayList += ", xsize=" + peVideo.Location.Width.ToString
-                    resultPlayList += ", ysize=" + peVideo.Location.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + peVideo.Location.Height.ToString
                 End If
                 If peVideo.durationSeconds <> 0 Then
-                    resultPlayList += ", duration=" + peVideo.durationSeconds.ToString + vbCrLf
+                    resultPlayList += ", duration=" + peVideo.durationSeconds.ToString
                 End If
                 If peVideo.alphaNumber <> 255 Then
-                    resultPlayList += ", alpha=" + peVideo.alphaNumber.ToString + vbCrLf
+                    resultPlayList += ", alpha=" + peVideo.alphaNumber.ToString
                 End If
+                resultPlayList += vbCrLf
 
             ElseIf ple.entryType = PlaylistEntryTypes.etPicture Then
                 Dim pePicture As PlaylistEntryPicture
@@ -416,19 +419,20 @@ Public Class MP500Playlist
                     resultPlayList += ", xleft=" + Me.LeftX.ToString
                     resultPlayList += ", yupper=" + Me.TopY.ToString
                     resultPlayList += ", xsize=" + Me.Width.ToString
-                    resultPlayList += ", ysize=" + Me.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + Me.Height.ToString
                 Else
                     resultPlayList += ", xleft=" + pePicture.Location.LeftX.ToString
                     resultPlayList += ", yupper=" + pePicture.Location.TopY.ToString
                     resultPlayList += ", xsize=" + pePicture.Location.Width.ToString
-                    resultPlayList += ", ysize=" + pePicture.Location.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + pePicture.Location.Height.ToString
                 End If
                 If pePicture.durationSeconds <> 0 Then
-                    resultPlayList += ", duration=" + pePicture.durationSeconds.ToString + vbCrLf
+                    resultPlayList += ", duration=" + pePicture.durationSeconds.ToString
                 End If
                 If pePicture.alphaNumber <> 255 Then
-                    resultPlayList += ", alpha=" + pePicture.alphaNumber.ToString + vbCrLf
+                    resultPlayList += ", alpha=" + pePicture.alphaNumber.ToString
                 End If
+                resultPlayList += vbCrLf
 
             ElseIf ple.entryType = PlaylistEntryTypes.etTuner Then
                 Dim peTuner As PlaylistEntryTuner
@@ -438,19 +442,20 @@ Public Class MP500Playlist
                     resultPlayList += ", xleft=" + Me.LeftX.ToString
                     resultPlayList += ", yupper=" + Me.TopY.ToString
                     resultPlayList += ", xsize=" + Me.Width.ToString
-                    resultPlayList += ", ysize=" + Me.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + Me.Height.ToString
                 Else
                     resultPlayList += ", xleft=" + peTuner.Location.LeftX.ToString
                     resultPlayList += ", yupper=" + peTuner.Location.TopY.ToString
                     resultPlayList += ", xsize=" + peTuner.Location.Width.ToString
-                    resultPlayList += ", ysize=" + peTuner.Location.Height.ToString + vbCrLf
+                    resultPlayList += ", ysize=" + peTuner.Location.Height.ToString
                 End If
                 If peTuner.durationSeconds <> 0 Then
-                    resultPlayList += ", duration=" + peTuner.durationSeconds.ToString + vbCrLf
+                    resultPlayList += ", duration=" + peTuner.durationSeconds.ToString
                 End If
                 If peTuner.alphaNumber <> 255 Then
-                    resultPlayList += ", alpha=" + peTuner.alphaNumber.ToString + vbCrLf
+                    resultPlayList += ", alpha=" + peTuner.alphaNumber.ToString
                 End If
+                resultPlayList += vbCrLf
 
             ElseIf ple.entryType = PlaylistEntryTypes.etLoop Then
                 Dim peLoop As PlaylistEntryLoop
