@@ -59,7 +59,7 @@ Public Class PanelUtils
                     End If
                     ' Replace removes every copy of this reference at once, so the search restarts
                     ' from the beginning of the string.
-                    instr = instr.Replace(reference, CStr(Chr(ord)))
+                    instr = instr.Replace(reference, CStr(ChrW(ord)))
                     ' Look for the next reference
                     i = instr.IndexOf("&#")
                 End If
@@ -67,11 +67,11 @@ Public Class PanelUtils
         End If
         i = instr.IndexOf("&")
         If (i <> -1) Then
-            instr = instr.Replace("&amp;", "&")
             instr = instr.Replace("&lt;", "<")
             instr = instr.Replace("&gt;", ">")
             instr = instr.Replace("&quot;", Chr(34))
             instr = instr.Replace("&apos;", Chr(39))
+            instr = instr.Replace("&amp;", "&")
         End If
         Return instr
     End Function
