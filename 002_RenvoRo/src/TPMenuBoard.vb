@@ -282,7 +282,7 @@ Public Class TPMenuBoard
     End Sub
 
     ''' <summary>
-    ''' Lists the header and footer background image files that are set.
+    ''' Lists the header, footer and list background image files that are set.
     ''' </summary>
     Public Overrides Function ExternalFileList() As List(Of String)
         Dim eFiles As New List(Of String)
@@ -291,13 +291,14 @@ Public Class TPMenuBoard
         ' comes before footer.
         If Me.HeaderBackgroundImageFile.Length Then eFiles.Add(Me.HeaderBackgroundImageFile)
         If Me.FooterBackgroundImageFile.Length Then eFiles.Add(Me.FooterBackgroundImageFile)
+        If Me.ListBackgroundImageFile.Length Then eFiles.Add(Me.ListBackgroundImageFile)
         Return eFiles
 
     End Function
 
 
     ''' <summary>
-    ''' Replaces each non-empty header or footer image name found as a key in KeyTable. Names not in
+    ''' Replaces each non-empty header, footer or list image name found as a key in KeyTable. Names not in
     ''' the table are left unchanged.
     ''' </summary>
     Public Overrides Sub SubsituteExternalReferences(KeyTable As Dictionary(Of String, String))
@@ -314,6 +315,12 @@ Public Class TPMenuBoard
         If Me.FooterBackgroundImageFile.Length Then
             If KeyTable.ContainsKey(Me.FooterBackgroundImageFile) Then
                 Me.FooterBackgroundImageFile = KeyTable.Item(Me.FooterBackgroundImageFile)
+            End If
+        End If
+
+        If Me.ListBackgroundImageFile.Length Then
+            If KeyTable.ContainsKey(Me.ListBackgroundImageFile) Then
+                Me.ListBackgroundImageFile = KeyTable.Item(Me.ListBackgroundImageFile)
             End If
         End If
 
