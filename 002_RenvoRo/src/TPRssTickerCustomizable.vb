@@ -630,8 +630,8 @@ Public Class TPRssTickerCustomizable
             optlist.Add(Opts.description_Y_offset)
         End If
 
-        ' The pub date row is included whenever its offset is nonzero.
-        If (PubDateYOffset <> 0) Then
+        ' The pub date row is included whenever it is enabled.
+        If PubDateEnable Then
             l.Add(PubDateYOffset)
             optlist.Add(Opts.pubdate_Y_offset)
         End If
