@@ -89,7 +89,9 @@ Public Class TPSlideShow
 
     Public Overrides Sub Activate()
         If IsNothing(mPB) Then Return   ' do nothing if no picture box made
-        Dim fname As String = GetOption(Opts.image_list.ToString)
+        Dim lst As List(Of String) = Image_List
+        If lst.Count = 0 Then Exit Sub
+        Dim fname As String = lst(0)
         If fname.Length = 0 Then Exit Sub
         ' A missing or unreadable file is ignored and the box keeps only its background color. A
         ' loaded file stays locked while the image is in use.
