@@ -86,7 +86,9 @@ Public Class TPStaticImage
         If fname.Length = 0 Then Exit Sub
         Try
             Dim bm As Image = Bitmap.FromFile(fname)
+            Dim oldImage As Image = mPB.Image
             mPB.Image = bm
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
             ' do nothing
         End Try
