@@ -184,9 +184,10 @@ Public Class TPStaticText
         If BackgroundImageFile.Length <> 0 Then
             ' Here the file must load: an unreadable file throws out of this method before the
             ' label is added, unlike the canvas path.
-            Dim bm As New Bitmap(BackgroundImageFile)
-            ' The image is scaled to the panel's converted size, not to its own size.
-            lbl.Image = ImageScaler.ResizeImage(sz.Width, sz.Height, bm)
+            Using bm As New Bitmap(BackgroundImageFile)
+                ' The image is scaled to the panel's converted size, not to its own size.
+                lbl.Image = ImageScaler.ResizeImage(sz.Width, sz.Height, bm)
+            End Using
             lbl.ImageAlign = ContentAlignment.MiddleCenter
         End If
 
@@ -282,9 +283,9 @@ Public Class TPStaticText
         ' these are internal commands to the graphics panel
         '  family, style, and font settings
         fFam = GraphicsPanel.FontFamilies.SansSerif
-        ' Matching ignores case but needs the word "monospaced". Anything else, including
-        ' "Monospace" and "Helvetica", gives SansSerif.
-        If String.Compare(FontFamily, "monospaced", True) = 0 Then
+        ' Matching ignores case and accepts "monospaced" or "monospace". Anything else, including
+        ' "Helvetica", gives SansSerif.
+        If String.Compare(FontFamily, "monospaced", True) = 0 OrElse String.Compare(FontFamily, "monospace", True) = 0 Then
             fFam = GraphicsPanel.FontFamilies.Monospace
         ElseIf String.Compare(FontFamily, "serif", True) = 0 Then
             fFam = GraphicsPanel.FontFamilies.Serif
