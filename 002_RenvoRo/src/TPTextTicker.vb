@@ -254,9 +254,10 @@ Public Class TPTextTicker
         ' An empty path skips the image. Here a file that cannot be loaded is not caught, so the
         ' exception reaches the caller.
         If Me.BackgroundImageFile.Length <> 0 Then
-            Dim bmp As New Bitmap(BackgroundImageFile)
-            ' The image is scaled to the converted label size, not to the file's own size.
-            lbl.Image = ImageScaler.ResizeImage(s.Width, s.Height, bmp)
+            Using bmp As New Bitmap(BackgroundImageFile)
+                ' The image is scaled to the converted label size, not to the file's own size.
+                lbl.Image = ImageScaler.ResizeImage(s.Width, s.Height, bmp)
+            End Using
             lbl.ImageAlign = Drawing.ContentAlignment.MiddleCenter
         End If
         ctrl.Controls.Add(lbl)
