@@ -24,13 +24,18 @@ Public Class TemplateLayout
 
         ' Scales the 1 by 1 starter bitmap up to 800 by 600, so g is bound again to draw on the
         ' new image.
-        bm = New Bitmap(bm, 800, 600)
+        g.Dispose()
+        Dim starter As Bitmap = bm
+        bm = New Bitmap(starter, 800, 600)
+        starter.Dispose()
         g = Graphics.FromImage(bm)
         g.Clear(Color.White)
 
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
         g.Flush()
+        g.Dispose()
+        myFont.Dispose()
 
 
         Return bm
