@@ -240,6 +240,7 @@ Public Class TemplatePanel
         Me.mWidth = tpanel.Width
         Me.mHeight = tpanel.Height
         Me.mMargin = tpanel.Margin
+        Me.mDisplayLevelIndex = tpanel.DisplayLevelIndex
 
     End Sub
 
@@ -392,6 +393,7 @@ Public Class TemplatePanel
         tpanel.Width = Me.mWidth
         tpanel.Height = Me.mHeight
         tpanel.Margin = Me.mMargin
+        tpanel.DisplayLevelIndex = Me.mDisplayLevelIndex
         Copy = tpanel
 
     End Function
