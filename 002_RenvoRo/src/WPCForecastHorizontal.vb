@@ -233,7 +233,7 @@ Public Class WPCForecastHorizontal
         workingY = 0
         ' Column 2 has no separate top band: its icon area runs from the top, and the hi/lo
         ' area sits below it.
-        Dim area4 As New Rectangle(col2.X, workingY, col2.Width, Height - smallestPart)
+        Dim area4 As New Rectangle(col2.X, workingY, col2.Width, Height - largerVertPart)
         workingY += area4.Height
         Dim area5 As New Rectangle(col2.X, workingY, col2.Width, largerVertPart)
 
