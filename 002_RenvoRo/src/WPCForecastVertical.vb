@@ -191,7 +191,7 @@ Public Class WPCForecastVertical : Inherits WebPageComponent
         ' ends 10 px above iHeight, 470 of 480 in the example below.
         Dim spacerHeight As Integer = 10
         Dim extraPad As Integer = 0
-        If iHeight Mod 2 <> 0 Then
+        If iWidth Mod 2 <> 0 Then
             extraPad = 1
         End If
 
@@ -469,8 +469,8 @@ vbCrLf
 "vertical-align:middle;" & vbCrLf & _
 "font-family:Helvetica,Verdana,Arial;" & vbCrLf & _
 "font-size:48px;" & vbCrLf & _
-"font-weight:normal;" & vbCrLf & _
-"font-style:Bold;" & vbCrLf & _
+"font-weight:Bold;" & vbCrLf & _
+"font-style:normal;" & vbCrLf & _
 "}" & vbCrLf & _
 vbCrLf
 
