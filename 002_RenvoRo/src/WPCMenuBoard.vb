@@ -653,6 +653,7 @@ Public Class WPCMenuBoard
                 xser.Serialize(xwr, Me)
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                Throw
             End Try
             Return UTF8ByteArrayToString(msOutput.ToArray())
         End Function
