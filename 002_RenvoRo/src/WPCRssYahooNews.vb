@@ -133,11 +133,13 @@ Public Class WPCRssYahooNews
         myFunction.AddLine(" xmlhttp = new XMLHttpRequest();")
 
 
-        Dim tempStr As String = " xmlhttp.open('GET', '" & RssFeedXMLFile & "', false);"
+        Dim feedPath As String = RssFeedXMLFile
+        If Not feedPath.StartsWith("http") Then feedPath = System.IO.Path.GetFileName(feedPath)
+        Dim tempStr As String = " xmlhttp.open('GET', '" & feedPath & "', false);"
         myFunction.AddLine(tempStr)
 
         myFunction.AddLine(" xmlhttp.send(null);")
-        myFunction.AddLine(" if(xmlhttp.responseText == null){")
+        myFunction.AddLine(" if(xmlhttp.responseXML == null || xmlhttp.responseXML.getElementsByTagName('rss').length == 0){")
         myFunction.AddLine("  document.getElementById('" & Name & "').innerHTML = ""<p>not found</p>"";")
         myFunction.AddLine(" }")
         myFunction.AddLine(" else {")
