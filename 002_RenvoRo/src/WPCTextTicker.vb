@@ -247,7 +247,7 @@ Public Class WPCTextTicker
             Else
                 tl &= """," & vbCrLf & """"
             End If
-            tl &= Text
+            tl &= (Text & "").Replace("\", "\\").Replace("""", "\""").Replace(vbCr, "\r").Replace(vbLf, "\n")
         Next
         tl &= """]" '*** double-quote is to stop syntax-highlighting problems
         sharedvars.AddVar(Name & "_entries", tl)
