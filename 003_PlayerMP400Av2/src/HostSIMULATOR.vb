@@ -611,9 +611,11 @@ Public Class HostSIMULATOR
     ''' Clears only players already created.
     ''' </summary>
     Public Sub ClearAllSimulatedCommErrors()
-        For Each oPlayer As SimulatedPlayer In mCR.Values
-            oPlayer.bNoComm = False
-        Next oPlayer
+        SyncLock objLock
+            For Each oPlayer As SimulatedPlayer In mCR.Values
+                oPlayer.bNoComm = False
+            Next oPlayer
+        End SyncLock
     End Sub
 #End Region
 
