@@ -71,10 +71,12 @@ Public Class LogFile
             outputfile = New System.IO.FileStream(DestFile, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
             sw = New System.IO.StreamWriter(outputfile)
         Catch
+            If logfile IsNot Nothing Then logfile.Close()
             Exit Sub
         End Try
 
         'loop through the file and read in the records
+        Try
         Do
             'read the type of record in
             ret = logfile.Read(logType, 0, 1)
@@ -136,10 +138,10 @@ Public Class LogFile
                         timestring = TimeToString(Filename)
 
                         'filename number
-                        Clipper = (Filename(4) << &H0) + (Filename(5) << &H0) + Filename(6)
+                        Clipper = (CInt(Filename(4)) << 16) + (CInt(Filename(5)) << 8) + Filename(6)
 
                         'playlist
-                        PLI = (Filename(7) << &H0) + Filename(8)
+                        PLI = (CInt(Filename(7)) << 8) + Filename(8)
 
                         'put this all together into a good record string
                         text = String.Format("{0} Playlist:{1} FileName:{2}" & vbCrLf, timestring, playlistList.LookUp(PLI), filenameList.LookUp(Clipper))
@@ -205,7 +207,7 @@ Public Class LogFile
                         '   one byte = input selected
                         '   one byte = monitor volume
                         '   one byte = player volume
-                        PLI = (Filename(4) << &H0) + Filename(5)
+                        PLI = (CInt(Filename(4)) << 8) + Filename(5)
                         ' The playlist number comes from bytes 4 and 5, right after the timestamp.
                         timestring = TimeToString(Filename)
                         text = String.Format("{0} Playlist:{1} PowerState:{2:x2} Input:{3:x3} MonitorVolume:{4:d} PlayerVolume:{5:d}" & vbCrLf, _
@@ -227,7 +229,7 @@ Public Class LogFile
                         'maps from player filename number to the actual filename
                         'this record format is as follows
                         ' 0 to 2 the player's internal filename number
-                        Clipper = (tmp(0) << &H0) + (tmp(1) << &H0) + tmp(2)
+                        Clipper = (CInt(tmp(0)) << 16) + (CInt(tmp(1)) << 8) + tmp(2)
                         tempstr = ConvertUtil.ByteArrayToStr(Filename)
                         filenameList.Add(tempstr, Clipper)
 
@@ -235,7 +237,7 @@ Public Class LogFile
                         'maps from player playlist number to playlist name
                         'this record format is as follows
                         ' 0 to 1  the player's internal playlist number
-                        PLI = (tmp(0) << &H0) + tmp(1)
+                        PLI = (CInt(tmp(0)) << 8) + tmp(1)
                         tempstr = ConvertUtil.ByteArrayToStr(Filename)
                         playlistList.Add(tempstr, PLI)
 
@@ -257,10 +259,12 @@ Public Class LogFile
             End If
         Loop While ret <> 0
 
+        Finally
         ' Closing the writer flushes its buffered text and closes outputfile. Without it the end
         ' of the output can be lost.
         sw.Close()
         logfile.Close()
+        End Try
     End Sub
 
     Public Function TimeToString(ByVal arr() As Byte) As String
@@ -375,10 +379,10 @@ Public Class LogFile
                             timestamp = LogTimeToDateTime(Filename)
 
                             'filename number
-                            Clipper = (Filename(4) << &H0) + (Filename(5) << &H0) + Filename(6)
+                            Clipper = (CInt(Filename(4)) << 16) + (CInt(Filename(5)) << 8) + Filename(6)
 
                             'playlist
-                            PlaylistNumber = (Filename(7) << &H0) + Filename(8)
+                            PlaylistNumber = (CInt(Filename(7)) << 8) + Filename(8)
 
                             'put this all together into a good record string
                             tempstr = String.Format("Playlist:{0} FileName:{1}", playlistList.LookUp(PlaylistNumber), filenameList.LookUp(Clipper))
@@ -392,10 +396,10 @@ Public Class LogFile
                             timestamp = LogTimeToDateTime(Filename)
 
                             'filename number
-                            Clipper = (Filename(4) << &H0) + (Filename(5) << &H0) + Filename(6)
+                            Clipper = (CInt(Filename(4)) << 16) + (CInt(Filename(5)) << 8) + Filename(6)
 
                             'playlist
-                            PlaylistNumber = (Filename(7) << &H0) + Filename(8)
+                            PlaylistNumber = (CInt(Filename(7)) << 8) + Filename(8)
 
                             'put this all together into a good record string
                             tempstr = String.Format("Playlist:{0} FileName:{1}", playlistList.LookUp(PlaylistNumber), filenameList.LookUp(Clipper))
@@ -448,7 +452,7 @@ Public Class LogFile
                             '   one byte = monitor volume
                             '   one byte = player volume
                         Case 8
-                            PlaylistNumber = (Filename(4) << &H0) + Filename(5)
+                            PlaylistNumber = (CInt(Filename(4)) << 8) + Filename(5)
                             timestamp = LogTimeToDateTime(Filename)
                             tempstr = String.Format("Playlist:{0} PowerState:{1:x2} Input:{2:x3} MonitorVolume:{3:d} PlayerVolume:{4:d}", _
                                         playlistList.LookUp(PlaylistNumber), Filename(6), Filename(7), Filename(8), Filename(9))
@@ -466,12 +470,12 @@ Public Class LogFile
                             AddRecord(table, 9, timestamp, tempstr)
                             '128 filename mapping - maps the 3 byte filename index to an ASCII filename
                         Case 128
-                            Clipper = (tmp(0) << &H0) + (tmp(1) << &H0) + tmp(2)
+                            Clipper = (CInt(tmp(0)) << 16) + (CInt(tmp(1)) << 8) + tmp(2)
                             tempstr = ConvertUtil.ByteArrayToStr(Filename)
                             filenameList.Add(tempstr, Clipper)
                             '129 playlist mapping  
                         Case 129
-                            PlaylistNumber = (tmp(0) << &H0) + tmp(1)
+                            PlaylistNumber = (CInt(tmp(0)) << 8) + tmp(1)
                             tempstr = ConvertUtil.ByteArrayToStr(Filename)
                             playlistList.Add(tempstr, PlaylistNumber)
                             '255 Error Events 
@@ -592,10 +596,10 @@ Public Class LogFile
                             timestamp = LogTimeToDateTime(Filename)
 
                             'filename number
-                            Clipper = (Filename(4) << &H0) + (Filename(5) << &H0) + Filename(6)
+                            Clipper = (CInt(Filename(4)) << 16) + (CInt(Filename(5)) << 8) + Filename(6)
 
                             'playlist
-                            PlaylistNumber = (Filename(7) << &H0) + Filename(8)
+                            PlaylistNumber = (CInt(Filename(7)) << 8) + Filename(8)
 
                             'put this all together into a good record string
                             tempstr = String.Format("Playlist:{0} FileName:{1}", playlistList.LookUp(PlaylistNumber), filenameList.LookUp(Clipper))
@@ -648,7 +652,7 @@ Public Class LogFile
                             '   one byte = monitor volume
                             '   one byte = player volume
                         Case 8
-                            PlaylistNumber = (Filename(4) << &H0) + Filename(5)
+                            PlaylistNumber = (CInt(Filename(4)) << 8) + Filename(5)
                             timestamp = LogTimeToDateTime(Filename)
                             tempstr = String.Format("Playlist:{0} PowerState:{1:x2} Input:{2:x3} MonitorVolume:{3:d} PlayerVolume:{4:d}", _
                                         playlistList.LookUp(PlaylistNumber), Filename(6), Filename(7), Filename(8), Filename(9))
@@ -666,12 +670,12 @@ Public Class LogFile
                             AddRecordToTable(dtable, PlayerID, logType(0), timestamp, tempstr)
                             '128 filename mapping - maps the 3 byte filename index to an ASCII filename
                         Case 128
-                            Clipper = (tmp(0) << &H0) + (tmp(1) << &H0) + tmp(2)
+                            Clipper = (CInt(tmp(0)) << 16) + (CInt(tmp(1)) << 8) + tmp(2)
                             tempstr = ConvertUtil.ByteArrayToStr(Filename)
                             filenameList.Add(tempstr, Clipper)
                             '129 playlist mapping  
                         Case 129
-                            PlaylistNumber = (tmp(0) << &H0) + tmp(1)
+                            PlaylistNumber = (CInt(tmp(0)) << 8) + tmp(1)
                             tempstr = ConvertUtil.ByteArrayToStr(Filename)
                             playlistList.Add(tempstr, PlaylistNumber)
                             '255 Error Events 
