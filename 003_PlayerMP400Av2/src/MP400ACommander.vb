@@ -10,6 +10,7 @@ Imports System.Threading
 Public Class MP400ACommander
 
     Private m_bInitialized As Boolean = False
+    Private m_MIBDirectory As String = Nothing
 
     ''' <summary>
     ''' Command names given through the string overloads must equal these member names exactly,
@@ -57,7 +58,9 @@ Public Class MP400ACommander
     ''' </summary>
     Public Function Initialize(ByVal dir As String) As Boolean
         m_SNMP.LoadMIBDirectory(dir)
+        m_MIBDirectory = dir
         m_bInitialized = True
+        Return True
     End Function
 
     ''' <summary>
@@ -1054,6 +1057,10 @@ Public Class MP400ACommander
                     DoDeleteFiles(callerRo, args)
 
                     Thread.Sleep(4000)
+                    res = .SNMPGet("enterprises.technovare.tnet300.media.freeSpace.0", callerRo.ip, callerRo.port, "public")
+                    If Not res.snmpError Then
+                        player_free_space = CLng(res.resultMessage)
+                    End If
                     getLoopCount = getLoopCount + 1
                 End If
                 If getLoopCount >= 5 Then
@@ -1285,19 +1292,20 @@ Public Class MP400ACommander
 
             If args.waitForTransfer Then
                 Dim err As String = ""
-                If WaitTransfer(callerRo, err) Then
-                    DoCommandCompleteSuccessCallBack(callerRo)
-                Else
+                If Not WaitTransfer(callerRo, err) Then
                     DoCommandCompleteErrorCallBack(callerRo, "ERROR: " & err)
+                    Exit Sub
                 End If
                 ''Set layers after transfer is complete
                 res = .SNMPSet("enterprises.technovare.tnet300.player.activeLayer.0", callerRo.ip, callerRo.port, "public", "1", ISNMPCommander.Type.IntegerValue)
                 If res.snmpError Then
                     DoCommandCompleteErrorCallBack(callerRo, "ERROR: Failed to set activeLayer to 1")
+                    Exit Sub
                 Else
                     res = .SNMPSet("enterprises.technovare.tnet300.player.playLayer.0", callerRo.ip, callerRo.port, "public", "ide::Playlist://H2", ISNMPCommander.Type.StringValue)
                     If res.snmpError Then
                         DoCommandCompleteErrorCallBack(callerRo, "ERROR: Failed to set playLayer")
+                        Exit Sub
                     End If
                 End If
             End If
@@ -1334,10 +1342,9 @@ Public Class MP400ACommander
                     Exit Sub
                 End If
                 Dim err As String = ""
-                If WaitTransfer(callerRo, err) Then
-                    DoCommandCompleteSuccessCallBack(callerRo)
-                Else
+                If Not WaitTransfer(callerRo, err) Then
                     DoCommandCompleteErrorCallBack(callerRo, "ERROR: " & err)
+                    Exit Sub
                 End If
                 ''Set layers after transfer is complete
                 res = .SNMPSet("enterprises.technovare.tnet300.player.activeLayer.0", callerRo.ip, callerRo.port, "public", "0", ISNMPCommander.Type.IntegerValue)
@@ -2325,6 +2332,9 @@ Public Class MP400ACommander
                     Thread.Sleep(1000)
                     tc = tc - 1
                     If tc = 0 Then
+                        If Not IsNothing(log_stream) Then
+                            log_stream.Close()
+                        End If
                         DoCommandCompleteErrorCallBack(callerRo, "Failed to extract logs: " & ex.Message)
                         Exit Sub
                     End If
@@ -2670,9 +2680,10 @@ Public Class MP400ACommander
             bWriteTest = False
             '' try to create and write the playlist to the local server
             Try
-                Dim streamwriter As New StreamWriter(localfilepath, False)
-                streamwriter.Write(pldata)
-                streamwriter.Close()
+                Using streamwriter As New StreamWriter(localfilepath, False)
+                    streamwriter.Write(pldata)
+                    streamwriter.Close()
+                End Using
                 bWriteTest = True
             Catch ex As Exception
                 Return New ResultObj(True, "Error writing media playlist file")
@@ -2871,6 +2882,9 @@ Public Class MP400ACommander
                     m_SNMP = New SNMPCommanderSIMULATOR
             End Select
             m_snmpLibrary = snmpLibrary
+            If m_bInitialized Then
+                m_SNMP.LoadMIBDirectory(m_MIBDirectory)
+            End If
             Return True
         End If
         Return False
