@@ -57,6 +57,10 @@ Public Class QueuedRequests
 
     Private Sub StartBackGroundProcess()
         If Not m_threadQR.IsAlive Then
+            If (m_threadQR.ThreadState And Threading.ThreadState.Unstarted) = 0 Then
+                m_threadQR = New Threading.Thread(AddressOf QRThread)
+                m_threadQR.IsBackground = True
+            End If
             m_threadQR.Start()
         End If
     End Sub
