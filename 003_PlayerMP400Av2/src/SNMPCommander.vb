@@ -291,6 +291,8 @@ Public Class SNMPCommander
                     Else
                         sresult = "Value is non-integer"
                         CheckResult = False
+                        snmp_error = SNMPErrorType.snmp_other_error
+                        Exit While
                     End If
                 ElseIf Type = ISNMPCommander.Type.StringValue Then
                     Universal_var = New X690.Universal(Value)
