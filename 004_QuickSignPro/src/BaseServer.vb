@@ -38,7 +38,9 @@ Public Class BaseServer
         listenerThread.Start(TP)
         s = mreset.WaitOne(TimeSpan.FromSeconds(30), False)
         System.Threading.Thread.Sleep(1000)
-        RaiseEvent StatusUpdate("Server started")
+        If s Then
+            RaiseEvent StatusUpdate("Server started")
+        End If
     End Sub
 
     Public Sub StopServer()
@@ -52,9 +54,6 @@ Public Class BaseServer
         While IDE.MoveNext
             uc = IDE.Value
             CloseClient(uc)
-            uc.client.Close()
-            clients.Remove(uc)
-            OnClientConnect(uc)
         End While
 
         RaiseEvent StatusUpdate("Server stopped")
@@ -67,7 +66,7 @@ Public Class BaseServer
         ns.Close()
         cUserConnection.client.Close()
         clients.Remove(cUserConnection)
-        OnClientConnect(cUserConnection)
+        RaiseEvent ClientDisConnected(cUserConnection)
     End Sub
 
     ''' <summary>
