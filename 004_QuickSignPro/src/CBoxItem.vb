@@ -26,6 +26,13 @@ Public Class CBoxItem
         Return Me.Name = item.Name
     End Function
 
+    Public Overrides Function GetHashCode() As Integer
+        If String.IsNullOrEmpty(Me.Name) Then
+            Return 0
+        End If
+        Return Me.Name.GetHashCode()
+    End Function
+
     ''' <summary>
     ''' An empty description gives back the name alone. A longer one is cut to 48 characters, so "A"
     ''' with a 60-character description becomes "A - " plus its first 48 characters.
