@@ -298,7 +298,7 @@ Public Class CanvasConverter
 
                 Dim update_minutes_str As String = pnl.GetOption("Update Minutes")
                 Dim default_update_minutes As Integer = 10
-                Integer.TryParse(update_minutes_str, default_update_minutes)
+                If Not Integer.TryParse(update_minutes_str, default_update_minutes) Then default_update_minutes = 10
                 panel.WeatherUpdateMinutes = default_update_minutes
 
                 panel.WeatherFeedFile = pnl.GetOption("Weather Feed URL")
@@ -308,7 +308,7 @@ Public Class CanvasConverter
                 Dim panel As New EvlaLia.LZForecastHorizontal
                 Dim update_minutes_str As String = pnl.GetOption("Update Minutes")
                 Dim default_update_minutes As Integer = 60
-                Integer.TryParse(update_minutes_str, default_update_minutes)
+                If Not Integer.TryParse(update_minutes_str, default_update_minutes) Then default_update_minutes = 60
                 panel.FeedUpdateMinutes = default_update_minutes
 
                 panel.WeatherFeedFile = pnl.GetOption("Weather Feed URL")
@@ -318,7 +318,7 @@ Public Class CanvasConverter
                 Dim panel As New EvlaLia.LZForecastVertical
                 Dim update_minutes_str As String = pnl.GetOption("Update Minutes")
                 Dim default_update_minutes As Integer = 60
-                Integer.TryParse(update_minutes_str, default_update_minutes)
+                If Not Integer.TryParse(update_minutes_str, default_update_minutes) Then default_update_minutes = 60
                 panel.FeedUpdateMinutes = default_update_minutes
 
                 panel.WeatherFeedFile = pnl.GetOption("Weather Feed URL")
@@ -347,7 +347,7 @@ Public Class CanvasConverter
 
                 Dim duration_str As String = pnl.GetOption("Duration")
                 Dim default_duration As Integer = 20
-                Integer.TryParse(duration_str, default_duration)
+                If Not Integer.TryParse(duration_str, default_duration) Then default_duration = 20
                 ' "Duration" is stored in seconds and TimerMS is in milliseconds, so "15"
                 ' becomes 15000.
                 panel.TimerMS = default_duration * 1000
@@ -366,7 +366,7 @@ Public Class CanvasConverter
                 panel.ImageList = ConvertLegacyImageList(pnl.GetOptionList("Image File List"))
                 Dim duration_str As String = pnl.GetOption("Duration")
                 Dim default_duration As Integer = 20
-                Integer.TryParse(duration_str, default_duration)
+                If Not Integer.TryParse(duration_str, default_duration) Then default_duration = 20
                 panel.TimerMS = default_duration * 1000
                 empty_panel = panel
 
@@ -424,7 +424,7 @@ Public Class CanvasConverter
                 panel.BackgroundImage = New EvlaLia.LayoutImage(pnl.GetOption("Background Image"))
                 Dim duration_str As String = pnl.GetOption("Duration")
                 Dim default_duration As Integer = 20
-                Integer.TryParse(duration_str, default_duration)
+                If Not Integer.TryParse(duration_str, default_duration) Then default_duration = 20
                 panel.TimerMS = default_duration * 1000
 
                 panel.RssFeedFile = pnl.GetOption("RSS Feed URL")
@@ -432,7 +432,7 @@ Public Class CanvasConverter
                 Integer.TryParse(pnl.GetOption("Max Characters"), max_num_chars)
 
                 Dim update_minutes As Integer = 10
-                Integer.TryParse(pnl.GetOption("Update Minutes"), update_minutes)
+                If Not Integer.TryParse(pnl.GetOption("Update Minutes"), update_minutes) Then update_minutes = 10
                 panel.FeedUpdateMinutes = update_minutes
                 panel.UserDefinedMainTitle = pnl.GetOption("User Defined Main Title")
 
@@ -526,13 +526,13 @@ Public Class CanvasConverter
                 panel.ListRowColorMode = ConvertLegacyRowColorModeString(pnl.GetOption("List Row Color Mode"))
 
                 Dim duration_secs As Integer = 20
-                Integer.TryParse(pnl.GetOption("Duration"), duration_secs)
+                If Not Integer.TryParse(pnl.GetOption("Duration"), duration_secs) Then duration_secs = 20
                 panel.TimerMS = duration_secs * 1000
 
                 panel.MenuURL = pnl.GetOption("Menu URL")
 
                 Dim menu_update_minutes As Integer = 60
-                Integer.TryParse(pnl.GetOption("Update Minutes"), menu_update_minutes)
+                If Not Integer.TryParse(pnl.GetOption("Update Minutes"), menu_update_minutes) Then menu_update_minutes = 60
                 panel.MenuUpdateMinutes = menu_update_minutes
 
                 panel.ListBackgroundImage = New EvlaLia.LayoutImage(pnl.GetOption("List Background Image"))
