@@ -23,7 +23,7 @@ Public Class CustomPropertyDescriptor
             Return False
         End If
 
-        Return Not Me.m_Property.Value.Equals(m_Property.DefaultValue)
+        Return Not Object.Equals(Me.m_Property.Value, m_Property.DefaultValue)
     End Function
 
     Public Overrides ReadOnly Property ComponentType() As System.Type
@@ -89,7 +89,7 @@ Public Class CustomPropertyDescriptor
             Return False
         End If
 
-        Return Not value.Equals(Me.m_Property.DefaultValue)
+        Return Not Object.Equals(value, Me.m_Property.DefaultValue)
     End Function
 
     Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
