@@ -33,8 +33,12 @@ Public Class DGVChannels
         strDeleteImage = strAppPath + "/Img/delete_icon.png"
         strEditImage = strAppPath + "/Img/edit_icon.png"
 
-        deleteImage = ScaleImage(0.7, New Bitmap(strDeleteImage))
-        editImage = ScaleImage(0.7, New Bitmap(strEditImage))
+        Using bmDeleteSource As New Bitmap(strDeleteImage)
+            deleteImage = ScaleImage(0.7, bmDeleteSource)
+        End Using
+        Using bmEditSource As New Bitmap(strEditImage)
+            editImage = ScaleImage(0.7, bmEditSource)
+        End Using
 
         ' The enum member name is passed as the column key.
         AddDBColumn(DTChannelInfo.cIndex.channel_name.ToString, defTable, "Channel Name", 90)
@@ -90,6 +94,7 @@ Public Class DGVChannels
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        gr_dest.Dispose()
         ' Return the result.
         Return bm_dest
     End Function
