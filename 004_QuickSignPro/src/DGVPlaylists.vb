@@ -30,9 +30,15 @@ Public Class DGVPlaylists
 
         ' Icons are drawn at 70% size. For example, a 32x32 icon becomes 22x22 because
         ' CInt(22.4) = 22.
-        deleteImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(deleteImg))
-        editImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(editImg))
-        copyImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(copyImg))
+        Using srcImage As New Bitmap(deleteImg)
+            deleteImage = DGVPlaylists.ScaleImage(0.7, srcImage)
+        End Using
+        Using srcImage As New Bitmap(editImg)
+            editImage = DGVPlaylists.ScaleImage(0.7, srcImage)
+        End Using
+        Using srcImage As New Bitmap(copyImg)
+            copyImage = DGVPlaylists.ScaleImage(0.7, srcImage)
+        End Using
 
 
         AddDBColumn(DTPlaylistInfo.cIndex.playlist_name.ToString(), tbl_playlist_info, "Playlist Name", 70)
@@ -99,6 +105,7 @@ Public Class DGVPlaylists
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        gr_dest.Dispose()
 
         Return bm_dest
     End Function
