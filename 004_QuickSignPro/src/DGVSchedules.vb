@@ -28,9 +28,15 @@ Public Class DGVSchedules
         Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
         ' Uses the shared scaler from DGVPlaylists at 70%.
-        deleteImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(deleteImg))
-        editImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(editImg))
-        copyImage = DGVPlaylists.ScaleImage(0.7, New Bitmap(copyImg))
+        Using srcDelete As New Bitmap(deleteImg)
+            deleteImage = DGVPlaylists.ScaleImage(0.7, srcDelete)
+        End Using
+        Using srcEdit As New Bitmap(editImg)
+            editImage = DGVPlaylists.ScaleImage(0.7, srcEdit)
+        End Using
+        Using srcCopy As New Bitmap(copyImg)
+            copyImage = DGVPlaylists.ScaleImage(0.7, srcCopy)
+        End Using
 
         AddDBColumn(DTScheduleInfo.cIndex.schedule_name.ToString(), tbl_schedules, "Schedule Name", 70)
         AddDBColumn(DTScheduleInfo.cIndex.description.ToString(), tbl_schedules, "Description", 180)
