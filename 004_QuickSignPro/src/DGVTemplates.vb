@@ -115,6 +115,7 @@ Public Class DGVTemplates
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        gr_dest.Dispose()
 
         Return bm_dest
     End Function
