@@ -39,9 +39,15 @@ Public Class DGVWebLoaderSchedules
         Dim editImg As String = appPath & "/Img/edit_icon.png"
         Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
-        deleteImage = ScaleImage(0.7, New Bitmap(deleteImg))
-        editImage = ScaleImage(0.7, New Bitmap(editImg))
-        copyImage = ScaleImage(0.7, New Bitmap(copyImg))
+        Using srcDelete As New Bitmap(deleteImg)
+            deleteImage = ScaleImage(0.7, srcDelete)
+        End Using
+        Using srcEdit As New Bitmap(editImg)
+            editImage = ScaleImage(0.7, srcEdit)
+        End Using
+        Using srcCopy As New Bitmap(copyImg)
+            copyImage = ScaleImage(0.7, srcCopy)
+        End Using
 
 
         AddDBColumn(DTWebLoaderSchedule.cIndex.playlist_name.ToString(), tbl_schedules, "Playlist", 43)
@@ -89,10 +95,11 @@ Public Class DGVWebLoaderSchedules
             CInt(bm_source.Width * scale_factor), _
             CInt(bm_source.Height * scale_factor))
 
-        Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
-        gr_dest.DrawImage(bm_source, 0, 0, _
-            bm_dest.Width + 1, _
-            bm_dest.Height + 1)
+        Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
+            gr_dest.DrawImage(bm_source, 0, 0, _
+                bm_dest.Width + 1, _
+                bm_dest.Height + 1)
+        End Using
 
         Return bm_dest
     End Function
