@@ -277,7 +277,7 @@ Public Class DatabaseManager
                                     cmdDB.CommandText = "DROP TABLE tbl_images"
                                     cmdDB.ExecuteNonQuery()
 
-                                    cmdDB.CommandText = "CREATE TABLE tbl_media ( file_name varchar(128) NOT NULL, file_path varchar(128), use_system_server char(1), media_server varchar(128), media_type varchar(16), media_size int, description varchar(1024), preview_path varchar(128), preview_enable char(1), media_hr_size varchar(16), media_account varchar(128), preview_id varchar(32), duration int, PRIMARY KEY (file_name))"
+                                    cmdDB.CommandText = "CREATE TABLE tbl_images( file_name varchar(256) NOT NULL, file_path varchar(512), use_system_server char(1), media_server varchar(512), media_type varchar(16), media_size int, description varchar(1024), preview_path varchar(512), preview_enable char(1), media_hr_size varchar(16), media_account varchar(128), preview_id varchar(32), PRIMARY KEY (file_name))"
                                     cmdDB.ExecuteNonQuery()
 
                                     ' The new key is file_name, which the identity layout
@@ -292,8 +292,9 @@ Public Class DatabaseManager
 
                                         ' Each column position is one higher than in the
                                         ' branch above because column 0 here is file_id. A
-                                        ' null file_name fails the String conversion and ends
-                                        ' the upgrade through the outer Catch.
+                                        ' row with a null file_name has no key in the new
+                                        ' layout and is skipped.
+                                        If myr.IsNull(1) Then Continue For
                                         key = myr.Item(1)
                                         If (Not uniqueKeyList.Contains(key)) Then
                                             uniqueKeyList.Add(key)
