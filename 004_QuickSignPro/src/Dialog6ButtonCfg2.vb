@@ -289,9 +289,10 @@ Public Class Dialog6ButtonCfg2
             export = mp500cfg.MakeConfigFile()
 
             Try
-                Dim sw As New System.IO.StreamWriter(diag.FileName)
-                sw.Write(export)
-                sw.Close()
+                Using sw As New System.IO.StreamWriter(diag.FileName)
+                    sw.Write(export)
+                    sw.Close()
+                End Using
 
             Catch ex As Exception
                 ' A write failure is reported to the user; the dialog stays open.
@@ -549,7 +550,7 @@ Public Class Dialog6ButtonCfg2
                 End If
             End If
             ' Items(idx) is playerItem, so this points the player's Tag at itself;
-            ' SelectionChangeCommitted reads the player back from SelectedItem.Tag.
+            ' SelectionChangeCommitted reads the player from SelectedItem itself.
             cboxPlayer.Items(idx).Tag = playerItem
         Next
 
@@ -608,9 +609,9 @@ Public Class Dialog6ButtonCfg2
     End Sub
 
     Private Sub cboxPlayer_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboxPlayer.SelectionChangeCommitted
-        ' Relies on the Tag that FillPlayerList set. SendXAPPConfigToPlayer later replaces that
-        ' player's Tag with a Set6ButtonCfgTag.
-        Dim p As PlayerObj = cboxPlayer.SelectedItem.Tag
+        ' Reads the player from the selected item, not its Tag, which SendXAPPConfigToPlayer
+        ' replaces with a Set6ButtonCfgTag.
+        Dim p As PlayerObj = CType(cboxPlayer.SelectedItem, PlayerObj)
         mPlayer = p
 
         btnSetVideos.Enabled = True
