@@ -54,9 +54,13 @@ Public Class DialogButtonUSBLoader
         dr = fBrowseDlg.ShowDialog()
         If dr = Windows.Forms.DialogResult.OK Then
             Dim Dir As New DirectoryInfo(fBrowseDlg.SelectedPath)
-            fileList = Dir.GetFiles("*.*", SearchOption.AllDirectories)
-            ' The search covers all subdirectories, so a file anywhere under the chosen folder
-            ' triggers the warning.
+            Try
+                fileList = Dir.GetFiles("*.*", SearchOption.AllDirectories)
+            Catch ex As UnauthorizedAccessException
+                fileList = Dir.GetFiles("*.*", SearchOption.TopDirectoryOnly)
+            End Try
+            ' The search covers all subdirectories when they can be read, so a file anywhere under
+            ' the chosen folder triggers the warning.
             If fileList.Length Then
                 Dim dr2 As System.Windows.Forms.DialogResult
                 dr2 = CodeProject.Dialog.MsgBox.Show(Me, "Warning! Destination contains files. Some files may be overwritten.", "", MessageBoxButtons.OKCancel)
