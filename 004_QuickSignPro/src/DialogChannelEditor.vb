@@ -16,7 +16,7 @@ Public Class DialogChannelEditor
     Private mCreateRowCaption As String = "New Channel"
     Private mOkayToDeleteCaption As String = "Are you sure you want to delete the selected item(s)?"
     Private mNothingToDeleteCaption As String = MSG_NOTHING_TO_DELETE
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
 
     Private mDataManager As DataManagerQS
     Private m_channelRow As System.Data.DataRow
