@@ -163,7 +163,12 @@ Public Class DialogImageListProperty
     End Sub
 
     Private Sub btnClearAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearAll.Click
+        Dim ItemList(lstImagePlaylist.FlowLayoutPanel1.Controls.Count - 1) As Control
+        lstImagePlaylist.FlowLayoutPanel1.Controls.CopyTo(ItemList, 0)
         lstImagePlaylist.FlowLayoutPanel1.Controls.Clear()
+        For Each item As Control In ItemList
+            item.Dispose()
+        Next
     End Sub
 
     Private Sub btnClearSelected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearSelected.Click
@@ -177,6 +182,7 @@ Public Class DialogImageListProperty
         Next
         For Each item As ucExtendedMediaItem In ItemList
             lstImagePlaylist.FlowLayoutPanel1.Controls.Remove(item)
+            item.Dispose()
         Next
     End Sub
 
