@@ -262,6 +262,7 @@ Public Class DialogLayoutDesigner
                     ' The image is scaled to canvas pixels (576×324), not to layout units. If
                     ' loading fails, the canvas keeps whatever image it had.
                     Dim bmNew As Bitmap = ImageScaler.ResizeImage(PCacheCanvas1.Width, PCacheCanvas1.Height, bm1)
+                    bm1.Dispose()
                     Me.PCacheCanvas1.BackgroundImage = bmNew
                 Catch ex As Exception
                     MsgBox.Show("Failed to load image.")
@@ -387,7 +388,7 @@ Public Class DialogLayoutDesigner
                     topY = nc.Node.GlobalBounds.Y
                     first = False
                 Else
-                    If nc.Node.GlobalBounds.X > 0 Then
+                    If nc.Node.GlobalBounds.Y > 0 Then
                         If nc.Node.GlobalBounds.Y < topY Then
                             topY = nc.Node.GlobalBounds.Y
                         End If
@@ -1367,12 +1368,14 @@ Public Class DialogLayoutDesigner
         mTemplateOptions.Name = lc.CanvasName
 
         Me.TemplateOptions.BackgroundColor = lc.BackgroundColor.ToSystemColor
+        If Me.TemplateOptions.BackgroundColor.A = 255 Then Me.PCacheCanvas1.BackColor = Me.TemplateOptions.BackgroundColor
         If (lc.BackgroundImage.FileName.Length <> 0) Then
             Me.TemplateOptions.BackgroundImage = lc.BackgroundImage.FileName
             'put the picture on the viewer, scaling proportionately and centering the image
             Try
                 Dim bm1 As Bitmap = New Bitmap(mTemplateOptions.BackgroundImage)
                 Dim bmNew As Bitmap = ImageScaler.ResizeImage(PCacheCanvas1.Width, PCacheCanvas1.Height, bm1)
+                bm1.Dispose()
                 PCacheCanvas1.BackgroundImage = bmNew
             Catch ex As Exception
                 MsgBox.Show("Failed to load image.")
@@ -1462,6 +1465,7 @@ Public Class DialogLayoutDesigner
             Try
                 Dim bm1 As Bitmap = New Bitmap(mTemplateOptions.BackgroundImage)
                 Dim bmNew As Bitmap = ImageScaler.ResizeImage(PCacheCanvas1.Width, PCacheCanvas1.Height, bm1)
+                bm1.Dispose()
                 PCacheCanvas1.BackgroundImage = bmNew
             Catch ex As Exception
                 MsgBox.Show("Failed to load image.")
