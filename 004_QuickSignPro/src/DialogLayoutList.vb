@@ -190,6 +190,9 @@ Public Class DialogLayoutList
         ListView1.View = View.LargeIcon
         ' A fresh ImageList is made on every fill, so image indexes restart at 0 along with the
         ' cleared items.
+        If layoutImageList IsNot Nothing Then
+            layoutImageList.Dispose()
+        End If
         layoutImageList = New ImageList
         layoutImageList.ColorDepth = ColorDepth.Depth32Bit
 
