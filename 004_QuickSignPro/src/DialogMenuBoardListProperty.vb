@@ -196,6 +196,8 @@ Public Class DialogMenuBoardListProperty
                 End If
 
             Next
+            ' Auto Width is cleared so the loaded widths are not replaced by even splits.
+            DLG.chkbAutoWidth.Checked = False
             ' A count outside 1 to 4 leaves the current radio selection in place.
             Select Case mlp.numOfCol
                 Case 1
