@@ -72,6 +72,9 @@ Public Class DialogOpenButtonConfig
             ' The entry leaves the list only when ApplyChangesToDB reports success.
             If dt.ApplyChangesToDB(strError) Then
                 ListBox1.Items.Remove(name)
+            Else
+                drCurrent.RejectChanges()
+                MsgBox.Show(Me, strError, "")
             End If
         End If
     End Sub
@@ -88,10 +91,15 @@ Public Class DialogOpenButtonConfig
             Next
             If dt.ApplyChangesToDB(strError) Then
                 ListBox1.Items.Clear()
+            Else
+                For Each drCurrent In dt.Table.Rows
+                    If drCurrent.RowState = DataRowState.Deleted Then drCurrent.RejectChanges()
+                Next
+                MsgBox.Show(Me, strError, "")
+                Exit Sub
             End If
 
-            ' Always closes as Cancel after deleting all, so no configuration is returned, whether
-            ' or not the save succeeded.
+            ' Closes as Cancel after a successful delete-all, so no configuration is returned.
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             Me.Close()
         End If
