@@ -59,7 +59,7 @@ Public Class DialogPlayListEditor
     Private mCreateRowCaption As String = "New Playlist"
     Private mOkayToDeleteCaption As String = "Are you sure you want to delete the selected item(s)?"
     Private mNothingToDeleteCaption As String = MSG_NOTHING_TO_DELETE
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
 
 
     Private mDataManager As DataManagerQS
@@ -724,12 +724,10 @@ Public Class DialogPlayListEditor
                     errText = errText & txt & vbCrLf
                 Next
                 If (errText.Length) Then CodeProject.Dialog.MsgBox.Show(Me, errText, "")
-            Else
-                lstContentMedia.AddMediaRange(miVid)
-
-                lstPlayList.AddMediaRange(miPlay)
-
             End If
+            lstContentMedia.AddMediaRange(miVid)
+
+            lstPlayList.AddMediaRange(miPlay)
             ' Runs after the items are added so that new items follow the radio button currently
             ' checked. Videos is checked by default.
             SetContentMediaFilter()
