@@ -109,7 +109,7 @@ Public Class DialogPlayListProperty
     End Property
 
     Private Sub btnAddFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddFiles.Click
-        Dim mDialog As New OpenFileDialog
+        Using mDialog As New OpenFileDialog
         Dim mFileList As New List(Of String)
 
         mDialog.Multiselect = True
@@ -118,6 +118,7 @@ Public Class DialogPlayListProperty
         For Each pfile As String In mDialog.FileNames
             AddListBoxItem(pfile)
         Next
+        End Using
     End Sub
 
     Private Sub AddListBoxItem(ByVal FullFilePath As String)
