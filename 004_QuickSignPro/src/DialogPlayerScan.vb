@@ -173,10 +173,8 @@ Public Class DialogPlayerScan
                     news_player.MACAddress = macaddress
                     news_player.oldIPAddress = old_player.IPAddress
 
-                    ' The stored record is rewritten with the scanned IP, keeping its name and
-                    ' description. This runs before the missing-player pass reads the stored list.
-                    player_data.UpdatePlayer(macaddress, news_player.PlayerName, newplayer.Ip, old_player.Description)
-
+                    ' The stored record is rewritten with the scanned IP on OK, when the
+                    ' update option is checked.
                     mUpdateWarningList.Add(news_player)
                 End If
 
@@ -192,13 +190,13 @@ Public Class DialogPlayerScan
         'Deal with missing players
         Dim all_players As List(Of PlayerObj) = player_data.GetPlayerObjList
         For Each player_obj As PlayerObj In all_players
-            ' A stored player counts as found only when a scanner MAC equals its MAC in upper
-            ' case, while the lookup above uses lower case.
+            ' A stored player counts as found when a scanner MAC equals its MAC, ignoring
+            ' case, as the lookup above does.
             Dim macaddress As String = player_obj.MACAddress.ToUpper
             'make sure each player was found
             Dim found As Boolean = False
             For Each found_player As Scanner.ScannedPlayer In found_player_nodes
-                If found_player.MAC = macaddress Then
+                If String.Equals(found_player.MAC, macaddress, StringComparison.OrdinalIgnoreCase) Then
                     found = True
                     Exit For
                 End If
@@ -277,6 +275,14 @@ Public Class DialogPlayerScan
         My.Settings.ScanUpdateIps = Me.chkbUpdateIPs.Checked
         My.Settings.Save()
 
+        If Me.chkbUpdateIPs.Checked Then
+            Dim player_data As PlayerDataObj = PlayerDataObj.Instance()
+            For Each upd_player As UpdatedPlayer In mUpdateWarningList
+                Dim old_player As PlayerObj = player_data.GetPlayerObj(upd_player.MACAddress)
+                player_data.UpdatePlayer(upd_player.MACAddress, upd_player.PlayerName, upd_player.newIPAddress, old_player.Description)
+            Next
+        End If
+
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -284,10 +290,10 @@ Public Class DialogPlayerScan
 
     Private Sub btnSetDefaults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetDefaults.Click
         'Set Search Options
-        Me.chkbAddNew.Checked = My.MySettings.Default.Item("ScanAddNew")
-        Me.chkbDeleteMissing.Checked = My.MySettings.Default.Item("ScanDeleteMissing")
-        Me.chkbUpdateIPs.Checked = My.MySettings.Default.Item("ScanUpdateIps")
-        Me.chkbStartup.Checked = My.MySettings.Default.Item("ScanOnStartUp")
+        Me.chkbAddNew.Checked = CBool(My.MySettings.Default.Properties("ScanAddNew").DefaultValue)
+        Me.chkbDeleteMissing.Checked = CBool(My.MySettings.Default.Properties("ScanDeleteMissing").DefaultValue)
+        Me.chkbUpdateIPs.Checked = CBool(My.MySettings.Default.Properties("ScanUpdateIps").DefaultValue)
+        Me.chkbStartup.Checked = CBool(My.MySettings.Default.Properties("ScanOnStartup").DefaultValue)
 
         ' Saved at once, without waiting for OK.
         My.Settings.ScanAddNew = Me.chkbAddNew.Checked
