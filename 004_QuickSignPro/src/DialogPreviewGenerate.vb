@@ -74,7 +74,7 @@ Public Class DialogPreviewGenerate
         Dim pm As PreviewManager = PreviewManager.Instance
         pbCurrentPreview.Image = pm.GetPreview(mDR.Item(11))
         pbNewPreview.Image = pbCurrentPreview.Image
-        FlowLayoutPanel1.Controls.Clear()
+        ClearPreviewBoxes()
         mPreviewSet = 0
         btnGeneratePreviews.Text = "Generate Previews"
         btnGeneratePreviews.Enabled = True
@@ -110,8 +110,23 @@ Public Class DialogPreviewGenerate
 
     Private Sub btnClear_Click(sender As System.Object, e As System.EventArgs) Handles btnClear.Click
         ' The set counter is kept, so the next generation continues with the following set.
-        FlowLayoutPanel1.Controls.Clear()
+        ClearPreviewBoxes()
         btnGeneratePreviews.Enabled = True
+    End Sub
+
+    Private Sub ClearPreviewBoxes()
+        Dim boxes As New List(Of Control)
+        For Each c As Control In FlowLayoutPanel1.Controls
+            boxes.Add(c)
+        Next
+        FlowLayoutPanel1.Controls.Clear()
+        For Each c As Control In boxes
+            Dim pb As PictureBox = TryCast(c, PictureBox)
+            If pb IsNot Nothing AndAlso pb.Image IsNot Nothing AndAlso pb.Image IsNot pbNewPreview.Image Then
+                pb.Image.Dispose()
+            End If
+            c.Dispose()
+        Next
     End Sub
 
     Private Sub pbCurrentPreview_Click(sender As Object, e As System.EventArgs) Handles pbCurrentPreview.Click
