@@ -289,13 +289,13 @@ Public Class DialogRSSFeedMaker
             Dim otherControl As GroupBox
 
 
-            ' The forward scan swaps each selected item with the one above it, so an adjacent
-            ' selected block moves up together. For example, A,B*,C* becomes B,C*,A after one
-            ' pass. The item at index 0 never moves.
+            ' The forward scan swaps each selected item with an unselected one above it, so an
+            ' adjacent selected block moves up together. For example, A,B*,C* becomes B,C*,A after
+            ' one pass. The item at index 0 never moves.
             For idx As Integer = 0 To FlowLayoutPanel1.Controls.Count - 1
                 Dim gbCurrent As GroupBox
                 gbCurrent = FlowLayoutPanel1.Controls.Item(idx)
-                If IsSelected(gbCurrent) AndAlso idx <> 0 Then
+                If IsSelected(gbCurrent) AndAlso idx <> 0 AndAlso Not IsSelected(FlowLayoutPanel1.Controls.Item(idx - 1)) Then
                     Dim idxPrevious = idx - 1
                     selectedGB = FlowLayoutPanel1.Controls.Item(idxPrevious)
                     otherControl = FlowLayoutPanel1.Controls.Item(idx)
@@ -319,7 +319,7 @@ Public Class DialogRSSFeedMaker
             For idx As Integer = FlowLayoutPanel1.Controls.Count - 1 To 0 Step -1
                 Dim gbCurrent As GroupBox
                 gbCurrent = FlowLayoutPanel1.Controls.Item(idx)
-                If IsSelected(gbCurrent) AndAlso idx <> FlowLayoutPanel1.Controls.Count - 1 Then
+                If IsSelected(gbCurrent) AndAlso idx <> FlowLayoutPanel1.Controls.Count - 1 AndAlso Not IsSelected(FlowLayoutPanel1.Controls.Item(idx + 1)) Then
                     Dim idxNext = idx + 1
                     selectedGB = FlowLayoutPanel1.Controls.Item(idxNext)
                     otherControl = FlowLayoutPanel1.Controls.Item(idx)
@@ -490,7 +490,7 @@ Public Class DialogRSSFeedMaker
         End If
         ' As with FillFromXMLString, the existing items survive a failed import because clearing
         ' happens only after the file converts.
-        Me.FlowLayoutPanel1.Controls.Clear()
+        ClearItems()
         Me.tbMainTitle.Text = rssData.Channel.Title
         Dim gb As GroupBox = Nothing
         For Each feedItem As RSSFeedGenerator.RSSItem In rssData.Items
@@ -505,11 +505,18 @@ Public Class DialogRSSFeedMaker
         SelectOne(gb)
     End Sub
 
+    Private Sub ClearItems()
+        ' Disposing a group also removes it from the panel.
+        For idx As Integer = FlowLayoutPanel1.Controls.Count - 1 To 0 Step -1
+            FlowLayoutPanel1.Controls.Item(idx).Dispose()
+        Next
+    End Sub
+
     Public Sub FillFromXMLString(ByVal xmlString As String)
         Dim errMsg As String = ""
 
         If xmlString = "" Then
-            Me.FlowLayoutPanel1.Controls.Clear()
+            ClearItems()
             Me.tbMainTitle.Text = ""
             Exit Sub
         End If
@@ -522,7 +529,7 @@ Public Class DialogRSSFeedMaker
         End If
         ' The panel is cleared only after a successful parse, so a failed load keeps the current
         ' title and items.
-        Me.FlowLayoutPanel1.Controls.Clear()
+        ClearItems()
         Me.tbMainTitle.Text = rssData.Channel.Title
         Dim gb As GroupBox = Nothing
         For Each feedItem As RSSFeedGenerator.RSSItem In rssData.Items
@@ -567,6 +574,7 @@ Public Class DialogRSSFeedMaker
     ''' </summary>
     Public Shared Function Edit(ByVal InputValue As RSS_XMLString, ByVal Title As String) As RSS_XMLString
         Form.Text = Title
+        Form.FillFromXMLString("")
         Form.FillFromXMLString(InputValue.Value)
 
         Dim result As DialogResult
