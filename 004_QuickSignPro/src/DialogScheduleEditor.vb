@@ -251,7 +251,7 @@ Public Class DialogScheduleEditor
             Next
             If bNotFound Then
                 CodeProject.Dialog.MsgBox.Show("Default playlist not found: " & wlp.default_pl, "")
-                cbDefaultLayout.SelectedIndex = 0
+                cbDefaultPL.SelectedIndex = 0
             End If
         End If
 
@@ -476,7 +476,7 @@ Public Class DialogScheduleEditor
         End Set
     End Property
 
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
     Public Property NothingToEditCaption As String
         Get
             Return mNothingToEditCaption
