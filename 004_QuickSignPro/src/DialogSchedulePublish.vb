@@ -98,8 +98,12 @@ Public Class DialogSchedulePublish
         End If
 
         Dim di As New System.IO.DirectoryInfo(fd.SelectedPath)
-        Dim files As System.IO.FileInfo() = di.GetFiles("*.*", System.IO.SearchOption.AllDirectories)
-        If (files.Length <> 0) Then
+        Dim files As System.IO.FileInfo() = Nothing
+        Try
+            files = di.GetFiles("*.*", System.IO.SearchOption.AllDirectories)
+        Catch ex As UnauthorizedAccessException
+        End Try
+        If (IsNothing(files) OrElse files.Length <> 0) Then
             Dim msgres As DialogResult = CodeProject.Dialog.MsgBox.Show(Me, "Warning! Destination contains files. Some files may be overwritten.", _
                        "", MessageBoxButtons.OKCancel)
             If (msgres = DialogResult.Cancel) Then
@@ -330,6 +334,20 @@ Public Class DialogSchedulePublish
                     errList.Add(String.Format("Unable to copy {0} ", img))
                 End Try
             Next
+        End If
+
+        If (errList.Count <> 0) Then
+            EnableItems(True)
+
+            Dim imgMsg As String = ""
+            For Each s As String In errList
+                imgMsg &= s
+                imgMsg &= vbCrLf
+            Next
+
+            DialogLongMessage.SetTitleAndMessage("Publish error!", imgMsg)
+            DialogLongMessage.ShowDialog()
+            Return
         End If
 
         IsCanceled()
