@@ -70,11 +70,12 @@ Public Class DialogSelectLayout
             ' Subfolders are searched too; a missing templates folder throws here and closes the
             ' dialog.
             Dim fis As FileInfo() = di1.GetFiles("*.xml", SearchOption.AllDirectories)
-            AddLayoutsToListView(fis, False, True)
+            AddLayoutsToListView(fis, False, False)
             mbInitialized = True
         Catch ex As Exception
             CodeProject.Dialog.MsgBox.Show(Me, "Error reading layout files!", "")
             Me.Close()
+            Return
         End Try
 
         'Read files from MyLayouts folder
