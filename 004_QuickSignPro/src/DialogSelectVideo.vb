@@ -60,6 +60,7 @@ Public Class DialogSelectVideo
     Private mbInitialized As Boolean = False
 
     Private layoutImageList As ImageList
+    Private layoutThumbnails As New List(Of Bitmap)
 
     ''' <summary>
     ''' OK closes even with nothing selected, so SelectedVideo can return Nothing.
@@ -78,6 +79,8 @@ Public Class DialogSelectVideo
         ListView1.View = View.Tile
         ListView1.TileSize = New System.Drawing.Size(300, 100)
 
+        ' Load runs on every ShowDialog, so the previous fill is released first.
+        ReleaseThumbnails()
         layoutImageList = New ImageList()
         layoutImageList.ColorDepth = ColorDepth.Depth32Bit
         ' Keep equal to the size passed to MakeListViewCompatibleImage below, or the list rescales
@@ -107,7 +110,9 @@ Public Class DialogSelectVideo
             mtr.Duration = row.Item(12)
             Dim listItem As ListViewItem
 
-            layoutImageList.Images.Add(MakeListViewCompatibleImage(100, 66, pvi, Color.Black))
+            Dim thumb As Bitmap = MakeListViewCompatibleImage(100, 66, pvi, Color.Black)
+            layoutThumbnails.Add(thumb)
+            layoutImageList.Images.Add(thumb)
 
             ' Count - 1 is the thumbnail just added, so each item gets its own image; the image
             ' must be added before the item is created.
@@ -139,6 +144,14 @@ Public Class DialogSelectVideo
         End If
 
     End Function
+
+    Private Sub ReleaseThumbnails() Handles Me.Disposed
+        If layoutImageList IsNot Nothing Then layoutImageList.Dispose()
+        For Each thumb As Bitmap In layoutThumbnails
+            thumb.Dispose()
+        Next
+        layoutThumbnails.Clear()
+    End Sub
 
     ''Creates a thumbnail image for a ListView item using graphics panel class
     Private Function MakeListViewCompatibleImage(ByVal width As Integer, ByVal height As Integer, ByVal img As Bitmap, ByVal bkcolor As Color) As Bitmap
