@@ -125,6 +125,8 @@ Public Class DialogSetVideoOutput
         mAllowClose = True
 
         If Not m_bMultiMode Then
+            ' Multi-player mode turns the read-modulator button off on this reused form.
+            btnGetModulatorSettings.Enabled = True
             Dim pdo As PlayerDataObj = PlayerDataObj.Instance
             Dim players As List(Of PlayerObj) = pdo.GetPlayerObjList
 
@@ -153,9 +155,10 @@ Public Class DialogSetVideoOutput
             'multi player mode
             cbPlayer.Text = "<selected players>"
             ' In multi-player mode there is no single player to read from, so the player list and
-            ' the read button stay off.
+            ' the read buttons stay off.
             cbPlayer.Enabled = False
             btnGetCurrent.Enabled = False
+            btnGetModulatorSettings.Enabled = False
             lblCurrentVideo.Enabled = False
         End If
         If rbCustom.Checked Then
@@ -338,9 +341,13 @@ Public Class DialogSetVideoOutput
         Dim pi As PlayerItem = CType(cbPlayer.SelectedItem, PlayerItem)
         Dim rd As New TNETLoader.ResolutionData()
         rd.NewResolution = ri.Value
-        ' Only the currently selected player is sent, as a one-item list.
+        ' In single mode only the currently selected player is sent, as a one-item list.
         Dim pl As New List(Of PlayerObj)
-        pl.Add(pi.PlayerObject)
+        If m_bMultiMode Then
+            pl.AddRange(m_players)
+        Else
+            pl.Add(pi.PlayerObject)
+        End If
         rd.players = pl
         rd.bReboot = False
         tl.PerformAction("SET_RESOLUTION", rd)
@@ -486,7 +493,7 @@ Public Class DialogSetVideoOutput
     Public Sub SetCurrentRes(ByVal res As Integer)
         txtCurrentRes.Text = GetResolutionText(res)
         Dim pi As PlayerItem = CType(cbPlayer.SelectedItem, PlayerItem)
-        pi.CurrentRes = txtCurrentRes.Text
+        If pi IsNot Nothing Then pi.CurrentRes = txtCurrentRes.Text
     End Sub
 
     ''' <summary>
@@ -579,7 +586,11 @@ Public Class DialogSetVideoOutput
         Dim pi As PlayerItem = CType(cbPlayer.SelectedItem, PlayerItem)
         Dim am As New TNETLoader.args_set_modulator
         Dim players As New List(Of PlayerObj)
-        players.Add(pi.PlayerObject)
+        If m_bMultiMode Then
+            players.AddRange(m_players)
+        Else
+            players.Add(pi.PlayerObject)
+        End If
         am.players = players
         ' When the modulator is disabled, modulatorChannel is left unset.
         If rbModulatorDisabled.Checked Then
