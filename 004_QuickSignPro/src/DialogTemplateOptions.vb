@@ -16,8 +16,8 @@ Public Class DialogTemplateOptions
         ' BaseDirectory normally ends with a backslash, so the relative template path is appended
         ' without a separator.
         path = path + "templates\template0000.html"
-        ' FileMode.Open throws when the template file is missing.
-        Dim fs As New System.IO.FileStream(path, System.IO.FileMode.Open)
+        ' ReadAllBytes throws when the template file is missing.
+        Dim fs As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(path))
         Me.WebBrowser1.DocumentStream = fs
     End Sub
 End Class
