@@ -118,9 +118,15 @@ Public Class DialogUSBLoader
         If result = Windows.Forms.DialogResult.OK Then
             ' see if empty
             Dim di As New DirectoryInfo(fbd.SelectedPath)
-            ' Searches all subfolders, so a file anywhere under the folder triggers the warning.
+            ' Searches all subfolders, so a file anywhere under the folder triggers the warning;
+            ' when a subfolder cannot be read, only the top folder is searched.
             ' Files with matching names are overwritten.
-            Dim rgFiles = di.GetFiles("*.*", SearchOption.AllDirectories)
+            Dim rgFiles As FileInfo()
+            Try
+                rgFiles = di.GetFiles("*.*", SearchOption.AllDirectories)
+            Catch ex As UnauthorizedAccessException
+                rgFiles = di.GetFiles("*.*", SearchOption.TopDirectoryOnly)
+            End Try
             If rgFiles.Length Then
                 Dim dr As DialogResult
                 dr = CodeProject.Dialog.MsgBox.Show(Me, "Warning! Destination contains files. Some files may be overwritten.", "", MessageBoxButtons.OKCancel)
@@ -149,6 +155,12 @@ Public Class DialogUSBLoader
         templatename = GetPLNameFromFriendlyName(cboxTemplate.Text)
         plinfo = Main.DataManager.DataTablePlaylistInfo
         plrow = plinfo.Table.Rows.Find(plname)
+        For Each r As DataRow In plinfo.Table.Rows
+            If MakeFriendlyPLName(plinfo, r) = cboxPlaylist.Text Then
+                plrow = r
+                Exit For
+            End If
+        Next
         'check then add selected items
         Dim playlistText As String
         ' Stays empty when the row or its text is missing; the worker then copies no media and
@@ -216,6 +228,13 @@ Public Class DialogUSBLoader
             templateinfo = Main.DataManager.DataTableTemplateInfo
             Dim templaterow As DataRow
             templaterow = templateinfo.Table.Rows.Find(templatename)
+            For Each r As DataRow In templateinfo.Table.Rows
+                If MakeFriendlyLayoutName(templateinfo, r) = cboxTemplate.Text Then
+                    templaterow = r
+                    templatename = templateinfo.GetData(r, 0, "?")
+                    Exit For
+                End If
+            Next
             If Not IsNothing(templaterow) Then
                 Dim templateText As String
                 templateText = templateinfo.GetData(templaterow, 2, "")
@@ -385,7 +404,7 @@ Public Class DialogUSBLoader
             End If
             Dim website As New MP500Website(0, 0, 1024, 768, wx, hx, "h2")
             If website.GenerateWebSite(lcanvas, WebsiteUtil.WebSafeName(lcanvas.CanvasName), dest, lcanvas.CanvasName, errConfig) = False Then
-                MessageBox.Show("Failed to create Website: " & errConfig)
+                errList.Add("Failed to create Website: " & errConfig)
             End If
 
             'OK, now create a Browser playlist
