@@ -59,9 +59,8 @@ Public Class FileCopier
     End Sub
 
     Private Function IsCanceled() As Boolean
-        Dim foo As Long = m_bCancel
+        Dim foo As Long = Thread.VolatileRead(m_bCancel)
         Dim local As Long = Interlocked.Read(foo)
-        m_bCancel = foo
 
         If local <> 0 Then Return True
 
@@ -117,10 +116,12 @@ Public Class FileCopier
             Dim copy_to_fname As String = Path.GetFileName(cur_dest_file)
 
             Dim bytes_copied_file As Long = 0
+            Dim fsSrc As FileStream = Nothing
+            Dim fsDest As FileStream = Nothing
 
             Try
-                Dim fsSrc As New FileStream(cur_src_file, FileMode.Open)
-                Dim fsDest As New FileStream(cur_dest_file, FileMode.Create)
+                fsSrc = New FileStream(cur_src_file, FileMode.Open)
+                fsDest = New FileStream(cur_dest_file, FileMode.Create)
 
                 Dim fsLen As Long = fsSrc.Length
 
@@ -155,6 +156,9 @@ Public Class FileCopier
             Catch e As Exception
                 errlist.Add("Failed to copy, " & cur_src_file & " to " & cur_dest_file)
                 Continue For
+            Finally
+                If fsDest IsNot Nothing Then fsDest.Close()
+                If fsSrc IsNot Nothing Then fsSrc.Close()
             End Try
 
             If (IsCanceled()) Then
