@@ -215,6 +215,7 @@ Public Class LayoutStyles
         pair = New KeyValuePair(Of String, Object)("Update Minutes", 60)
         pList.Add(pair)
         pair = New KeyValuePair(Of String, Object)("User Defined Main Title", "")
+        pList.Add(pair)
 
 
         'MENU BOARD
