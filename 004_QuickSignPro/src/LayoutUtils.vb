@@ -210,7 +210,7 @@ Public Class LayoutUtils
 
           'Write out the .XML file
           Dim sError As String = ""
-          Dim newFilePath As String = fiPath.Replace(".xm_", ".xml")
+          Dim newFilePath As String = Microsoft.VisualBasic.Strings.Replace(fiPath, ".xm_", ".xml", 1, -1, CompareMethod.Text)
           ' The source is deleted only after the .xml is written. A failed write leaves it to be
           ' retried on the next run, and a converted file is not found again.
           If RenvoRo.FileUtils.StringToFile(sNewFile, newFilePath, sError) Then
