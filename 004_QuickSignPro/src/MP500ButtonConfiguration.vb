@@ -129,7 +129,7 @@ Public Class MP500ButtonConfiguration
                     ini &= "tuner," & channel & "," & duration
 
                     ' The loop branch below would add the same mode line again.
-                    If duration = 0 AndAlso playMode <> "loop" Then 'dont add mode=1 if already loop
+                    If duration.Length <> 0 AndAlso duration = 0 AndAlso playMode <> "loop" Then 'dont add mode=1 if already loop
                         ini &= vbCrLf
                         ini &= "mode" & i + 1 & "=1"
                     End If
