@@ -73,6 +73,7 @@ Public Class MPlayerPreviewer
         Dim MplayerDirectory As String
         Dim relativeImageFolder As String
 
+        If String.IsNullOrEmpty(mPlayerPath) Then Return ""
         MplayerDirectory = Path.GetDirectoryName(mPlayerPath)
         relativeImageFolder = relativePathTo(MplayerDirectory, OutDir)
         ' Identical directories give an empty relative path, and "." keeps the outdir option from
@@ -96,8 +97,8 @@ Public Class MPlayerPreviewer
             m_mPlayerProcess.Start()
 
             'Standard output is redirected, if the output is large we could have a deadlock when the output buffer gets filled
-            'To prevent any issues I will read the output of the process before the WaitForExit.
-            mPlayerOutput = m_mPlayerProcess.StandardOutput.ReadToEnd()
+            'To prevent any issues I will start reading the output of the process before the WaitForExit.
+            Dim outputReader = m_mPlayerProcess.StandardOutput.ReadToEndAsync()
 
             'Never wait longer than 10 seconds for the process to finish and exit safely
             If Not (m_mPlayerProcess.WaitForExit(10000)) Then
@@ -107,6 +108,7 @@ Public Class MPlayerPreviewer
                     m_mPlayerProcess.Kill()
                 End If
             End If
+            mPlayerOutput = outputReader.Result
         End If
 
         Return mPlayerOutput
