@@ -1198,6 +1198,7 @@ Public Class Main
     Public Sub PlaylistEditRow(ByVal dr As DataRow)
         Dim pe As New DialogPlayListEditor2(Me.DataManager, dr)
         Dim dlgRes As DialogResult = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent PlaylistInfoTableChanged()
@@ -1209,6 +1210,7 @@ Public Class Main
         ' always leads to new row
         Dim pe As New DialogPlayListEditor2(Me.DataManager)
         Dim dlgRes As DialogResult = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent PlaylistInfoTableChanged()
@@ -1233,6 +1235,7 @@ Public Class Main
     Public Sub TemplateEditRow(ByVal dr As DataRow)
         Dim pe As DialogLayoutEditor = New DialogLayoutEditor(Me.DataManager, dr)
         Dim dlgRes As DialogResult = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent TemplateInfoTableChanged()
@@ -1271,6 +1274,7 @@ Public Class Main
 
         pe = New DialogLayoutEditor(Me.DataManager, lcanvas)
         dlgRes = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent TemplateInfoTableChanged()
@@ -1575,6 +1579,7 @@ Public Class Main
 
         Dim ce As New DialogChannelEditor(Me.DataManager, dr)
         Dim dlgRes As DialogResult = ce.ShowDialog()
+        ce.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             RaiseEvent ChannelInfoTableChanged()
         End If
@@ -1585,6 +1590,7 @@ Public Class Main
         ' always leads to new row
         Dim ce As New DialogChannelEditor(Me.DataManager)
         Dim dlgRes As DialogResult = ce.ShowDialog()
+        ce.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             RaiseEvent ChannelInfoTableChanged()
         End If
@@ -1880,6 +1886,7 @@ Public Class Main
         ' reload tree view plus show if a new player has been created.
         If selectMAC.Length Then
             MsgBox.Show(Me, "Successfully added player " & pname)
+            PlayerStatusObj.Instance.AddPlayer(selectMAC)
             PopulateTreeView()
             SelectTreeNode(selectMAC)
             ReloadIdleStatusMonitor()
@@ -1937,6 +1944,7 @@ Public Class Main
     Public Sub ScheduleEditRow(ByVal dr As DataRow)
         Dim pe As New DialogScheduleEditor(Me.DataManager, dr)
         Dim dlgRes As DialogResult = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent ScheduleInfoTableChanged()
@@ -1947,6 +1955,7 @@ Public Class Main
     Public Sub ScheduleNewRow()
         Dim pe As New DialogScheduleEditor(Me.DataManager)
         Dim dlgRes As DialogResult = pe.ShowDialog()
+        pe.Dispose()
         If (dlgRes = Windows.Forms.DialogResult.OK) Then
             UpdateMainView()
             RaiseEvent ScheduleInfoTableChanged()
