@@ -125,6 +125,7 @@ Public Class PlayerDataObj
             MsgBox.Show(My.Forms.Main, "database error!", "")
             ' RejectChanges undoes every pending change in the table, not only this row.
             dm.DataTablePlayerInfo.Table.RejectChanges()
+            Return False
         End If
         Return True
 
