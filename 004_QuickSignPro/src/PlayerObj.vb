@@ -51,8 +51,8 @@ Public Class PlayerObj
         dtPlayerInfo = New DTPlayerInfo
 
         m_PlayerName = CType(dtPlayerInfo.GetData(row, 3, ""), String)
-        ' The IP is read without GetData, so a null column 1 makes this cast throw.
-        m_IpAddress = CType(row.Item(1), String)
+        ' The IP is read through GetData, like the other columns.
+        m_IpAddress = CType(dtPlayerInfo.GetData(row, 1, ""), String)
 
         ss = CType(dtPlayerInfo.GetData(row, 11, ""), String) ' playlist xml
         m_PLObj = PlayListObj.DeSerialize(ss)
