@@ -266,8 +266,9 @@ Public Class PreviewManager
         Return PrevList
     End Function
     ''' <summary>
-    ''' Ticks count 100 ns, so dividing by 100000 gives 10 ms steps, and two calls within the same
-    ''' 10 ms return the same name. Example: 2,600,000 ticks becomes 26, giving "pv1a.jpg". CLng
+    ''' Ticks count 100 ns, so dividing by 100000 gives 10 ms steps, and a call that lands on or
+    ''' before the step of the previous call moves past that step, so names do not repeat within a
+    ''' run. Example: 2,600,000 ticks becomes 26, giving "pv1a.jpg". CLng
     ''' rounds rather than truncates. The "pv" prefix must stay in step with the "pv*.jpg" filter
     ''' that Cleanup uses.
     ''' </summary>
@@ -275,7 +276,10 @@ Public Class PreviewManager
         Dim NewName As String = ""
         Dim cDat As Date = Now
         Dim nDat As Long = cDat.Ticks
+        Static lastStep As Long = 0
         nDat = CLng(nDat / 100000)
+        If nDat <= lastStep Then nDat = lastStep + 1
+        lastStep = nDat
         Dim NewHex As String = String.Format("{0:x}", nDat)
         NewName = "pv" & NewHex & ".jpg"
         Return NewName
@@ -501,6 +505,7 @@ Public Class PreviewManager
             g.FillRectangle(Brushes.White, 0, 0, lnNewWidth, lnNewHeight)
             'Copy the old image to the new (resized)
             g.DrawImage(loBMP, 0, 0, lnNewWidth, lnNewHeight)
+            g.Dispose()
 
             'Cleanup
             loBMP.Dispose()
@@ -567,6 +572,7 @@ Public Class PreviewManager
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        gr_dest.Dispose()
         Return bm_dest
     End Function
     ' Generate the preview from a pre-created bitmap, assigning a unique file name stored in the Previews sub-directory
