@@ -53,7 +53,7 @@ Public Class PropNCLayoutPanel
 
     <ComponentModel.Category("Layout Attributes")> _
         <ComponentModel.TypeConverter(GetType(PanelTypeList))> _
-    <ComponentModel.DefaultValue("<not specified")> _
+    <ComponentModel.DefaultValue("<not specified>")> _
      <ComponentModel.DisplayName("Default Panel Type")> _
    <ComponentModel.Description("Panel type name.")> _
     Public Property PanelType() As String
