@@ -42,7 +42,7 @@ Public Class PropNCMediaPlayer
 
     <System.ComponentModel.TypeConverter(GetType(PLList))> _
     <System.ComponentModel.Category("Playlist")> _
-   <System.ComponentModel.DefaultValue("H2")> _
+   <System.ComponentModel.DefaultValue("H1")> _
      <System.ComponentModel.DisplayName("Playlist Name")> _
     <System.ComponentModel.Description("MP500 playlist name.")> _
     Public Property PlaylistName() As String
