@@ -46,7 +46,7 @@ Public Class PropNCVideoZone
     ''' <summary>
     ''' ReadOnly only stops editing in the grid; the setter still works from code.
     ''' </summary>
-    <[ReadOnly](True), DefaultValue("<not specified"), DisplayName("Panel Type"), Category("Layout Attributes"), Description("Panel type name.")> _
+    <[ReadOnly](True), DefaultValue("Video"), DisplayName("Panel Type"), Category("Layout Attributes"), Description("Panel type name.")> _
     Public Property PanelType() As String
         Get
             Return Me.GetProperty("Panel Type")
