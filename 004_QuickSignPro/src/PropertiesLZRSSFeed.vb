@@ -743,6 +743,14 @@ Public Class PropertiesLZRSSFeed
     End Function
 
     ''' <summary>
+    ''' Found by name by the property grid for OverallTextPadding.
+    ''' </summary>
+    ''' <returns></returns>
+    Private Function ShouldSerializeOverallTextPadding() As Boolean
+        Return ShouldSerializeTextPadding()
+    End Function
+
+    ''' <summary>
     ''' Checks if background image padding is default
     ''' </summary>
     ''' <returns></returns>
