@@ -42,7 +42,7 @@ Public Class RSSFeedGenerator
 		'Write data to stream
 		Dim nowUtc = DateTime.UtcNow
 		' RSS 2.0 date format in UTC. Every item gets this same generation time as its pubDate.
-		strDs = nowUtc.ToString("ddd, d MMM yyyy HH:mm:ss +0000")
+		strDs = nowUtc.ToString("ddd, d MMM yyyy HH:mm:ss +0000", System.Globalization.CultureInfo.InvariantCulture)
 		Dim doc As XmlTextWriter = New XmlTextWriter(output, System.Text.Encoding.ASCII)
 		doc.Formatting = Formatting.Indented
 
@@ -86,13 +86,14 @@ Public Class RSSFeedGenerator
 		Dim oRetDs As Boolean = True
 		Dim ds As New DataSet
 		Try
-			Dim oStreamRead As New StreamReader(filename)
-			Dim oReadXML As New XmlTextReader(oStreamRead)
-			' External DTDs and entities are not fetched while reading.
-			oReadXML.XmlResolver = Nothing
-			ds.ReadXml(oReadXML)
-			oReadXML.Close()
-			oStreamRead.Close()
+			Using oStreamRead As New StreamReader(filename)
+				Dim oReadXML As New XmlTextReader(oStreamRead)
+				' External DTDs and entities are not fetched while reading.
+				oReadXML.XmlResolver = Nothing
+				ds.ReadXml(oReadXML)
+				oReadXML.Close()
+				oStreamRead.Close()
+			End Using
 		Catch myEx As Exception
 			errmsg = myEx.Message
 			oRetDs = False
@@ -105,8 +106,8 @@ Public Class RSSFeedGenerator
 					Dim ind_description As Integer = dt.Columns.IndexOf("description")
 					For Each dr As DataRow In dt.Rows
 						Dim ri As New RSSItem
-						If ind_title <> -1 Then ri.TitleText = dr(ind_title)
-						If ind_description <> -1 Then ri.DescriptionText = dr(ind_description)
+						If ind_title <> -1 Then ri.TitleText = dr(ind_title).ToString()
+						If ind_description <> -1 Then ri.DescriptionText = dr(ind_description).ToString()
 						rdObj.Items.Add(ri)
 					Next
 				Case "channel"
