@@ -71,6 +71,7 @@ Public Class Scanner
 			Dim buff() As Byte = snmp.Make2CPacket("1.3.6.1.4.1.27276.3.1.8.0")
 			Dim s = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
 			s.EnableBroadcast = True
+			s.Close()
 			Dim dEP As Net.IPAddress = CalculateBroadcastIP(ipv4)
 			' Several local addresses can share a subnet, so each broadcast address is queried
 			' only once.
@@ -78,7 +79,7 @@ Public Class Scanner
 
 			Else
 				usedBroadcasts.Add(dEP.ToString)
-				Dim uS As UdpClient
+				Dim uS As UdpClient = Nothing
 				Try
 					Dim destEndPoint = New IPEndPoint(dEP, 161)
 					uS = New UdpClient()
@@ -90,6 +91,7 @@ Public Class Scanner
 				Catch ex As Exception
 					' Returns the players gathered from subnets already scanned, not an empty
 					' result.
+					If uS IsNot Nothing Then uS.Close()
 					CodeProject.Dialog.MsgBox.Show(My.Forms.Main, "Network Error: " & ex.Message, "")
 					Return l.ToArray
 				End Try
