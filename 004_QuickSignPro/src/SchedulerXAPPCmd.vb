@@ -17,19 +17,20 @@ Public Class SchedulerXAPPCmd
       ' On any exception this returns False and errmsg holds only the exception type name;
       ' resultMsg is left as it was.
       Dim ret As Boolean = True
+      Dim client As System.Net.Sockets.TcpClient = Nothing
       Try
          ' Create a TcpClient.
          ' Note, for this client to work you need to have a TcpServer 
          ' connected to the same address as specified by the server, port
          ' combination.
-         Dim client As New System.Net.Sockets.TcpClient(server, port)
+         client = New System.Net.Sockets.TcpClient(server, port)
 
          ' Jan 20, 2010
          ' TcpClient will just wait if the network is not connected.
          ' You don't get any exceptions.  This allows you to request
          ' a file update even when the network is not connected.
          ' Set the receive timeout so then we don't hang forever
-         client.ReceiveTimeout = 5    ' milleseconds
+         client.ReceiveTimeout = 5000    ' milleseconds
 
          ' Translate the passed message into ASCII and store it as a Byte array.
          Dim data As [Byte]() = System.Text.Encoding.ASCII.GetBytes(message)
@@ -70,6 +71,8 @@ Public Class SchedulerXAPPCmd
       Catch e As Exception
          ret = False
          errmsg = "Unknown Exception"
+      Finally
+         If client IsNot Nothing Then client.Close()
       End Try
 
       Return ret
@@ -84,12 +87,13 @@ Public Class SchedulerXAPPCmd
    ''' <param name="port">port</param>
    Public Shared Sub SendOLDTCPCommand(ByVal server As String, ByVal message As String, Optional ByVal port As Integer = 12888)
       ' Errors go only to the console; the caller gets no result or error text.
+      Dim client As System.Net.Sockets.TcpClient = Nothing
       Try
          ' Create a TcpClient.
          ' Note, for this client to work you need to have a TcpServer 
          ' connected to the same address as specified by the server, port
          ' combination.
-         Dim client As New System.Net.Sockets.TcpClient(server, port)
+         client = New System.Net.Sockets.TcpClient(server, port)
 
          ' Jan 20, 2010
          ' TcpClient will just wait if the network is not connected.
@@ -130,10 +134,9 @@ Public Class SchedulerXAPPCmd
          Console.WriteLine("SocketException: {0}", e)
       Catch e As Exception
          Console.WriteLine("Exception: {0}", e)
+      Finally
+         If client IsNot Nothing Then client.Close()
       End Try
-
-      Console.WriteLine(ControlChars.Cr + " Press Enter to continue...")
-      Console.Read()
 
    End Sub
 
@@ -216,6 +219,7 @@ Public Class SchedulerXAPPCmd
          End While
       Catch ex As Exception
          ret = False
+         ErrorMsg = ex.Message
       Finally
          ' The socket is closed on both success and failure; the Parse and Send calls above sit
          ' outside this Try.
