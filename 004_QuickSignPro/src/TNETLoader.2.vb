@@ -557,8 +557,8 @@ Partial Public Class TNETLoader
 
     ''' <summary>
     ''' Each queued SNMP command adds its handler to the one shared SNMPResultEvent and removes it
-    ''' only after that command runs. While several are pending, every added handler receives each
-    ''' result.
+    ''' only after that command runs. Each result is delivered only to the handler of the command
+    ''' that produced it.
     ''' </summary>
     Public Sub SNMPGetCommand(ByVal IPAddress As String, ByVal Port As Integer, ByVal snmpOID As String, ByVal Handler As SNMPResultEventHandler)
         Dim parms As New SNMPCommandParms
@@ -599,21 +599,21 @@ Partial Public Class TNETLoader
     ''' error.
     ''' </summary>
     Private Sub RunSNMPGetCommand(ByVal parms As SNMPCommandParms)
-        Dim result As SNMPResult = Commander.SNMP.SNMPGet(parms.OIDstr, parms.IPAddress, 161, "public")
+        Dim result As SNMPResult = Commander.SNMP.SNMPGet(parms.OIDstr, parms.IPAddress, parms.Port, "public")
         If result.snmpError Then
-            RaiseEvent SNMPResultEvent(True, result.resultMessage)
+            parms.callerHandler.Invoke(True, result.resultMessage)
         Else
-            RaiseEvent SNMPResultEvent(False, result.resultMessage)
+            parms.callerHandler.Invoke(False, result.resultMessage)
         End If
         RemoveHandler SNMPResultEvent, parms.callerHandler
     End Sub
 
     Private Sub RunSNMPSetCommand(ByVal parms As SNMPCommandParms)
-        Dim result As SNMPResult = Commander.SNMP.SNMPSet(parms.OIDstr, parms.IPAddress, 161, "public", parms.SetValue, parms.snmptype)
+        Dim result As SNMPResult = Commander.SNMP.SNMPSet(parms.OIDstr, parms.IPAddress, parms.Port, "public", parms.SetValue, parms.snmptype)
         If result.snmpError Then
-            RaiseEvent SNMPResultEvent(True, result.resultMessage)
+            parms.callerHandler.Invoke(True, result.resultMessage)
         Else
-            RaiseEvent SNMPResultEvent(False, result.resultMessage)
+            parms.callerHandler.Invoke(False, result.resultMessage)
         End If
         RemoveHandler SNMPResultEvent, parms.callerHandler
     End Sub
@@ -688,7 +688,7 @@ Partial Public Class TNETLoader
                                 RaiseTLEvent(TLEventType.ETError, p, "Failed to get defaultStartupItem, " & cr.resultMessage)
                                 errorCount += 1
                             Else
-                                startupItem = cr.resultMessage
+                                startupItem = SNMPDeQuote(cr.resultMessage)
                                 RaiseTLEvent(TLEventType.ETMessage, p, "Starting playback ...")
                                 ' Layer 0 is made active first, then after half a second the
                                 ' startup item is played on it.
