@@ -85,7 +85,7 @@ Partial Public Class TNETLoader
 
                     ' Steps advance at most one per poll. The first poll only logs, state 7 must
                     ' then be seen to mark the start, and once in "Formatting" only state B ends
-                    ' the loop. A B seen before state 7 does not end the loop.
+                    ' the loop. A B seen while still waiting also ends the loop.
                     Select Case msg
                         Case "Format Wait for Begin"
                             RaiseTLEvent(TLEventType.ETMessage, Nothing, "Waiting for format to start: code(" & code & ")")
@@ -94,6 +94,8 @@ Partial Public Class TNETLoader
                             RaiseTLEvent(TLEventType.ETMessage, Nothing, "Still waiting for format to start: code(" & code & ")")
                             If state = "7"c Then
                                 msg = "Format Started"
+                            ElseIf state = "B"c Then
+                                Exit Do
                             End If
                         Case "Format Started"
                             RaiseTLEvent(TLEventType.ETMessage, Nothing, "Format started: code(" & code & ")")
@@ -131,7 +133,7 @@ Partial Public Class TNETLoader
                 StopHttpServer()
             Else
                 StopHttpServer()
-                RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Failed to load system files!", New CompleteStatus(hadError, False))
+                RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Failed to load system files!", New CompleteStatus(1, False))
             End If
         Else
             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Format operation completed successfully", New CompleteStatus(0, False))
@@ -370,7 +372,7 @@ Partial Public Class TNETLoader
                             'do nothing just keep waiting
 
                         Case 1
-                            ' Only codes 1 and 242 to 244 make this function return True, which
+                            ' Only codes 1, 240 and 242 to 244 make this function return True, which
                             ' places the player in burningPlayers; every other exit returns False.
                             possibleDownload = True
                             mustQuit = True
@@ -393,6 +395,7 @@ Partial Public Class TNETLoader
                         Case 240
                             RaiseTLEvent(TLEventType.ETMessage, p, "Firmware/software successful")
                             mustQuit = True
+                            possibleDownload = True
                         Case 241 'try again ..
                             'download started, but not necessarily completed
                             FailCount = 6
@@ -460,7 +463,10 @@ Partial Public Class TNETLoader
 
         ' Stretches the 1x1 bitmap to 800x600, and the Clear below paints the whole frame black.
         ' The text is drawn white at the top-left corner.
-        objBmpImage = New Bitmap(objBmpImage, 800, 600)
+        Dim objTmpImage As Bitmap = objBmpImage
+        objBmpImage = New Bitmap(objTmpImage, 800, 600)
+        objGraphics.Dispose()
+        objTmpImage.Dispose()
         ' Create a graphics object to draw the text.
         objGraphics = Graphics.FromImage(objBmpImage)
 
@@ -469,10 +475,14 @@ Partial Public Class TNETLoader
         objGraphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         objGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
-        objGraphics.DrawString(sImageText, objFont, New SolidBrush(Color.White), 0, 0)
+        Dim objBrush As New SolidBrush(Color.White)
+        objGraphics.DrawString(sImageText, objFont, objBrush, 0, 0)
 
         ' Flush all graphics changes to the bitmap.
         objGraphics.Flush()
+        objBrush.Dispose()
+        objGraphics.Dispose()
+        objFont.Dispose()
 
         ' Return the bitmap.
         Return objBmpImage
