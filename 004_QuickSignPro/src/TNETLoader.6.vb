@@ -115,6 +115,7 @@ Partial Public Class TNETLoader
 
             If (pr.snmpError) Then
                 RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set fileTypeIndex")
+                iNumErrors = 1
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Disable 6 button interface failed!", New CompleteStatus(iNumErrors, False))
                 Exit Sub
             End If
@@ -124,6 +125,7 @@ Partial Public Class TNETLoader
 
             If (pr.snmpError) Then
                 RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set deleteBrowserFile" & vbCrLf)
+                iNumErrors = 1
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Disable 6 button interface failed!", New CompleteStatus(iNumErrors, False))
                 Exit Sub
             End If
@@ -349,6 +351,7 @@ Partial Public Class TNETLoader
                         Catch ex
                             RaiseTLErrorEvent(cfg.player, "ERROR: Failed to create temp directory", errorList)
                             iNumErrors = 1
+                            RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                             Exit Sub
                         End Try
                     Else
@@ -757,6 +760,7 @@ CONT1:
 
                     If (pr.snmpError) Then
                         RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set targetPlaylistFile")
+                        iNumErrors = 1
                         RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                         Exit Sub
                     End If
@@ -770,6 +774,7 @@ CONT1:
 
                     If (pr.snmpError) Then
                         RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set storePlaylistFile")
+                        iNumErrors = 1
                         RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                         Exit Sub
                     End If
@@ -779,6 +784,7 @@ CONT1:
 
                     Else
                         RaiseTLEvent(TLEventType.ETError, cfg.player, "Download failed for playlist")
+                        iNumErrors = 1
                         RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                         Exit Sub
                     End If
@@ -829,6 +835,7 @@ CONT1:
 
                 If (pr.snmpError) Then
                     RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set targetPlaylistFile")
+                    iNumErrors = 1
                     RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                     Exit Sub
                 End If
@@ -842,6 +849,7 @@ CONT1:
 
                 If (pr.snmpError) Then
                     RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set storePlaylistFile")
+                    iNumErrors = 1
                     RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                     Exit Sub
                 Else
@@ -850,6 +858,7 @@ CONT1:
 
                     Else
                         RaiseTLEvent(TLEventType.ETError, cfg.player, "Download failed for layoutplaylist")
+                        iNumErrors = 1
                         RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                         Exit Sub
                     End If
@@ -880,6 +889,7 @@ CONT1:
 
                 If (pr.snmpError) Then
                     RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set targetPlaylistFile")
+                    iNumErrors = 1
                     RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                     Exit Sub
                 End If
@@ -893,6 +903,7 @@ CONT1:
 
                 If (pr.snmpError) Then
                     RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set storePlaylistFile")
+                    iNumErrors = 1
                     RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                     Exit Sub
                 End If
@@ -946,6 +957,7 @@ CONT1:
 
             If (pr.snmpError) Then
                 RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set targetPlaylistFile")
+                iNumErrors = 1
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                 Exit Sub
             End If
@@ -959,6 +971,7 @@ CONT1:
 
             If (pr.snmpError) Then
                 RaiseTLEvent(TLEventType.ETError, cfg.player, "ERROR: Failed to set storePlaylistFile")
+                iNumErrors = 1
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                 Exit Sub
             End If
@@ -968,6 +981,7 @@ CONT1:
 
             Else
                 RaiseTLEvent(TLEventType.ETError, cfg.player, "Download failed for layoutplaylist")
+                iNumErrors = 1
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Set 6 button configuration failed!", New CompleteStatus(iNumErrors, False))
                 Exit Sub
             End If
