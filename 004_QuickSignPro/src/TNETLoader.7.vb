@@ -480,6 +480,7 @@ Partial Public Class TNETLoader
             snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playMode.0", p.IPAddress, 161, "public", Convert.ToString(1), ISNMPCommander.Type.SetInt)
             If snmpRes.snmpError Then
                 RaiseTLEvent(TLEventType.ETError, p, "ERROR: Communication error, failed to stop " + p.PlayerName + "(" + p.IPAddress + ")", Nothing)
+                num_errors += 1
                 Continue For
             End If
 
@@ -518,6 +519,7 @@ Partial Public Class TNETLoader
             snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.system.currentClockTicks.0", p.IPAddress, 161, "public", Convert.ToString(secsSinceEpoc), ISNMPCommander.Type.SetInt)
             If snmpRes.snmpError Then
                 RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set time", Nothing)
+                num_errors += 1
                 Continue For
             End If
 
@@ -526,6 +528,7 @@ Partial Public Class TNETLoader
             snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.system.timeZone.0", p.IPAddress, 161, "public", Convert.ToString(localTimespan.Hours), ISNMPCommander.Type.SetInt)
             If snmpRes.snmpError Then
                 RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set time", Nothing)
+                num_errors += 1
                 Continue For
             End If
 
