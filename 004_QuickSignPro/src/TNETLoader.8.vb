@@ -87,6 +87,7 @@ Partial Public Class TNETLoader
             res = Commander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", player.IPAddress, 161, "public", 1, ISNMPCommander.Type.Integer32)
             If res.snmpError Then
                 RaiseTLEvent(TLEventType.ETError, player, "ERROR: Communication error, failed to stop " + player.PlayerName + "(" + player.IPAddress + ")", Nothing)
+                cleanUp_players.Add(player)
                 Continue For
             End If
 
@@ -171,6 +172,7 @@ Partial Public Class TNETLoader
 
             If res.snmpError Then
                 RaiseTLErrorEvent(player, "ERROR: Failed to set activeLayer to 0", ehError)
+                cleanUp_players.Add(player)
 
             Else
                 Threading.Thread.Sleep(1000)
@@ -178,6 +180,7 @@ Partial Public Class TNETLoader
 
                 If res.snmpError Then
                     RaiseTLErrorEvent(player, "ERROR: Failed to set playLayer", ehError)
+                    cleanUp_players.Add(player)
                 Else
                     commit_players.Add(player)
                 End If
@@ -293,7 +296,7 @@ Partial Public Class TNETLoader
                 xy.Width = 1920 : xy.Height = 1080
                 Exit Select
             Case 20 ' 800x480
-                xy.Width = 800 : xy.Height = 600
+                xy.Width = 800 : xy.Height = 480
                 Exit Select
             Case 21 ' 1024x768
                 xy.Width = 1024 : xy.Height = 768
@@ -454,6 +457,8 @@ Partial Public Class TNETLoader
         If obj.bAutoDetectServerIP Then
             If Not AutoDetectServerIP(PlayerObject.IPAddress, ipAddress) Then
                 RaiseTLErrorEvent(obj.player, "ERROR: Failed to detect FTP server IP", ehError)
+                RaiseTLEvent(TLEventType.ETOperationComplete, PlayerObject, "ERROR: Failed to detect FTP server IP" + vbCrLf, New CompleteStatus(1, True))
+                Return
             End If
         Else
             ipAddress = obj.ServerIP
@@ -529,7 +534,6 @@ Partial Public Class TNETLoader
                 While Not state = FTPUploadStates.FTPUploadComplete
                     Dim holdState As Long = m_FTPUploadState
                     state = CType(Interlocked.Read(holdState), FTPUploadStates)
-                    m_FTPUploadState = CInt(holdState)
                     Select Case state
                         Case FTPUploadStates.FTPWaiting
                             Exit Select
