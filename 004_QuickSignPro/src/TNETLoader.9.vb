@@ -218,8 +218,8 @@ skip_get_modulator:
         'Use the below algorithm to get names:
         '-split using '*' delimiter
         '-Must have 3 components from .split() method
-        Dim sa() As String = plNameField.Split(New Char() {CChar("*")}, StringSplitOptions.RemoveEmptyEntries)
-        ' Empty pieces are dropped before counting, so "**" adds no component. For example,
+        Dim sa() As String = plNameField.Split(New Char() {CChar("*")}, StringSplitOptions.None)
+        ' Empty pieces are kept, so a leading "*" still gives an empty first component. For example,
         ' "sched*Morning*Lobby.pl.xml" gives sched = "Morning" and plOrLayout = "Lobby.pl.xml",
         ' with the extension kept. Any other count clears both outputs.
         If sa.Count <> 3 Then
