@@ -346,17 +346,26 @@ Partial Public Class TNETLoader
 
     Private Sub StartBackGroundProcess()
         'Start the thread before any commands can be processed
-        If Not m_threadBGLoader.IsAlive Then m_threadBGLoader.Start()
+        SyncLock m_loaderStartLock
+            If Not m_threadBGLoader.IsAlive Then m_threadBGLoader.Start()
+        End SyncLock
     End Sub
+
+    Private ReadOnly m_loaderStartLock As Object = New Object
 
     Private mClosedCallback As LoaderClosed = Nothing
 
     Public Sub StopBackGroundProcess(ByVal callback As LoaderClosed)
-        mClosedCallback = callback
-        Interlocked.Exchange(m_bExitIdleLoop, True)
-        ' The exit marker goes to the back of the queue, so commands already queued still run
-        ' before the loader thread ends.
-        PushCommand("INT_EXIT_THREAD", 0)
+        Dim notStarted As Boolean
+        SyncLock m_loaderStartLock
+            mClosedCallback = callback
+            Interlocked.Exchange(m_bExitIdleLoop, True)
+            notStarted = (m_threadBGLoader.ThreadState And System.Threading.ThreadState.Unstarted) <> 0
+            ' The exit marker goes to the back of the queue, so commands already queued still run
+            ' before the loader thread ends.
+            If Not notStarted Then PushCommand("INT_EXIT_THREAD", 0)
+        End SyncLock
+        If notStarted AndAlso Not IsNothing(callback) Then callback.Invoke()
     End Sub
 
     'Unused old function
