@@ -95,6 +95,9 @@ Public Class TempFolder
          For Each subdir As String In System.IO.Directory.GetDirectories(topDir)
             System.IO.Directory.Delete(subdir, True)
          Next
+         For Each topFile As String In System.IO.Directory.GetFiles(topDir)
+            System.IO.File.Delete(topFile)
+         Next
       Catch ex As Exception
          ret = False
       End Try
