@@ -123,10 +123,11 @@ Public Class UCVideoPanel
         DialogSimpleProgress.ProgressBar1.Value = 0
         DialogSimpleProgress.ProgressBar1.Maximum = ofd.FileNames.Length
 
-        ' Only the overwrite choices are cleared here; the rename pair keeps whatever value it had
-        ' before this batch.
+        ' The overwrite and rename choices are all cleared here, so each batch asks again.
         bAlwaysOverwrite = False 'set this flag whenever we add files
         bNeverOverwrite = False
+        bAlwaysAutoRename = False
+        bNeverAutoRename = False
 
         For Each file As String In ofd.FileNames
             DialogSimpleProgress.ProgressBar1.Increment(1)
