@@ -34,6 +34,7 @@ Public Class UDPSession
         If timeout <> 0 Then
             UdpTimer.Interval = timeout
             bUseTimer = True
+            RemoveHandler UdpTimer.Elapsed, AddressOf UdpTimeout
             AddHandler UdpTimer.Elapsed, AddressOf UdpTimeout
         Else
             bUseTimer = False
@@ -94,7 +95,10 @@ Public Class UDPSession
     End Sub
 
     Private Sub StartReceiveTimout()
-        If bUseTimer Then UdpTimer.Start()
+        If bUseTimer Then
+            UdpTimer.Stop()
+            UdpTimer.Start()
+        End If
     End Sub
 
     Private Sub ResetReceiveTimout()
