@@ -105,7 +105,7 @@ Public Class Utilities
 
     Public Shared Function ValidateIPAddress(ByVal str As String) As Boolean
         Dim pattern As String
-        pattern = "\b(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\b"
+        pattern = "^(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)$"
         Dim m As Match = Regex.Match(str, pattern)
         If m.Success = False Then
             Return False
@@ -117,7 +117,8 @@ Public Class Utilities
     Public Shared Function ValidatePort(ByVal portstr As String) As Boolean
         'check if digit
         If Char.IsDigit(portstr) Then
-            Dim port As Integer = CInt(portstr)
+            Dim port As Integer
+            If Not Integer.TryParse(portstr, port) Then Return False
             If port > 65535 Or port < 1 Then
                 Return False
             Else
