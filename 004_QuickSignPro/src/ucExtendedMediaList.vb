@@ -428,7 +428,7 @@ Public Class ucExtendedMediaList
             ' Walks bottom-up for the same reason as MoveUp; an item at the last index stays put.
             For cc As Integer = FlowLayoutPanel1.Controls.Count - 1 To 0 Step -1
                 Dim mi As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc), ucExtendedMediaItem)
-                If mi.Selected AndAlso cc <> FlowLayoutPanel1.Controls.Count - 1 Then
+                If mi.Selected AndAlso cc <> FlowLayoutPanel1.Controls.Count - 1 AndAlso Not CType(FlowLayoutPanel1.Controls.Item(cc + 1), ucExtendedMediaItem).Selected Then
                     Dim miL As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc + 1), ucExtendedMediaItem)
                     Dim miC As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc), ucExtendedMediaItem)
                     FlowLayoutPanel1.Controls.SetChildIndex(miL, cc)
@@ -449,6 +449,7 @@ Public Class ucExtendedMediaList
                     ' to 2 gives [b,c,a,d], then moving c to 0 gives [c,b,a,d].
                     FlowLayoutPanel1.Controls.SetChildIndex(mi1, cc2)
                     FlowLayoutPanel1.Controls.SetChildIndex(mi2, cc1)
+                    mi1 = mi2
                 End If
             Next
         Next
@@ -465,6 +466,7 @@ Public Class ucExtendedMediaList
                 If String.Compare(mi2.lblFileName.Text, mi1.lblFileName.Text, True) < 0 Then
                     FlowLayoutPanel1.Controls.SetChildIndex(mi1, cc2)
                     FlowLayoutPanel1.Controls.SetChildIndex(mi2, cc1)
+                    mi1 = mi2
                 End If
             Next
         Next
@@ -479,6 +481,7 @@ Public Class ucExtendedMediaList
                 If String.Compare(mi2.lblFileName.Text, mi1.lblFileName.Text, True) > 0 Then
                     FlowLayoutPanel1.Controls.SetChildIndex(mi1, cc2)
                     FlowLayoutPanel1.Controls.SetChildIndex(mi2, cc1)
+                    mi1 = mi2
                 End If
             Next
         Next
