@@ -172,9 +172,9 @@ Public Class ucMediaList
                     MoveUp(nFirstSelectedItem - nInsertPos)
                 Else
                     If bHalf Then
-                        MoveDown(nInsertPos - nFirstSelectedItem - 1)
+                        MoveDown(nInsertPos - nFirstSelectedItem - SelectedItems().Count)
                     Else
-                        MoveDown(nInsertPos - nFirstSelectedItem)
+                        MoveDown(nInsertPos - nFirstSelectedItem - SelectedItems().Count + 1)
                     End If
                 End If
             End If
@@ -475,6 +475,8 @@ Public Class ucMediaList
                 If mediaItem.Selected Then
                     If idx = Me.FlowLayoutPanel1.Controls.Count - 1 Then
                         'end of line, go none
+                    ElseIf CType(FlowLayoutPanel1.Controls.Item(idx + 1), ucMediaItem).Selected Then
+                        'selected item below could not move, go none
                     Else
                         upperItem = CType(FlowLayoutPanel1.Controls.Item(idx + 1), ucMediaItem)
                         lowerItem = CType(FlowLayoutPanel1.Controls.Item(idx), ucMediaItem)
