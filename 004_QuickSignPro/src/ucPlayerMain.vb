@@ -169,6 +169,9 @@ Public Class UCPlayerMain
             txtPlayerName.Text = "..."
             lblCurrentTemplate.Text = "..."
             lblCurrentVideo.Text = "..."
+            lblCurrentSchedule.Text = "..."
+            lblCurrentSchedulePL.Text = "..."
+            lblCurrentScheduleLayout.Text = "..."
             lblLoadedPlaylist.Text = "..."
             lblLoadedLayout.Text = "..."
             lboxLastLoadedPlayList.Items.Clear()
