@@ -59,6 +59,7 @@ Public Class LZAssignable
         ' straight from LZText with nothing added.
         lz.BackgroundColor = Me.BackgroundColor
         lz.BackgroundImage = Me.BackgroundImage
+        lz.BackgroundImagePadding = Me.BackgroundImagePadding
         lz.ForegroundColor = Me.ForegroundColor
         lz.Height = Me.Height
         lz.LeftX = Me.LeftX
@@ -105,6 +106,7 @@ Public Class LZAssignable
         Dim lz As New LZText
         lz.BackgroundColor = Me.BackgroundColor
         lz.BackgroundImage = Me.BackgroundImage
+        lz.BackgroundImagePadding = Me.BackgroundImagePadding
         lz.ForegroundColor = Me.ForegroundColor
         lz.Height = Me.Height
         lz.LeftX = Me.LeftX
