@@ -626,7 +626,7 @@ Public Class LZMenuBoard
         js_codestring1 = js_codestring1.Replace("$FEED_RESET$", feed_reset)
 
         ' blot out setting xmlURL="http..." if filename is an http URL
-        If menu_url.Contains("http://") Then
+        If menu_url.Contains("http://") OrElse menu_url.Contains("https://") Then
             js_codestring1 = js_codestring1.Replace("$COMMENT_UPDATE$", "")
         Else
             js_codestring1 = js_codestring1.Replace("$COMMENT_UPDATE$", "//")
