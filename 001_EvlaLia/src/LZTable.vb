@@ -588,7 +588,7 @@ Public Class LZTable
                 Dim decstr As String = instr.Substring(cidx + 2, dlen - 1)
                 Dim asciival As Integer = 0
                 If Not Integer.TryParse(decstr, asciival) Then Exit Do
-                instr = instr.Replace(stoconvert, Chr(asciival))
+                instr = instr.Replace(stoconvert, ChrW(asciival))
                 cidx = instr.IndexOf("&#")
             Loop While cidx >= 0
         End If
@@ -596,11 +596,11 @@ Public Class LZTable
         cidx = instr.IndexOf("&")
         If cidx <> -1 Then
             '' Supports &amp; or &lt; or &gt; or &quot; and numeric code like &#39;
-            instr = instr.Replace("&amp;", "&")
             instr = instr.Replace("&lt;", "<")
             instr = instr.Replace("&gt;", ">")
             instr = instr.Replace("&quot;", """")
             instr = instr.Replace("&apos;", "'")
+            instr = instr.Replace("&amp;", "&")
         End If
         Return instr
     End Function
