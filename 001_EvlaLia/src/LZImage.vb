@@ -96,7 +96,7 @@ Public Class LZImage
         End If
         If BorderRadius Then sb.AppendLine(String.Format(" border-radius: {0}px;", cc.ConvertX(BorderRadius)))
         ' Nothing is written at the default of 1, so the browser default applies.
-        If Opacity < 1 Then sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+        If Opacity < 1 Then sb.AppendLine(String.Format(" opacity: {0};", Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
         sb.AppendLine("}")
         sb.AppendLine()
         Return sb.ToString
