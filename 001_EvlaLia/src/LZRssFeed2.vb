@@ -211,7 +211,7 @@ Public Class LZRssFeed2
 
         ' CSS opacity applies to the whole zone, text included.
         If (Me.Opacity < 1.0) Then
-            sbText.AppendLine($" opacity: {Me.Opacity};")
+            sbText.AppendLine($" opacity: {Me.Opacity.ToString(Globalization.CultureInfo.InvariantCulture)};")
         End If
 
         sbText.AppendLine("}")
