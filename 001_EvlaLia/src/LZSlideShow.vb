@@ -136,7 +136,7 @@ Public Class LZSlideShow
 
                 ' Opacity is written only below 1.0. A value of 1.0 or more emits nothing.
                 If Opacity < 1.0 Then
-                    sbStyle.AppendLine(String.Format(" opacity: {0};", Opacity))
+                    sbStyle.AppendLine(String.Format(" opacity: {0};", Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
                 End If
                 sbStyle.AppendLine("}")
                 sbStyle.AppendLine()
