@@ -865,7 +865,7 @@ Public Class LZTable
         End If
 
         If Opacity < 1.0 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(String.Format(" opacity: {0};", Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
         End If
         sb.AppendLine("}") '' end of background div stylesheet
         sb.AppendLine()
@@ -885,7 +885,7 @@ Public Class LZTable
             sb.AppendLine(String.Format(" position: absolute;"))
             sb.AppendLine(String.Format(" display: table;"))
             If Me.TextOpacity < 1.0 Then
-                sb.AppendLine(String.Format(" opacity: {0};", TextOpacity))
+                sb.AppendLine(String.Format(" opacity: {0};", TextOpacity.ToString(Globalization.CultureInfo.InvariantCulture)))
             End If
             sb.AppendLine("}") '' end of text block stylesheet
             sb.AppendLine()
