@@ -208,7 +208,7 @@ Public Class LZText
         ' The radius is written only when it is nonzero, and it is converted with the X scale.
         If BorderRadius <> 0 Then sb.AppendLine(String.Format(" border-radius: {0}px;", cc.ConvertX(BorderRadius)))
         ' Opacity is written only below 1.0. At the default of 1 the rule is left out entirely.
-        If Opacity < 1.0 Then sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+        If Opacity < 1.0 Then sb.AppendLine(String.Format(" opacity: {0};", Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
         sb.AppendLine("}")
         sb.AppendLine()
 
@@ -224,7 +224,7 @@ Public Class LZText
             sb.AppendLine(String.Format(" left: {0}px;", cc.ConvertX(Me.LeftX + BorderSize)))
             sb.AppendLine(String.Format(" position: absolute;"))
             sb.AppendLine(String.Format(" display: table;"))
-            If TextOpacity < 1.0 Then sb.AppendLine(String.Format(" opacity: {0};", TextOpacity))
+            If TextOpacity < 1.0 Then sb.AppendLine(String.Format(" opacity: {0};", TextOpacity.ToString(Globalization.CultureInfo.InvariantCulture)))
             sb.AppendLine("}")
             sb.AppendLine()
         End If
