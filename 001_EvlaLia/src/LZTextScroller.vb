@@ -178,7 +178,7 @@ Public Class LZTextScroller
         ' Opacity less than 1, reduces the opacity value.
         If (Me.Opacity < 1) Then
             ' An opacity of 1 or more writes no property, so the default 1.0 leaves the rule out.
-            s.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            s.AppendLine(String.Format(" opacity: {0};", Me.Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
         End If
 
         s.AppendLine("}")
