@@ -288,7 +288,7 @@ Public Class LZVideoOverlay
         End If
         ' Fully opaque zones omit the property rather than writing opacity 1.
         If Opacity < 1.0 Then
-            out.AppendLine(String.Format(" opacity: {0};", Opacity))
+            out.AppendLine(String.Format(" opacity: {0};", Opacity.ToString(Globalization.CultureInfo.InvariantCulture)))
         End If
         out.AppendLine("}")
         out.AppendLine()
