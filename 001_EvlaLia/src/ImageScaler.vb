@@ -39,7 +39,7 @@ Public Class ImageScaler
     Dim bSuccess As Boolean = True
     Try
       Using fullSizeImage As Image = Image.FromFile(sourceFile)
-      Dim resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
+      Using resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
       Using graphicImage As Graphics = Graphics.FromImage(resizedImage)
 
       ' This draws one pixel past the right and bottom edges so the scaled image covers the whole
@@ -57,6 +57,7 @@ Public Class ImageScaler
       End If
       End Using
       End Using
+      End Using
     Catch
       bSuccess = False
     End Try
@@ -71,13 +72,14 @@ Public Class ImageScaler
       Dim newWidth As Integer = CInt(Math.Round(Convert.ToSingle(fullSizeImage.Width) * widthFactor, 0))
       Dim newHeight As Integer = CInt(Math.Round(Convert.ToSingle(fullSizeImage.Height) * heightFactor, 0))
 
-      Dim resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
+      Using resizedImage As Bitmap = New Bitmap(newWidth, newHeight)
       Using graphicImage As Graphics = Graphics.FromImage(resizedImage)
 
       graphicImage.DrawImage(fullSizeImage, 0, 0, resizedImage.Width + 1, resizedImage.Height + 1)
 
       ' Always saved as JPEG, whatever the source or destination extension.
       resizedImage.Save(destFile, Imaging.ImageFormat.Jpeg)
+      End Using
       End Using
       End Using
     Catch
@@ -88,9 +90,10 @@ Public Class ImageScaler
   Public Shared Function ScaleImageByFactor(ByVal scale_factor As Single, ByVal bm_source As Bitmap) As Bitmap
 		' CInt rounds halves to even, so a width of 101 at 0.5 gives 50.
 		Dim bm_dest As New Bitmap(CInt(bm_source.Width * scale_factor), CInt(bm_source.Height * scale_factor))
-		Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+		Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
 		gr_dest.DrawImage(bm_source, _
 	   0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+		End Using
 		Return bm_dest
 	End Function
 
