@@ -131,6 +131,7 @@ Public Class MP500Website
                 Catch ex As Exception
                     msgx = ex.Message
                 End Try
+                If tmpBmp IsNot webf.BitmapObj Then tmpBmp.Dispose()
                 If msgx.Length <> 0 Then
                     errMsg = "Failed to write " & outFilename & vbNewLine
                     successFlag = False
@@ -149,10 +150,8 @@ Public Class MP500Website
                     End If
                 Else
                     Try
-                        ' File.Copy without the overwrite flag throws if the target exists.
-                        ' Running again into the same folder therefore fails for files that are
-                        ' copied without scaling.
-                        File.Copy(webf.ExistingFileName, outFilename)
+                        ' File.Copy with overwrite replaces a target left by an earlier run.
+                        File.Copy(webf.ExistingFileName, outFilename, True)
                     Catch ex As Exception
                         errMsg &= "Failed to copy image " & webf.ExistingFileName & vbNewLine
                         successFlag = False
