@@ -5,7 +5,7 @@ Public Class FileUtils
     ''' Overwrites any existing file, and StreamWriter writes UTF-8 without a byte order mark.
     ''' Returns True only when both the write and the close finish.
     ''' </summary>
-    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
         Dim objReader As StreamWriter
         Try
