@@ -97,7 +97,9 @@ Public Class TPSlideShow
         ' loaded file stays locked while the image is in use.
         Try
             Dim bm As Image = Bitmap.FromFile(fname)
+            Dim oldImage As Image = mPB.Image
             mPB.Image = bm
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
             ' do nothing
         End Try
