@@ -517,20 +517,28 @@ Public Class LayoutGraphicsPanel
                     ' The text area is the panel minus its padding. For example, Width 300 with
                     ' Left 10 and Right 20 gives a rectangle 270 wide starting at x = 10.
                     trectf = New RectangleF(0 + tpadding.Left, 0 + tpadding.Top, sp.Width - (tpadding.Right + tpadding.Left), sp.Height - (tpadding.Top + tpadding.Bottom))
+                    Dim tbrush As New SolidBrush(sp.fgcolor)
                     If sp.textP.AutoWrap Then
-                        gText.DrawString(sp.textP.text, tf, New SolidBrush(sp.fgcolor), trectf, tsf)
+                        gText.DrawString(sp.textP.text, tf, tbrush, trectf, tsf)
                     Else
                         ' NoWrap keeps each line whole. Text that runs past the layout rectangle
                         ' is clipped by DrawString.
                         tsf.FormatFlags = StringFormatFlags.NoWrap
-                        gText.DrawString(sp.textP.text, tf, New SolidBrush(sp.fgcolor), trectf, tsf)
+                        gText.DrawString(sp.textP.text, tf, tbrush, trectf, tsf)
 
                     End If
+                    tbrush.Dispose()
+                    tsf.Dispose()
+                    tf.Dispose()
+                    gText.Dispose()
                     If sp.opacity <> 1 Then
-                        bmpText = ChangeOpacity(bmpText, sp.opacity)
+                        Dim bmpOpaque As Bitmap = bmpText
+                        bmpText = ChangeOpacity(bmpOpaque, sp.opacity)
+                        bmpOpaque.Dispose()
                     End If
 
                     g.DrawImage(bmpText, sp.XLoc, sp.YLoc)
+                    bmpText.Dispose()
 
 
                 Case subPanelType.image
