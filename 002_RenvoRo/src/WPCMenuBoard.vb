@@ -280,8 +280,8 @@ Public Class WPCMenuBoard
         ' HEADER_TEXT_STYLE applied to the header's text 
         ' Form the style string here
         style = MakeTextStyle(tp.HeaderTextAlign, tp.HeaderVerticalAlign, tp.HeaderFontFamily, _
-                    mCC.ConvertHeight(tp.HeaderFontSize), tp.HeaderFontStyle, _
-                    tp.HeaderFontWeight, tp.HeaderForegroundColor)
+                    mCC.ConvertHeight(tp.HeaderFontSize), tp.HeaderFontWeight, _
+                    tp.HeaderFontStyle, tp.HeaderForegroundColor)
         html = html.Replace("$HEADER_TEXT_STYLE$", style)
 
         ' HEADER_PAD_STYLE applied to the Header text at the top of the menuboard.
@@ -312,8 +312,8 @@ Public Class WPCMenuBoard
         'FOOTER_TEXT_STYLE is applied to the footer's text
         'Form the style string here
         style = MakeTextStyle(tp.FooterTextAlign, tp.FooterVerticalAlign, tp.FooterFontFamily, _
-                    mCC.ConvertHeight(tp.FooterFontSize), tp.FooterFontStyle, _
-                    tp.FooterFontWeight, tp.FooterForegroundColor)
+                    mCC.ConvertHeight(tp.FooterFontSize), tp.FooterFontWeight, _
+                    tp.FooterFontStyle, tp.FooterForegroundColor)
         html = html.Replace("$FOOTER_TEXT_STYLE$", style)
 
         ' FOOTER_PAD_STYLE is applied to the Footer text at the Footer of the menuboard.
