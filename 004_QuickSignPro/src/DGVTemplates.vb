@@ -28,9 +28,15 @@ Public Class DGVTemplates
         Dim editImg As String = appPath & "/Img/edit_icon.png"
         Dim copyImg As String = appPath & "/Img/copy_icon.png"
 
-        deleteImage = ScaleImage(0.7, New Bitmap(deleteImg))
-        editImage = ScaleImage(0.7, New Bitmap(editImg))
-        copyImage = ScaleImage(0.7, New Bitmap(copyImg))
+        Using srcDelete As New Bitmap(deleteImg)
+            deleteImage = ScaleImage(0.7, srcDelete)
+        End Using
+        Using srcEdit As New Bitmap(editImg)
+            editImage = ScaleImage(0.7, srcEdit)
+        End Using
+        Using srcCopy As New Bitmap(copyImg)
+            copyImage = ScaleImage(0.7, srcCopy)
+        End Using
 
         Dim noPreviewImg As String = appPath & "/Img/nopreview.gif"
         ' Loaded before the CellFormatting handler is attached, because that handler returns
