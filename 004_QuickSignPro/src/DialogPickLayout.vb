@@ -102,6 +102,9 @@ Public Class DialogPickLayout
     Private m_InitialLC As String
     Private Sub FillList(ByVal initialLayout As String)
         ListView1.View = View.LargeIcon
+        If layoutImageList IsNot Nothing Then
+            layoutImageList.Dispose()
+        End If
         layoutImageList = New ImageList
         layoutImageList.ColorDepth = ColorDepth.Depth32Bit
         ' Matches the 115x65 bitmap generated for the fullscreen thumbnail.
