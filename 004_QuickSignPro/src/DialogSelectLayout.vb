@@ -47,6 +47,9 @@ Public Class DialogSelectLayout
 
         'Setup image list to hold layout graphics
         ListView1.View = View.LargeIcon
+        If layoutImageList IsNot Nothing Then
+            layoutImageList.Dispose()
+        End If
         layoutImageList = New ImageList
         layoutImageList.ColorDepth = ColorDepth.Depth32Bit
         ' Thumbnails are drawn at 160x90 below; keep both sizes equal.
