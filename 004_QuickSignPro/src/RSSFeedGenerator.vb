@@ -150,8 +150,8 @@ Public Class RSSFeedGenerator
 					Dim ind_description As Integer = dt.Columns.IndexOf("description")
 					For Each dr As DataRow In dt.Rows
 						Dim ri As New RSSItem
-						If ind_title <> -1 Then ri.TitleText = dr(ind_title)
-						If ind_description <> -1 Then ri.DescriptionText = dr(ind_description)
+						If ind_title <> -1 Then ri.TitleText = dr(ind_title).ToString()
+						If ind_description <> -1 Then ri.DescriptionText = dr(ind_description).ToString()
 						rdObj.Items.Add(ri)
 					Next
 				Case "channel"
