@@ -515,7 +515,7 @@ Public Class DialogUSBLoader
     End Sub
 
     Public Function IsCanceled() As Boolean
-        If Interlocked.Read(m_bCancel) <> 0 Then
+        If Thread.VolatileRead(m_bCancel) <> 0 Then
             Return True
         End If
         Return False
