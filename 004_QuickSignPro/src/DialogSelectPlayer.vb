@@ -129,11 +129,24 @@ Public Class DialogSelectPlayer
         ' all players same playlist, ok even if no playlist selected (list length == 0)
         Dim playlistName As String
         playlistName = GetPLNameFromFriendlyName(cboxPlaylist.Text)
+        Dim dm As DataManagerQS = Main.DataManager
+        For Each dr As DataRow In dm.DataTablePlaylistInfo.Table.Rows
+            If MakeFriendlyPLName(dm.DataTablePlaylistInfo, dr) = cboxPlaylist.Text Then
+                playlistName = CStr(dm.DataTablePlaylistInfo.GetData(dr, 0, "?"))
+                Exit For
+            End If
+        Next
 
         ' Load Template 
         Dim templateName As String
         ' The fullscreen entry has no " - ", so its whole text goes through as the layout name.
         templateName = GetPLNameFromFriendlyName(cboxTemplate.Text)
+        For Each dr As DataRow In dm.DataTableTemplateInfo.Table.Rows
+            If MakeFriendlyLayoutName(dm.DataTableTemplateInfo, dr) = cboxTemplate.Text Then
+                templateName = CStr(dm.DataTableTemplateInfo.GetData(dr, 0, "?"))
+                Exit For
+            End If
+        Next
 
         ' Play
         player.LoadPlay(playerObjList, playlistName, templateName)
