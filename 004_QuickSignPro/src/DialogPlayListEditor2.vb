@@ -889,6 +889,7 @@ Public Class DialogPlayListEditor2
 
         ' show the dialog, respond to the result code returned
         ShowMakeCopy = theDialog.ShowDialog()
+        theDialog.Dispose()
 
     End Function
 
