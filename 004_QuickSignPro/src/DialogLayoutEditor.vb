@@ -553,6 +553,7 @@ Public Class DialogLayoutEditor
         d.bCopyItem = True
 
         Dim result As DialogResult = d.ShowDialog()
+        d.Dispose()
 
         Return result
 
