@@ -563,7 +563,7 @@ Partial Public Class TNETLoader
                         num_errors += 1
                         Continue For
                     Else
-                        playerPlaymodeItemPrev = snmpRes.resultMessage
+                        playerPlaymodeItemPrev = SNMPDeQuote(snmpRes.resultMessage)
                     End If
 
                     'now play again
