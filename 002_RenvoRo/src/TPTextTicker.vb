@@ -357,10 +357,10 @@ Public Class TPTextTicker
             irMode = GraphicsPanel.imageResizeMode.width_and_height
         End If
 
-        ' Anything other than "monospaced" or "serif", in any case, is drawn as sans-serif. The
-        ' default "Helvetica" is one such value.
+        ' Anything other than "monospaced", "monospace" or "serif", in any case, is drawn as
+        ' sans-serif. The default "Helvetica" is one such value.
         Dim ffamily As GraphicsPanel.FontFamilies = GraphicsPanel.FontFamilies.SansSerif
-        If String.Compare(Me.FontFamily, "monospaced", True) = 0 Then
+        If String.Compare(Me.FontFamily, "monospaced", True) = 0 OrElse String.Compare(Me.FontFamily, "monospace", True) = 0 Then
             ffamily = GraphicsPanel.FontFamilies.Monospace
         ElseIf String.Compare(Me.FontFamily, "serif", True) = 0 Then
             ffamily = GraphicsPanel.FontFamilies.Serif
