@@ -190,10 +190,6 @@ Public Class WPCForecastVertical : Inherits WebPageComponent
         ' spacerHeight enters the height sum below, but no rectangle takes it. So the last row
         ' ends 10 px above iHeight, 470 of 480 in the example below.
         Dim spacerHeight As Integer = 10
-        Dim extraPad As Integer = 0
-        If iWidth Mod 2 <> 0 Then
-            extraPad = 1
-        End If
 
         Dim cityArea As Rectangle = Nothing
         Dim cityDivider As Rectangle = Nothing
@@ -247,25 +243,25 @@ Public Class WPCForecastVertical : Inherits WebPageComponent
 
             todayIcon = New Rectangle(0, curPtr, iWidth / 2 - 5, iconSize)
             todaySplit = New Rectangle(iWidth / 2 - 5, curPtr, 10, iconSize)
-            todayHiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth / 2 - 5 + extraPad, iconSize)
+            todayHiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth - CInt(iWidth / 2 + 5), iconSize)
             curPtr += iconSize
             tomDay = New Rectangle(0, curPtr, iWidth, textHeight)
             curPtr += tomDay.Height
             tomIcon = New Rectangle(0, curPtr, iWidth / 2 - 5, iconSize)
             tomSplit = New Rectangle(iWidth / 2 - 5, curPtr, 10, iconSize)
-            tomHiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth / 2 - 5 + extraPad, iconSize)
+            tomHiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth - CInt(iWidth / 2 + 5), iconSize)
             curPtr += iconSize
             day1Day = New Rectangle(0, curPtr, iWidth, textHeight)
             curPtr += tomDay.Height
             day1Icon = New Rectangle(0, curPtr, iWidth / 2 - 5, iconSize)
             day1Split = New Rectangle(iWidth / 2 - 5, curPtr, 10, iconSize)
-            day1HiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth / 2 - 5 + extraPad, iconSize)
+            day1HiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth - CInt(iWidth / 2 + 5), iconSize)
             curPtr += iconSize
             day2Day = New Rectangle(0, curPtr, iWidth, textHeight)
             curPtr += tomDay.Height
             day2Icon = New Rectangle(0, curPtr, iWidth / 2 - 5, iconSize)
             day2Split = New Rectangle(iWidth / 2 - 5, curPtr, 10, iconSize)
-            day2HiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth / 2 - 5 + extraPad, iconSize)
+            day2HiLo = New Rectangle(iWidth / 2 + 5, curPtr, iWidth - CInt(iWidth / 2 + 5), iconSize)
             curPtr += iconSize
         Else
             ' Narrower panels use a fixed 100 px icon cell and a 10 px splitter, and the hi-lo
