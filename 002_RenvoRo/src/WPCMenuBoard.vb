@@ -214,7 +214,7 @@ Public Class WPCMenuBoard
         ' now need to decide between basic xhtl XMLHTTPRequest or
         ' do it with proxy to filter out the stuff we don't need
         ' rely on the commented-out lines around the proxy request code
-        If (sMenuURL.Contains("http://")) Then
+        If (sMenuURL.Contains("http://") OrElse sMenuURL.Contains("https://")) Then
             js = js.Replace("$COMMENT_UPDATE$", "")
         Else
             js = js.Replace("$COMMENT_UPDATE$", "//")
