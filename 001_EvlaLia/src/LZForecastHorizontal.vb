@@ -230,11 +230,11 @@ Public Class LZForecastHorizontal
 		' col 1 row 3
 		Dim today_current_today_rect = New Rectangle(today_current_col_rect.X, y, today_current_col_rect.Width, colDay2)
 
-		' Column 2 has only two rows. The icon is totalHeight - colDay1 tall (300 gives 200), and
+		' Column 2 has only two rows. The icon is totalHeight - colDay2 tall (300 gives 200), and
 		' the hi/lo row of colDay2 follows it.
 		y = 0
 		' col 2 row 1
-		Dim today_forecast_icon_rect = New Rectangle(today_forecast_col_rect.X, y, today_forecast_col_rect.Width, totalHeight - colDay1)
+		Dim today_forecast_icon_rect = New Rectangle(today_forecast_col_rect.X, y, today_forecast_col_rect.Width, totalHeight - colDay2)
 		y += today_forecast_icon_rect.Height
 
 		' col 2 row 2
