@@ -334,6 +334,7 @@ Public Class GraphicsPanel
                 ' The white fill shows through the transparent parts of the source.
                 g.FillRectangle(Brushes.White, 0, 0, newWidth, newHeight)
                 g.DrawImage(loBMP, 0, 0, newWidth, newHeight)
+                g.Dispose()
 
                 loBMP.Dispose()
             End If
