@@ -93,6 +93,12 @@ Public Class AppJobsTests
     End Sub
 
     <Fact>
+    Public Sub SetupRefusesAPortOrAnAddressWithTextAfterIt()
+        Assert.False(Utilities.ValidatePort("80a"))
+        Assert.False(Utilities.ValidateIPAddress("127.0.0.5.9"))
+    End Sub
+
+    <Fact>
     Public Sub ViewItemsSetNameFormatAndRelabelPlayers()
         Dim pdo As PlayerDataObj = PlayerDataObj.Instance
         Dim mac As String = "0016e8000099"

@@ -66,4 +66,21 @@ Public Class DataLayerTests
         Assert.True(QuickSignPro.DatabaseManager.UpgradeDB(mDBPath, "1.1.1.0"))
         OpenManager()
     End Sub
+
+    <Fact>
+    Public Sub UpgradeDBKeysTheImagesOfAnIdentityKeyedTableByFileName()
+        QuickSignPro.DatabaseManager.CreateQSDB(mDBPath)
+        Using con As New VistaDB.Provider.VistaDBConnection("Data Source=" & mDBPath)
+            con.Open()
+            Using cmd As New VistaDB.Provider.VistaDBCommand("DROP TABLE tbl_images", con)
+                cmd.ExecuteNonQuery()
+                cmd.CommandText = "CREATE TABLE tbl_images( file_id int NOT NULL IDENTITY(1,1), file_name varchar(256), file_path varchar(512), use_system_server char(1), media_server varchar(512), media_type varchar(16), media_size int, description varchar(1024), preview_path varchar(512), preview_enable char(1), media_hr_size varchar(16), media_account varchar(128), preview_id varchar(32), PRIMARY KEY (file_id))"
+                cmd.ExecuteNonQuery()
+                cmd.CommandText = "INSERT INTO tbl_images (file_name, file_path) VALUES ('logo.png', '/img/logo.png')"
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Assert.True(QuickSignPro.DatabaseManager.UpgradeDB(mDBPath, "1.1.1.0"))
+        Assert.Equal("/img/logo.png", OpenManager().DataTableImages.Table.Rows.Find("logo.png")(1))
+    End Sub
 End Class

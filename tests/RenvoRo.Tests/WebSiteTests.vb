@@ -11,6 +11,8 @@ Public Class WebSiteTests
         Using bmp As New Bitmap(8, 8)
             bmp.Save(img, Imaging.ImageFormat.Jpeg)
         End Using
+        Dim feed As String = Path.Combine(dir, "feed.xml")
+        File.WriteAllText(feed, "<weather/>")
         Dim table As New LZTable With {.Name = "Prices"}
         table.TableText.SetTableText(0, 0, "Coffee 2.50")
         Dim menu As New LZMenuBoard With {.Name = "Menu", .HeaderText = "Lunch Menu"}
@@ -33,7 +35,8 @@ Public Class WebSiteTests
             {New LZRSSFeedScroller With {.Name = "Scroll", .RssFeedFile = "http://internaldemo", .UserDefinedMainTitle = "Headlines"}, "Headlines"},
             {ticker, "Open late tonight"},
             {table, "Coffee 2.50"},
-            {New LZVideoMP500 With {.Name = "Video", .Text = "Now playing"}, "Now playing"}}
+            {New LZVideoMP500 With {.Name = "Video", .Text = "Now playing"}, "Now playing"},
+            {New LZCurrentWeather With {.Name = "Local", .WeatherFeedFile = feed}, "feed.xml"}}
         Dim lc As New LayoutCanvas With {.CanvasName = "Store"}
         For Each z As LayoutZone In zones.Keys
             z.LeftX = (lc.LayoutZones.Count Mod 4) * 320
@@ -50,6 +53,8 @@ Public Class WebSiteTests
         Next
         Assert.DoesNotContain("$INSERTED", html)
         Assert.True(File.Exists(Path.Combine(dir, "browser", "storez5bkn.jpg")))
+        ' Published again into the same folder, as a second publish of the layout does.
+        Assert.True(New MP500Website().GenerateWebSite(lc, "store", dir, "Store", errMsg), errMsg)
         Directory.Delete(dir, True)
     End Sub
 End Class
