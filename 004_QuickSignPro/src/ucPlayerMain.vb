@@ -375,6 +375,11 @@ Public Class UCPlayerMain
         ' the format of the friendly name is 
         ' filename - description.  If the filename has more than one hypen, we have bigger problems
         ' GetPlaynameFromFriendlyname will strip the description text to leave the filename
+        For Each row As DataRow In Main.DataManager.DataTablePlaylistInfo.Table.Rows
+            If Me.MakeFriendlyPLName(Main.DataManager.DataTablePlaylistInfo, row) = FriendlyName Then
+                Return CStr(Main.DataManager.DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.cIndex.playlist_name, "?"))
+            End If
+        Next
 
         Dim phyphen As Integer = FriendlyName.IndexOf(" - ")
         Dim filename As String = FriendlyName
