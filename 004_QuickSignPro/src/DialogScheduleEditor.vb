@@ -617,6 +617,7 @@ Public Class DialogScheduleEditor
         ' Must be set before ShowDialog, because the Load handler reads it to choose the name and
         ' caption.
         dlg.bCopyItem = True
-        Return dlg.ShowDialog()
+        ShowMakeCopy = dlg.ShowDialog()
+        dlg.Dispose()
     End Function
 End Class
