@@ -746,7 +746,7 @@ Public Class DialogButtonUSBLoader
         Interlocked.Exchange(m_bCancel, True)
     End Sub
     Public Function IsCanceled() As Boolean
-        If Interlocked.Read(m_bCancel) Then
+        If Thread.VolatileRead(m_bCancel) Then
             Return (True)
         Else
             Return (False)
