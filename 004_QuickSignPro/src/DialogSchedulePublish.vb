@@ -218,7 +218,7 @@ Public Class DialogSchedulePublish
     End Sub
 
     Public Function IsCanceled() As Boolean
-        If (System.Threading.Interlocked.Read(m_bCancel) <> 0) Then
+        If (System.Threading.Thread.VolatileRead(m_bCancel) <> 0) Then
             Return True
         Else
             Return False
