@@ -328,7 +328,7 @@ Partial Public Class TNETLoader
 
     Public Function IsBusy() As Boolean
         ' Any nonzero value counts as busy; True is stored as -1.
-        If Interlocked.Read(m_bBusy) Then
+        If Thread.VolatileRead(m_bBusy) Then
             Return True
         Else
             Return False
@@ -337,7 +337,7 @@ Partial Public Class TNETLoader
     End Function
 
     Public Function IsCanceled() As Boolean
-        If Interlocked.Read(m_bCancel) Then
+        If Thread.VolatileRead(m_bCancel) Then
             Return True
         Else
             Return False
