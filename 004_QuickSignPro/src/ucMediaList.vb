@@ -450,6 +450,8 @@ Public Class ucMediaList
                 If mediaItem.Selected Then
                     If idx = 0 Then
                         'go none
+                    ElseIf CType(FlowLayoutPanel1.Controls.Item(idx - 1), ucMediaItem).Selected Then
+                        'selected item above could not move, go none
                     Else
                         upperItem = CType(FlowLayoutPanel1.Controls.Item(idx - 1), ucMediaItem)
                         lowerItem = CType(FlowLayoutPanel1.Controls.Item(idx), ucMediaItem)
