@@ -413,7 +413,7 @@ Public Class ucExtendedMediaList
                 Dim mi As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc), ucExtendedMediaItem)
                 ' Each pass shifts every selected item up one place, walking top-down so an
                 ' adjacent selected block moves together; an item at index 0 stays put.
-                If mi.Selected AndAlso cc <> 0 Then
+                If mi.Selected AndAlso cc <> 0 AndAlso Not CType(FlowLayoutPanel1.Controls.Item(cc - 1), ucExtendedMediaItem).Selected Then
                     Dim miL As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc - 1), ucExtendedMediaItem)
                     Dim miC As ucExtendedMediaItem = CType(FlowLayoutPanel1.Controls.Item(cc), ucExtendedMediaItem)
                     FlowLayoutPanel1.Controls.SetChildIndex(miL, cc)
