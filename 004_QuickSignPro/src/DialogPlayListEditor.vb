@@ -354,7 +354,12 @@ Public Class DialogPlayListEditor
     End Function
 
     Private Sub btnClearAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearAll.Click
+        Dim ItemList(lstPlayList.FlowLayoutPanel1.Controls.Count - 1) As Control
+        lstPlayList.FlowLayoutPanel1.Controls.CopyTo(ItemList, 0)
         lstPlayList.FlowLayoutPanel1.Controls.Clear()
+        For Each item As Control In ItemList
+            item.Dispose()
+        Next
     End Sub
 
     Private Sub btnClearSelected_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearSelected.Click
@@ -370,6 +375,7 @@ Public Class DialogPlayListEditor
 
         For Each item As ucMediaItem In toRemove
             lstPlayList.FlowLayoutPanel1.Controls.Remove(item)
+            item.Dispose()
         Next
     End Sub
 
