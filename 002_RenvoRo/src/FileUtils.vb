@@ -5,7 +5,7 @@ Public Class FileUtils
     ''' Overwrites any existing file, and StreamWriter writes UTF-8 without a byte order mark.
     ''' Returns True only when both the write and the close finish.
     ''' </summary>
-    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
         Dim objReader As StreamWriter
         Try
@@ -45,13 +45,14 @@ Public Class FileUtils
         Dim myAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
         For Each sContName As String In myAssembly.GetManifestResourceNames()
             If sContName.IndexOf(FileName) > -1 Then
-                Dim myTextStreamReader As New StreamReader(myAssembly.GetManifestResourceStream(sContName))
+                Using myTextStreamReader As New StreamReader(myAssembly.GetManifestResourceStream(sContName))
                 While myTextStreamReader.Peek() > -1
                     Dim Line As String = myTextStreamReader.ReadLine()
                     Dim MyRow As DataRow = DataTable.NewRow()
                     MyRow.Item(FileName) = Line
                     DataTable.Rows.Add(MyRow)
                 End While
+                End Using
             End If
         Next
     End Sub

@@ -254,9 +254,10 @@ Public Class TPTextTicker
         ' An empty path skips the image. Here a file that cannot be loaded is not caught, so the
         ' exception reaches the caller.
         If Me.BackgroundImageFile.Length <> 0 Then
-            Dim bmp As New Bitmap(BackgroundImageFile)
-            ' The image is scaled to the converted label size, not to the file's own size.
-            lbl.Image = ImageScaler.ResizeImage(s.Width, s.Height, bmp)
+            Using bmp As New Bitmap(BackgroundImageFile)
+                ' The image is scaled to the converted label size, not to the file's own size.
+                lbl.Image = ImageScaler.ResizeImage(s.Width, s.Height, bmp)
+            End Using
             lbl.ImageAlign = Drawing.ContentAlignment.MiddleCenter
         End If
         ctrl.Controls.Add(lbl)
@@ -356,10 +357,10 @@ Public Class TPTextTicker
             irMode = GraphicsPanel.imageResizeMode.width_and_height
         End If
 
-        ' Anything other than "monospaced" or "serif", in any case, is drawn as sans-serif. The
-        ' default "Helvetica" is one such value.
+        ' Anything other than "monospaced", "monospace" or "serif", in any case, is drawn as
+        ' sans-serif. The default "Helvetica" is one such value.
         Dim ffamily As GraphicsPanel.FontFamilies = GraphicsPanel.FontFamilies.SansSerif
-        If String.Compare(Me.FontFamily, "monospaced", True) = 0 Then
+        If String.Compare(Me.FontFamily, "monospaced", True) = 0 OrElse String.Compare(Me.FontFamily, "monospace", True) = 0 Then
             ffamily = GraphicsPanel.FontFamilies.Monospace
         ElseIf String.Compare(Me.FontFamily, "serif", True) = 0 Then
             ffamily = GraphicsPanel.FontFamilies.Serif

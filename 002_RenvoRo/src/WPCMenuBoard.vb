@@ -214,7 +214,7 @@ Public Class WPCMenuBoard
         ' now need to decide between basic xhtl XMLHTTPRequest or
         ' do it with proxy to filter out the stuff we don't need
         ' rely on the commented-out lines around the proxy request code
-        If (sMenuURL.Contains("http://")) Then
+        If (sMenuURL.Contains("http://") OrElse sMenuURL.Contains("https://")) Then
             js = js.Replace("$COMMENT_UPDATE$", "")
         Else
             js = js.Replace("$COMMENT_UPDATE$", "//")
@@ -280,8 +280,8 @@ Public Class WPCMenuBoard
         ' HEADER_TEXT_STYLE applied to the header's text 
         ' Form the style string here
         style = MakeTextStyle(tp.HeaderTextAlign, tp.HeaderVerticalAlign, tp.HeaderFontFamily, _
-                    mCC.ConvertHeight(tp.HeaderFontSize), tp.HeaderFontStyle, _
-                    tp.HeaderFontWeight, tp.HeaderForegroundColor)
+                    mCC.ConvertHeight(tp.HeaderFontSize), tp.HeaderFontWeight, _
+                    tp.HeaderFontStyle, tp.HeaderForegroundColor)
         html = html.Replace("$HEADER_TEXT_STYLE$", style)
 
         ' HEADER_PAD_STYLE applied to the Header text at the top of the menuboard.
@@ -312,8 +312,8 @@ Public Class WPCMenuBoard
         'FOOTER_TEXT_STYLE is applied to the footer's text
         'Form the style string here
         style = MakeTextStyle(tp.FooterTextAlign, tp.FooterVerticalAlign, tp.FooterFontFamily, _
-                    mCC.ConvertHeight(tp.FooterFontSize), tp.FooterFontStyle, _
-                    tp.FooterFontWeight, tp.FooterForegroundColor)
+                    mCC.ConvertHeight(tp.FooterFontSize), tp.FooterFontWeight, _
+                    tp.FooterFontStyle, tp.FooterForegroundColor)
         html = html.Replace("$FOOTER_TEXT_STYLE$", style)
 
         ' FOOTER_PAD_STYLE is applied to the Footer text at the Footer of the menuboard.
@@ -653,6 +653,7 @@ Public Class WPCMenuBoard
                 xser.Serialize(xwr, Me)
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
+                Throw
             End Try
             Return UTF8ByteArrayToString(msOutput.ToArray())
         End Function

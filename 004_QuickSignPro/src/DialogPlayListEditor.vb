@@ -59,7 +59,7 @@ Public Class DialogPlayListEditor
     Private mCreateRowCaption As String = "New Playlist"
     Private mOkayToDeleteCaption As String = "Are you sure you want to delete the selected item(s)?"
     Private mNothingToDeleteCaption As String = MSG_NOTHING_TO_DELETE
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
 
 
     Private mDataManager As DataManagerQS
@@ -354,7 +354,12 @@ Public Class DialogPlayListEditor
     End Function
 
     Private Sub btnClearAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearAll.Click
+        Dim ItemList(lstPlayList.FlowLayoutPanel1.Controls.Count - 1) As Control
+        lstPlayList.FlowLayoutPanel1.Controls.CopyTo(ItemList, 0)
         lstPlayList.FlowLayoutPanel1.Controls.Clear()
+        For Each item As Control In ItemList
+            item.Dispose()
+        Next
     End Sub
 
     Private Sub btnClearSelected_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearSelected.Click
@@ -370,6 +375,7 @@ Public Class DialogPlayListEditor
 
         For Each item As ucMediaItem In toRemove
             lstPlayList.FlowLayoutPanel1.Controls.Remove(item)
+            item.Dispose()
         Next
     End Sub
 
@@ -724,12 +730,10 @@ Public Class DialogPlayListEditor
                     errText = errText & txt & vbCrLf
                 Next
                 If (errText.Length) Then CodeProject.Dialog.MsgBox.Show(Me, errText, "")
-            Else
-                lstContentMedia.AddMediaRange(miVid)
-
-                lstPlayList.AddMediaRange(miPlay)
-
             End If
+            lstContentMedia.AddMediaRange(miVid)
+
+            lstPlayList.AddMediaRange(miPlay)
             ' Runs after the items are added so that new items follow the radio button currently
             ' checked. Videos is checked by default.
             SetContentMediaFilter()

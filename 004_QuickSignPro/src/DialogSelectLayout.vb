@@ -47,6 +47,9 @@ Public Class DialogSelectLayout
 
         'Setup image list to hold layout graphics
         ListView1.View = View.LargeIcon
+        If layoutImageList IsNot Nothing Then
+            layoutImageList.Dispose()
+        End If
         layoutImageList = New ImageList
         layoutImageList.ColorDepth = ColorDepth.Depth32Bit
         ' Thumbnails are drawn at 160x90 below; keep both sizes equal.
@@ -70,11 +73,12 @@ Public Class DialogSelectLayout
             ' Subfolders are searched too; a missing templates folder throws here and closes the
             ' dialog.
             Dim fis As FileInfo() = di1.GetFiles("*.xml", SearchOption.AllDirectories)
-            AddLayoutsToListView(fis, False, True)
+            AddLayoutsToListView(fis, False, False)
             mbInitialized = True
         Catch ex As Exception
             CodeProject.Dialog.MsgBox.Show(Me, "Error reading layout files!", "")
             Me.Close()
+            Return
         End Try
 
         'Read files from MyLayouts folder
