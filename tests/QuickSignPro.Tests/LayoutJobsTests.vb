@@ -5,7 +5,7 @@ Imports ICSharpCode.SharpZipLib.Zip
 Imports QuickSignPro
 Imports Xunit
 
-' Layout jobs (issue 15) as the Layouts tab runs them: its buttons and grid open the wizard, the editor,
+' Layout jobs as the Layouts tab runs them: its buttons and grid open the wizard, the editor,
 ' the designer and the file dialogs, and the test answers them as a user would.
 Public Class LayoutJobsTests
     Private Const Sample As String = "Video Image Ticker"

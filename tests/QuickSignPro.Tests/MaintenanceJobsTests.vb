@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Threading
 Imports Xunit
 
-' Maintenance jobs (issue 17) as the Maintenance menu runs them, against the player stand-in on
+' Maintenance jobs as the Maintenance menu runs them, against the player stand-in on
 ' 127.0.0.71. Firmware Upgrade shows only in maintenance mode, behind the maintenance password: its
 ' tests begin behind that check, making the dialog as Main does once the mode is on.
 Public Class MaintenanceJobsTests

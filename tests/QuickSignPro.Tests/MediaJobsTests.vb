@@ -4,7 +4,7 @@ Imports System.Threading
 Imports QuickSignPro
 Imports Xunit
 
-' Media jobs (issue 13) over the main window. The add buttons open Mono's file dialog, so the tests call
+' Media jobs over the main window. The add buttons open Mono's file dialog, so the tests call
 ' what the buttons call with the chosen files (a new panel is a new batch); the ask dialogs, confirmations
 ' and the preview dialog are answered as a user would. Previews come from Debian's ffmpeg and mplayer,
 ' set as Setup sets them; the media are made here.

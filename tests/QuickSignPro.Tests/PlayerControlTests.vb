@@ -3,7 +3,7 @@ Imports System.Threading
 Imports QuickSignPro
 Imports Xunit
 
-' Player control jobs (issue 11) as the main window runs them, against the player stand-in on
+' Player control jobs as the main window runs them, against the player stand-in on
 ' 127.0.0.111 and 127.0.0.112 (stored as players); the test answers the dialogs as a user would and
 ' reads the stand-in's log and the player table. The media, playlist and layout are ScheduleData's.
 Public Class PlayerControlSetup

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Threading
 Imports Xunit
 
-' Player jobs of the main window (issue 10) run as its menus run them, with the player stand-in on
+' Player jobs of the main window run as its menus run them, with the player stand-in on
 ' 127.0.0.5x; the test answers the dialogs they open.
 Public Class PlayerJobsTests
 

@@ -4,7 +4,7 @@ Imports System.Threading
 Imports QuickSignPro
 Imports Xunit
 
-' Schedule jobs (issue 12) as the main window runs them: the test answers the editors and message boxes
+' Schedule jobs as the main window runs them: the test answers the editors and message boxes
 ' as a user would, then reads the database, the published folder or the player stand-in's log. The
 ' stand-in plays two players on 127.0.0.121 (with the Scheduler X-App) and 127.0.0.122 (without).
 

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports QuickSignPro
 Imports Xunit
 
-' Tools jobs (issue 16) opened from the main window's Tools menu; the test works each dialog as a user
+' Tools jobs opened from the main window's Tools menu; the test works each dialog as a user
 ' would. Player jobs run against the stand-in, one player per job on 127.0.0.161 to .164; media, the
 ' playlist and the layout come from ScheduleData.
 Public Class ToolsRig
