@@ -128,7 +128,7 @@ Partial Public Class TNETLoader
             Thread.Sleep(1000)
             cr = Commander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.system.configSave.0", _
                         p.IPAddress, 161, "public", _
-                        "1", CType(1, ISNMPCommander.Type))
+                        "1", ISNMPCommander.Type.AutoDetect)
             If cr.snmpError Then
                 RaiseTLEvent(TLEventType.ETError, p, "Failed to set configSave, " & cr.resultMessage)
             End If

@@ -368,7 +368,7 @@ Partial Public Class TNETLoader
                                 filehandler.Add(sFile.Name, sFile.FullName, False)
 
                                 Dim result As PlayerMP400Av2.SNMPResult
-                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeVideoFile.0", playerIP, 161, "public", str_media_server_file_addr, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeVideoFile.0", playerIP, 161, "public", str_media_server_file_addr, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
                                 If result.snmpError Then
                                     RaiseTLErrorEvent(player, "ERROR: Failed to set storeVideoFile", error_list)
                                     ' Continue For skips to the next file, not the next player.
@@ -410,7 +410,7 @@ Partial Public Class TNETLoader
                                 filehandler.Add(sFile.Name, sFile.FullName, False)
 
                                 Dim result As PlayerMP400Av2.SNMPResult
-                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeImageFile.0", playerIP, 161, "public", str_media_server_file_addr, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeImageFile.0", playerIP, 161, "public", str_media_server_file_addr, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
                                 If result.snmpError Then
                                     RaiseTLErrorEvent(player, "ERROR: Failed to set storeImageFile", error_list)
                                     Continue For
@@ -449,7 +449,7 @@ Partial Public Class TNETLoader
                                 filehandler.Add(sFile.Name, sFile.FullName, False)
 
                                 Dim result As PlayerMP400Av2.SNMPResult
-                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeBrowserFile.0", playerIP, 161, "public", str_media_server_file_addr, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+                                result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storeBrowserFile.0", playerIP, 161, "public", str_media_server_file_addr, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
                                 If result.snmpError Then
                                     RaiseTLErrorEvent(player, "ERROR: Failed to set storeBrowserFile", error_list)
                                     Continue For
@@ -542,7 +542,7 @@ Partial Public Class TNETLoader
                         Dim result As PlayerMP400Av2.SNMPResult
                         ' The target name has to be set before storePlaylistFile, or the player
                         ' does not know where to store the upload.
-                        result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.targetPlaylistFile.0", player.IPAddress, 161, "public", TNET300PL_MEDIA, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+                        result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.targetPlaylistFile.0", player.IPAddress, 161, "public", TNET300PL_MEDIA, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
                         If result.snmpError Then
                             RaiseTLErrorEvent(player, "ERROR: Failed to set targetPlaylistFile", error_list)
                             ' Inside this loop Continue For moves on to the next player, because
@@ -552,7 +552,7 @@ Partial Public Class TNETLoader
 
                         Dim destAddr As String = website & "/" & "pl.txt"
 
-                        result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storePlaylistFile.0", player.IPAddress, 161, "public", destAddr, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+                        result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.media.storePlaylistFile.0", player.IPAddress, 161, "public", destAddr, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
                         If result.snmpError Then
                             RaiseTLErrorEvent(player, "ERROR: Failed to set storePlaylistFile", error_list)
                             Continue For
@@ -599,7 +599,7 @@ Partial Public Class TNETLoader
 
             Dim play_result As PlayerMP400Av2.SNMPResult
             ' If this call fails, the error is recorded but the start still goes ahead.
-            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playMode.0", player.IPAddress, 161, "public", CStr(1), CType(3, PlayerMP400Av2.ISNMPCommander.Type))
+            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playMode.0", player.IPAddress, 161, "public", "1", PlayerMP400Av2.ISNMPCommander.Type.IntegerValue)
             If play_result.snmpError Then
                 RaiseTLErrorEvent(player, "ERROR: Communication error, failed to stop " & player.PlayerName & "(" & player.IPAddress & ")", error_list)
             End If
@@ -617,13 +617,13 @@ Partial Public Class TNETLoader
 
             ' The active layer is set to 0 before playLayer is set, so the new content goes onto
             ' that layer.
-            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.activeLayer.0", player.IPAddress, 161, "public", "0", CType(3, PlayerMP400Av2.ISNMPCommander.Type))
+            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.activeLayer.0", player.IPAddress, 161, "public", "0", PlayerMP400Av2.ISNMPCommander.Type.IntegerValue)
             If play_result.snmpError Then
                 RaiseTLErrorEvent(player, "ERROR: Failed to set activeLayer to 0", error_list)
                 Continue For
             End If
 
-            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playLayer.0", player.IPAddress, 161, "public", strPlayLayer, CType(2, PlayerMP400Av2.ISNMPCommander.Type))
+            play_result = Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.playLayer.0", player.IPAddress, 161, "public", strPlayLayer, PlayerMP400Av2.ISNMPCommander.Type.StringValue)
             If play_result.snmpError Then
                 RaiseTLErrorEvent(player, "ERROR: Failed to set playLayer", error_list)
                 Continue For

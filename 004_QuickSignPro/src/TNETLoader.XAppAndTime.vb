@@ -571,7 +571,7 @@ Partial Public Class TNETLoader
 
                     ' The active layer must be 0 before playLayer is set, so these two sets stay
                     ' in this order.
-                    snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.activeLayer.0", p.IPAddress, 161, "public", CStr(0), ISNMPCommander.Type.SetInt)
+                    snmpRes = Me.Commander.SNMP.SNMPSet("enterprises.technovare.tsiHD.player.activeLayer.0", p.IPAddress, 161, "public", "0", ISNMPCommander.Type.SetInt)
                     If snmpRes.snmpError Then
                         RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set active layer on player, " + snmpRes.resultMessage, Nothing)
                         num_errors += 1

@@ -538,7 +538,7 @@ Partial Public Class TNETLoader
             RaiseTLEvent(TLEventType.ETMessage, player, "Stopping player " & player.PlayerName & " (" & player.IPAddress & ") ...", Nothing)
             ' Port 161 is the standard SNMP agent port; "public" is passed as the community
             ' string.
-            result = Commander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", player.IPAddress, 161, "public", CStr(1), CType(3, ISNMPCommander.Type))
+            result = Commander.SNMP.SNMPSet("enterprises.nordalia.tsiHD.player.playMode.0", player.IPAddress, 161, "public", "1", ISNMPCommander.Type.IntegerValue)
             ' A failed set is reported, but the loop goes on with the next player and the
             ' operation still completes with SUCCESS.
             If result.snmpError Then
