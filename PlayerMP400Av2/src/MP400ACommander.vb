@@ -44,7 +44,7 @@ Public Class MP400ACommander
         apply_network_settings
         test_download_and_play_video
         run_script
-        ' Names the 004 dialogs write for commands this commander never runs.
+        ' Names the QuickSignPro dialogs write for commands this commander never runs.
         DeleteFile
         get_id
         poll_extract_file
@@ -123,7 +123,7 @@ Public Class MP400ACommander
         sc_file_deleted
         sc_script_message
         sc_script_exit_result
-        ' The names the 004 dialogs write for the codes above.
+        ' The names the QuickSignPro dialogs write for the codes above.
         poll_started = sc_command_initiated
         delete_failed = sc_command_complete_with_error
         completed_error = sc_command_complete_with_error
