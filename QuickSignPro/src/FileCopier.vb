@@ -59,10 +59,7 @@ Public Class FileCopier
     End Sub
 
     Private Function IsCanceled() As Boolean
-        Dim foo As Long = Thread.VolatileRead(m_bCancel)
-        Dim local As Long = Interlocked.Read(foo)
-
-        If local <> 0 Then Return True
+        If Thread.VolatileRead(m_bCancel) <> 0 Then Return True
 
         Return False
     End Function
