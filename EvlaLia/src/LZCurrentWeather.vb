@@ -200,8 +200,8 @@ Public Class LZCurrentWeather
                 feedurl = outputFilePrefix + "weather_demo.xml"
             End If
         Else
-            ' For a feed that is not http, the script is given only the file name, without the
-            ' directory.
+            ' For a feed that is not http, the script is given the file name under the prefix,
+            ' without the directory, as the feed is copied.
             feedurl = outputFilePrefix + IO.Path.GetFileName(Me.WeatherFeedFile)
         End If
         jsstring = jsstring.Replace("$WPC_NAME$", wpname)
