@@ -35,6 +35,11 @@ Public Class AppFixture
         Dim ui As New Thread(Sub()
                                  Dim m As QuickSignPro.Main = QuickSignPro.My.Forms.Main
                                  AddHandler m.Shown, Sub() shown.Set()
+                                 ' Under Mono a modal loop sees that its dialog was closed only when it next gets a
+                                 ' window message or a timer fires; a click sent through Invoke is neither, and no
+                                 ' user input comes here. The timer ends such loops, as a user's display would.
+                                 Dim wake As New Windows.Forms.Timer With {.Interval = 100}
+                                 wake.Start()
                                  mMain = m
                                  Application.Run(m)
                              End Sub)
@@ -49,10 +54,22 @@ Public Class AppFixture
     End Function
 
     Public Shared Function OnUI(Of T)(f As Func(Of T)) As T
+        Settle()
         Return CType(Main.Invoke(f), T)
     End Function
 
     Public Shared Sub OnUI(a As Action)
+        Settle()
         Main.Invoke(a)
+    End Sub
+
+    ' Waits until no closed dialog's modal loop is left (a dialog closed but still modal): a step run
+    ' inside such a loop can't show that dialog again ("already displayed as a modal dialog").
+    Public Shared Sub Settle()
+        If Not Main.InvokeRequired Then Return
+        For i = 1 To 200
+            If Not CBool(Main.Invoke(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso Not f.Visible))) Then Return
+            Thread.Sleep(50)
+        Next
     End Sub
 End Class

@@ -74,8 +74,9 @@ Public Class PlayerControlTests
     End Property
 
     ' Waits (off the UI thread) for a shown form of type T that is ready, then acts on it on the UI thread.
+    ' Up to five minutes: loading both players takes about two.
     Private Shared Sub Act(Of T As Form)(ready As Func(Of T, Boolean), act As Action(Of T))
-        For i = 1 To 1200
+        For i = 1 To 3000
             If AppFixture.OnUI(Function()
                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso ready(x))
                                    If f IsNot Nothing Then act(f)

@@ -72,6 +72,7 @@ Public Class ToolsJobsTests
 
     ' Posts a click (or call) to the UI thread without waiting, as a modal dialog it opens runs there.
     Private Shared Sub Post(a As Action)
+        AppFixture.Settle()
         AppFixture.Main.BeginInvoke(a)
     End Sub
 
