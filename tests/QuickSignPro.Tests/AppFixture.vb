@@ -63,12 +63,15 @@ Public Class AppFixture
         Main.Invoke(a)
     End Sub
 
-    ' Waits until no closed dialog's modal loop is left (a dialog closed but still modal): a step run
-    ' inside such a loop can't show that dialog again ("already displayed as a modal dialog").
+    Private Shared ReadOnly Closing As Reflection.FieldInfo = GetType(Form).GetField("closing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+    ' Waits until no closed dialog's modal loop is left (a dialog hidden or marked closing, Mono's own
+    ' flag, but still modal): a step run inside such a loop can't show that dialog again ("already
+    ' displayed as a modal dialog").
     Public Shared Sub Settle()
         If Not Main.InvokeRequired Then Return
         For i = 1 To 200
-            If Not CBool(Main.Invoke(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso Not f.Visible))) Then Return
+            If Not CBool(Main.Invoke(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso (Not f.Visible OrElse CBool(Closing.GetValue(f)))))) Then Return
             Thread.Sleep(50)
         Next
     End Sub
