@@ -63,16 +63,25 @@ Public Class AppFixture
         Main.Invoke(a)
     End Sub
 
-    Private Shared ReadOnly Closing As Reflection.FieldInfo = GetType(Form).GetField("closing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-
-    ' Waits until no closed dialog's modal loop is left (a dialog hidden or marked closing, Mono's own
-    ' flag, but still modal): a step run inside such a loop can't show that dialog again ("already
-    ' displayed as a modal dialog").
+    ' Waits until the modal loop now running on the UI thread is not a closed dialog's (a dialog that is
+    ' hidden, or marked closing by Mono once its DialogResult is set): a step run inside such a loop
+    ' can't show that dialog again ("already displayed as a modal dialog").
     Public Shared Sub Settle()
         If Not Main.InvokeRequired Then Return
         For i = 1 To 200
-            If Not CBool(Main.Invoke(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso (Not f.Visible OrElse CBool(Closing.GetValue(f)))))) Then Return
+            If Not CBool(Main.Invoke(Function() InClosedDialogLoop())) Then Return
             Thread.Sleep(50)
         Next
     End Sub
+
+    ' Mono's own state, read by reflection: the form of the innermost message loop and its closing flag.
+    Private Shared ReadOnly MWFThread As Type = GetType(Application).GetNestedType("MWFThread", Reflection.BindingFlags.NonPublic)
+    Private Shared ReadOnly Closing As Reflection.FieldInfo = GetType(Form).GetField("closing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+
+    Private Shared Function InClosedDialogLoop() As Boolean
+        Dim current = MWFThread.GetProperty("Current", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Dim context = CType(MWFThread.GetProperty("Context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(current), ApplicationContext)
+        Dim f = If(context Is Nothing, Nothing, context.MainForm)
+        Return f IsNot Nothing AndAlso f.Modal AndAlso (Not f.Visible OrElse CBool(Closing.GetValue(f)))
+    End Function
 End Class
