@@ -76,11 +76,12 @@ Public Class AppFixture
 
     ' Mono's own state, read by reflection: the form of the innermost message loop and its closing flag.
     Private Shared ReadOnly MWFThread As Type = GetType(Application).GetNestedType("MWFThread", Reflection.BindingFlags.NonPublic)
+    Private Shared ReadOnly CurrentThread As Reflection.PropertyInfo = MWFThread.GetProperty("Current", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+    Private Shared ReadOnly LoopContext As Reflection.PropertyInfo = MWFThread.GetProperty("Context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
     Private Shared ReadOnly Closing As Reflection.FieldInfo = GetType(Form).GetField("closing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
 
     Private Shared Function InClosedDialogLoop() As Boolean
-        Dim current = MWFThread.GetProperty("Current", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
-        Dim context = CType(MWFThread.GetProperty("Context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(current), ApplicationContext)
+        Dim context = CType(LoopContext.GetValue(CurrentThread.GetValue(Nothing)), ApplicationContext)
         Dim f = If(context Is Nothing, Nothing, context.MainForm)
         Return f IsNot Nothing AndAlso f.Modal AndAlso (Not f.Visible OrElse CBool(Closing.GetValue(f)))
     End Function
