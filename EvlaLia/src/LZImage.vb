@@ -207,7 +207,7 @@ Public Class LZImage
     Public Function GetWebsiteComponents1(website As MP700Website, cc As CoordConvert, outputFilePrefix As String) As MP700Website.WebsiteComponents Implements IMP700Website.GetWebsiteComponents
         Dim W As New MP700Website.WebsiteComponents
         W.htmlText = GeneratedHTML(cc, outputFilePrefix)
-        W.styles = GeneratedStyles(cc, outputFilePrefix, WebsiteCreator.WebSiteTypes.WEBSITE_MP500)
+        W.styles = GeneratedStyles(cc, outputFilePrefix, WebsiteCreator.WebSiteTypes.WEBSITE_MP700)
         W.JSComponents = New List(Of JSComponent)
         W.AdditionalFiles = GetAdditionalFileList(cc, outputFilePrefix)
         Return W

@@ -261,6 +261,10 @@ Public Class LZTable
             Dim s_filename As String = outputFilePrefix & WebsiteUtil.WebSafeName(Name) & ".xml"
             wf = WebFile.CreateStringDataWebFile(s_filename, data)
             fileList.Add(wf)
+        ElseIf AutoLoad AndAlso Not AutoLoadURL.StartsWith("http") Then
+            ' A local file is copied under the name the script is given in GetJSComponents.
+            wf = WebFile.CreateWebFile(AutoLoadURL, outputFilePrefix & Path.GetFileName(AutoLoadURL))
+            fileList.Add(wf)
         End If
 
         If BackgroundImage.FileName.Length <> 0 Then

@@ -225,7 +225,7 @@ Public Class MP400ACommander
         End Sub
     End Class
 
-    Private Class args_download_file
+    Public Class args_download_file
         Public server_address As String
         Public filename As String
         Public filesize As Long

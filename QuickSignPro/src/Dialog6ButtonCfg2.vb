@@ -508,9 +508,8 @@ Public Class Dialog6ButtonCfg2
                     If gotOne Then
                         schTag.idleTemplateEnabled = True
                         schTag.idleTemplateZCL = zcl
-                        ' The inactivity loop layout goes to "H8", the same name that button 6 (k
-                        ' = 5) uses for its playlist.
-                        schTag.idleTemplatePLname = "H8"
+                        ' The inactivity loop layout goes to "H16", after the buttons' H10 to H15.
+                        schTag.idleTemplatePLname = "H16"
                     End If
 
                 End If

@@ -430,9 +430,9 @@ Public Class DialogButtonUSBLoader
                     RowT = DTT.Table.Rows.Find(layout)
 
                     Dim layoutObj As LayoutCanvas = Nothing
-                    ' The idle loop uses fixed tags: startup control file "H8", playlist and
+                    ' The idle loop uses fixed tags: startup control file "H16", playlist and
                     ' website tag "H9", and website suffix 7 in place of a button number.
-                    Dim websiteStartup As String = "H8"
+                    Dim websiteStartup As String = "H16"
                     Dim websiteImportFN_Tag As String = "H9"
                     Dim bOK As Boolean = False
 

@@ -239,14 +239,14 @@ Public Class DialogChannelEditor
             Dim bSeqChanged As Boolean = False
 
             ' Only the edit path reaches here. A player is flagged when its deserialized playlist
-            ' name equals the channel's new name. Players with empty PlaylistData are skipped.
+            ' name equals the channel's name before this edit. Players with empty PlaylistData are skipped.
             For Each r As System.Data.DataRow In mDataManager.DataTablePlayerInfo.Table.Rows
 
                 Dim sSeqXML As String = mDataManager.DataTablePlayerInfo.GetData(r, DTPlayerInfo.cIndex.media_playlist, "")
 
                 If sSeqXML.Length <> 0 Then
                     Dim sq_obj As PlayListObj = PlayListObj.DeSerialize(sSeqXML)
-                    If sq_obj.PlayListName = sNewName Then
+                    If sq_obj.PlayListName = sExisitngChannelName Then
                         mDataManager.DataTablePlayerInfo.SetData(r, DTPlayerInfo.cIndex.pl_changed, "Y"c)
                     End If
                 End If

@@ -1122,8 +1122,9 @@ Public Class DialogPlayListEditor2
     End Sub
 
     ''' <summary>
-    ''' Returns the first item, in collection order, whose Position.Y plus 20 exceeds Y. Returns
-    ''' Nothing for an empty list or for a point below every item, and callers treat that as append.
+    ''' Returns the first item, in collection order, whose Position.Y plus the tile height exceeds
+    ''' Y. Returns Nothing for an empty list or for a point below every item, and callers treat
+    ''' that as append.
     ''' Tiles in the same row share Position.Y, so the first tile of that row is returned.
     ''' </summary>
     Private Function FindListViewItemBelowPoint(ByVal lv As ListView, ByVal Y As Integer) As ListViewItem
@@ -1133,7 +1134,7 @@ Public Class DialogPlayListEditor2
             Return findLVI
         End If
         For Each singlelvi In lv.Items
-            If Y < (singlelvi.Position.Y + 20) Then ' the 20 is an estimated height of an item
+            If Y < (singlelvi.Position.Y + lv.TileSize.Height) Then
                 findLVI = singlelvi
                 Exit For
             End If

@@ -77,10 +77,10 @@ Public Class DialogTemplateAssignPanels
                         ' unchanged.
                         If cboxes(nextIndex).Items.Count <> 0 Then
                             If LzA.SelectedTypeIndex >= 0 Then
-                                cboxes(nextIndex).SelectedIndex = LzA.SelectedTypeIndex
+                                cboxes(nextIndex).SelectedIndex = tlist.IndexOf(LzA.AllowedTypes(LzA.SelectedTypeIndex))
                             Else
                                 cboxes(nextIndex).SelectedIndex = 0
-                                LzA.SelectedTypeIndex = 0
+                                LzA.SelectedTypeIndex = LzA.AllowedTypes.IndexOf(tlist(0))
                             End If
                         End If
 

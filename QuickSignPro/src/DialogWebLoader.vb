@@ -433,16 +433,16 @@ Public Class DialogWebLoader
                 Dim res As Windows.Forms.DialogResult
                 res = MsgBox.Show("Save current changes?", , MessageBoxButtons.YesNo)
                 If res = Windows.Forms.DialogResult.Yes Then
+                    ' If saving fails or Save As is cancelled, the current project is kept.
                     If Me.tbProjectFile.Text.Length Then
-                        SaveProjectFile(Me.tbProjectFile.Text)
-                    Else
-                        SaveAs()
+                        If Not SaveProjectFile(Me.tbProjectFile.Text) Then Exit Sub
+                    ElseIf Not SaveAs() Then
+                        Exit Sub
                     End If
                 End If
             End If
         End If
 
-        ' NewProject runs even if the save fails or Save As is cancelled.
         NewProject()
     End Sub
     Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click
@@ -647,8 +647,10 @@ Public Class DialogWebLoader
                                     If Not copyFiles.Contains(plFile) Then copyFiles.Add(plFile)
                                     cpe.pl_items.Add(New pl_item_element("img", plFileIndex, pli2.Duration))
                                 Else
-                                    Continue For
+                                    fileInfoList.Add("File not found: " & plFile)
                                 End If
+                            Else
+                                fileInfoList.Add("File no longer available: " & plFile)
                             End If
 
                         ElseIf pli2.Type = PlaylistItem.PlaylistItemType.pliVideo Then

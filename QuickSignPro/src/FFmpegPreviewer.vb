@@ -151,12 +151,13 @@ Public Class FFmpegPreviewer
 
     ''' <summary>
     ''' Signals the waiting run once stderr reaches end of stream, which happens when the
-    ''' process closes it.
+    ''' process closes it. The text starts with the chunk that BeginRead put in the buffer.
     ''' </summary>
     Private Sub OnRead(ByVal ar As IAsyncResult)
         Dim state As ProcessState = CType(ar.AsyncState, ProcessState)
+        Dim firstCount As Integer = m_mPlayerProcess.StandardError.BaseStream.EndRead(ar)
 
-        state.receivedData = m_mPlayerProcess.StandardError.ReadToEnd()
+        state.receivedData = m_mPlayerProcess.StandardError.CurrentEncoding.GetString(state.Buffer, 0, firstCount) & m_mPlayerProcess.StandardError.ReadToEnd()
 
         state.mre.Set()
 

@@ -574,9 +574,15 @@ Public Class LayoutImportExport
 
         ' exportedfiles is built in imageFiles order, one entry per path, so every index written
         ' above points at its FileList entry. Only the short name is kept and the source folder is
-        ' dropped.
+        ' dropped; a name already taken by a file from another folder gets "_n" before its
+        ' extension (a.png to a_0.png), so neither copy overwrites the other.
         For Each f As String In imageFiles
             Dim shortfn As String = System.IO.Path.GetFileName(f)
+            Dim n As Integer = 0
+            While exportedfiles.Contains(shortfn, StringComparer.OrdinalIgnoreCase)
+                shortfn = System.IO.Path.GetFileNameWithoutExtension(f) + "_" + n.ToString + System.IO.Path.GetExtension(f)
+                n += 1
+            End While
             Dim sourceFile As String = f
             Dim destfile As String = ImportTempDir + "\" + shortfn
 

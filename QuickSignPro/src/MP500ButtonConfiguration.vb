@@ -163,12 +163,12 @@ Public Class MP500ButtonConfiguration
                 End If
             ElseIf sourceType = "playlist" Then
                 If sourceValue.Length <> 0 AndAlso sourceValue <> "<not set>" Then
-                    ' The idle loop uses H9 for a playlist and H8 for a playlist with layout.
+                    ' The idle loop uses H9 for a playlist and H16 for a playlist with layout.
                     ini &= "H9"
                 End If
             ElseIf sourceType = "playlist+layout" Then
                 If sourceValue.Length <> 0 AndAlso sourceValue <> "<not set>" Then
-                    ini &= "H8"
+                    ini &= "H16"
                 End If
             ElseIf sourceType = "tuner" Then
                 Dim channel As String = ""

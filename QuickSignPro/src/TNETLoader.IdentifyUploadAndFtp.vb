@@ -622,9 +622,9 @@ Partial Public Class TNETLoader
     ''' Represents the method that will handle the <b>ValidateIP</b> event of an FTP_Server.
     ''' </summary>
     Public Sub OnValidateIP(ByVal sender As Object, ByVal e As ValidateIP_EventArgs) Handles FtP_Server1.ValidateIPAddress
-        ' here is where we proably should check that the remote IP address is inside the valid player address range
+        ' Only the player that run_upload_files asked to upload may connect.
 
-        e.Validated = True
+        e.Validated = ftpPlayer IsNot Nothing AndAlso e.RemoteEndPoint.Address.ToString() = ftpPlayer.IPAddress
 
     End Sub
 

@@ -198,7 +198,7 @@ Public Class TPTextTicker
         mTPanelType = t.AssemblyQualifiedName
 
         SetOption(Opts.font_family.ToString, "Helvetica")
-        SetOption(Opts.font_size.ToString, "medium")
+        SetOption(Opts.font_size.ToString, "20")
         SetOption(Opts.font_weight.ToString, "normal")
         SetOption(Opts.font_style.ToString, "normal")
         SetOption(Opts.text.ToString, "")

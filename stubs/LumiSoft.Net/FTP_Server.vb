@@ -23,6 +23,7 @@ Namespace LumiSoft.Net.FTP.Server
     Public Class ValidateIP_EventArgs
         Inherits EventArgs
         Public Validated As Boolean = True
+        Public RemoteEndPoint As IPEndPoint
     End Class
 
     Public Class AuthUser_EventArgs
@@ -111,7 +112,7 @@ Namespace LumiSoft.Net.FTP.Server
                 Dim reader As New StreamReader(ns, System.Text.Encoding.UTF8)
                 Dim writer As New StreamWriter(ns, New System.Text.UTF8Encoding(False)) With {.AutoFlush = True, .NewLine = vbCrLf}
 
-                Dim ipe As New ValidateIP_EventArgs()
+                Dim ipe As New ValidateIP_EventArgs With {.RemoteEndPoint = CType(client.Client.RemoteEndPoint, IPEndPoint)}
                 RaiseEvent ValidateIPAddress(Me, ipe)
                 If Not ipe.Validated Then
                     writer.WriteLine("421 Access denied.")

@@ -7,7 +7,7 @@
 ' file (store*File, firmware/software upgrade address, the X-App and splash commands on system.80.0)
 ' it fetches the URL over HTTP and lists the file afterwards; erasexapp clears the X-App version;
 ' formatMedia starts a format that mediaStatus reports; on ftpPut it uploads the named file to the FTP
-' server named. One line is printed per request handled.
+' server named, from its own address. One line is printed per request handled.
 '   mono PlayerStandIn.exe 127.0.0.2=0016E8000002 127.0.0.3=0016E8000003=Scheduler
 ' (address=MAC[=X-App version reported on system.36.0]; UDP 161 needs root.)
 Imports System.Net
@@ -164,7 +164,7 @@ Module PlayerStandIn
                 Dim f As String() = text.Split(","c)
                 Dim data As Byte() = New Byte() {}
                 pl.Files.TryGetValue(f(1), data)
-                Start(Sub() Console.WriteLine(pl.IP & " ftpPut " & f(1) & " to " & f(2) & ": " & CCMServerLib.FTPService.FTPUpload(New IO.MemoryStream(If(data, New Byte() {})), f(1), f(2))))
+                Start(Sub() Console.WriteLine(pl.IP & " ftpPut " & f(1) & " to " & f(2) & ": " & CCMServerLib.FTPService.FTPUpload(New IO.MemoryStream(If(data, New Byte() {})), f(1), f(2), pl.IP)))
             Case Else
                 Sim.SNMPSet(name, pl.IP, 161, "public", text, ISNMPCommander.Type.AutoDetect)
         End Select

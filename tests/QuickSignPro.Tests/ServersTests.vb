@@ -65,18 +65,27 @@ Public Class ServersTests
         GetType(TNETLoader).GetField("m_FtpRoot", Flags).SetValue(loader, dir)
         GetType(TNETLoader).GetField("m_TotalBytesThisFile", Flags).SetValue(loader, CLng(data.Length))
         GetType(TNETLoader).GetField("m_FTPMaxProgress", Flags).SetValue(loader, 100)
+        Dim uploadingPlayer = Sub(ip As String) GetType(TNETLoader).GetField("ftpPlayer", Flags).SetValue(loader, New PlayerObj With {.IPAddress = ip})
         Dim ftp As LumiSoft.Net.FTP.Server.FTP_Server = GetType(TNETLoader).GetProperty("FtP_Server1", Flags).GetValue(loader)
         ftp.IpAddress = "127.0.0.1"
         ftp.Enabled = True
+        Dim upload = Sub()
+                         Dim req As FtpWebRequest = CType(WebRequest.Create("ftp://127.0.0.1/log.txt"), FtpWebRequest)
+                         req.Method = WebRequestMethods.Ftp.UploadFile
+                         req.Credentials = New NetworkCredential("anonymous", "")
+                         req.Proxy = Nothing
+                         Using s As Stream = req.GetRequestStream()
+                             s.Write(data, 0, data.Length)
+                         End Using
+                         req.GetResponse().Close()
+                     End Sub
         Try
-            Dim req As FtpWebRequest = CType(WebRequest.Create("ftp://127.0.0.1/log.txt"), FtpWebRequest)
-            req.Method = WebRequestMethods.Ftp.UploadFile
-            req.Credentials = New NetworkCredential("anonymous", "")
-            req.Proxy = Nothing
-            Using s As Stream = req.GetRequestStream()
-                s.Write(data, 0, data.Length)
-            End Using
-            req.GetResponse().Close()
+            ' Another host than the player asked to upload is turned away.
+            uploadingPlayer("127.0.0.2")
+            Assert.Throws(Of WebException)(upload)
+            Assert.False(File.Exists(Path.Combine(dir, "log.txt")))
+            uploadingPlayer("127.0.0.1")
+            upload()
         Finally
             ftp.Enabled = False
         End Try

@@ -348,7 +348,7 @@ Public Class ToolsJobsTests
         Assert.Equal({"video1=", "video2=tuner,5-1,0", "mode2=1", "video3=H5", "mode3=1", "video4=H13", "video5=", "video6=tuner,9-2,30", "mode6=1", "loopVideo=tuner,3-1", ""},
                      cfg.MakeConfigFile().Split({vbCrLf}, StringSplitOptions.None))
         cfg.IdleLoopConfiguration = New MP500IdleLoopConfig With {.Enabled = True, .SourceType = "playlist+layout", .SourceValue = PL & "+" & LO}
-        Assert.EndsWith("loopVideo=H8" & vbCrLf, cfg.MakeConfigFile())
+        Assert.EndsWith("loopVideo=H16" & vbCrLf, cfg.MakeConfigFile())
     End Sub
 
     <Fact>
