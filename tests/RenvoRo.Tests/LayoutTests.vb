@@ -31,6 +31,8 @@ Public Class LayoutTests
     Public Sub TemplateWebPageHoldsPanelText()
         Dim tc As New RenvoRo.TemplateCanvas With {.Width = 1024, .Height = 768, .DisplayedWidth = 512, .DisplayedHeight = 384, .PanelXOffset = 7}
         tc.AddPanel(New RenvoRo.TPStaticText With {.Name = "Title", .Text = "Hello there", .XLoc = 100, .Width = 400, .Height = 100})
+        ' A ticker added with its default options.
+        tc.AddPanel(New RenvoRo.TPTextTicker With {.Name = "News", .Text = "Open late", .YLoc = 200, .Width = 400, .Height = 100})
         Dim page As New RenvoRo.ZENVAFENWebPage
         tc.AddPanelsToWebPage(page)
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
@@ -40,6 +42,7 @@ Public Class LayoutTests
         Assert.Contains("margin-left:7px", html)
         Assert.Contains("Hello there", html)
         Assert.Contains("left: 50px", html)
+        Assert.Contains("font-size: 10px;", html)
         Assert.EndsWith("</html>" & vbCrLf, html)
         Directory.Delete(dir, True)
     End Sub
