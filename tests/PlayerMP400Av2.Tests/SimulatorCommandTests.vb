@@ -39,4 +39,9 @@ Public Class SimulatorCommandTests
         Assert.Equal({10000000L, 15000000L, 5000000L}, fl.FL_existing.List.Select(Function(f) f.Size))
     End Sub
 
+    <Fact>
+    Public Sub DownloadFileIsAcceptedByThePlayer()
+        Run(MP400ACommander.Commands.download_file, New MP400ACommander.args_download_file With {.server_address = "http://127.0.0.1/clip.mpg", .filename = "clip.mpg"}, MP400ACommander.StatusCode.sc_command_complete_no_error)
+    End Sub
+
 End Class
