@@ -2,16 +2,14 @@
 Public Class FTPService
     ''' <summary>
     ''' Stores the stream as target/remoteName (FTP STOR, anonymous unless target carries
-    ''' user:password@), from localAddress when one is given. Returns False when there is no
-    ''' stream or the upload fails.
+    ''' user:password@). Returns False when there is no stream or the upload fails.
     ''' </summary>
-    Public Shared Function FTPUpload(ByVal source As IO.Stream, ByVal remoteName As String, ByVal target As String, Optional ByVal localAddress As String = Nothing) As Boolean
+    Public Shared Function FTPUpload(ByVal source As IO.Stream, ByVal remoteName As String, ByVal target As String) As Boolean
         If source Is Nothing Then Return False
         If Not target.Contains("://") Then target = "ftp://" & target
         Try
             Dim req As Net.FtpWebRequest = CType(Net.WebRequest.Create(target.TrimEnd("/"c) & "/" & remoteName), Net.FtpWebRequest)
             req.Method = Net.WebRequestMethods.Ftp.UploadFile
-            If localAddress IsNot Nothing Then req.ServicePoint.BindIPEndPointDelegate = Function(sp, remote, retries) New Net.IPEndPoint(Net.IPAddress.Parse(localAddress), 0)
             Using s As IO.Stream = req.GetRequestStream()
                 source.CopyTo(s)
             End Using

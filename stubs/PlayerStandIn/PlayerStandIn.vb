@@ -164,7 +164,7 @@ Module PlayerStandIn
                 Dim f As String() = text.Split(","c)
                 Dim data As Byte() = New Byte() {}
                 pl.Files.TryGetValue(f(1), data)
-                Start(Sub() Console.WriteLine(pl.IP & " ftpPut " & f(1) & " to " & f(2) & ": " & CCMServerLib.FTPService.FTPUpload(New IO.MemoryStream(If(data, New Byte() {})), f(1), f(2), pl.IP)))
+                Start(Sub() Console.WriteLine(pl.IP & " ftpPut " & f(1) & " to " & f(2) & ": " & FtpPut(pl.IP, If(data, New Byte() {}), f(1), f(2))))
             Case Else
                 Sim.SNMPSet(name, pl.IP, 161, "public", text, ISNMPCommander.Type.AutoDetect)
         End Select
@@ -197,6 +197,45 @@ Module PlayerStandIn
                   Console.WriteLine(pl.IP & " fetched " & url & ": " & msg)
               End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Stores data as name on the FTP server (anonymous, passive mode), connecting from the
+    ''' player's own address as a player on the network does; FtpWebRequest cannot bind one under
+    ''' Mono. True once the server confirms the transfer.
+    ''' </summary>
+    Private Function FtpPut(ByVal ip As String, ByVal data As Byte(), ByVal name As String, ByVal server As String) As Boolean
+        Dim host As New Uri(If(server.Contains("://"), server, "ftp://" & server))
+        Try
+            Using ctl As New TcpClient(New IPEndPoint(IPAddress.Parse(ip), 0))
+                ctl.Connect(host.Host, If(host.Port > 0, host.Port, 21))
+                Dim r As New IO.StreamReader(ctl.GetStream())
+                Dim w As New IO.StreamWriter(ctl.GetStream()) With {.AutoFlush = True, .NewLine = vbCrLf}
+                Dim ask = Function(cmd As String) As String
+                              If cmd IsNot Nothing Then w.WriteLine(cmd)
+                              Dim line As String = r.ReadLine()
+                              While line IsNot Nothing AndAlso line.Length > 3 AndAlso line(3) = "-"c
+                                  line = r.ReadLine()
+                              End While
+                              Return If(line, "")
+                          End Function
+                If Not ask(Nothing).StartsWith("220") OrElse Not ask("USER anonymous").StartsWith("3") _
+                    OrElse Not ask("PASS player").StartsWith("230") OrElse Not ask("TYPE I").StartsWith("200") Then Return False
+                Dim pasv As String = ask("PASV")
+                If Not pasv.StartsWith("227") Then Return False
+                Dim n As Integer() = pasv.Substring(pasv.IndexOf("("c) + 1).TrimEnd(")"c, "."c).Split(","c).Select(Function(x) Integer.Parse(x.Trim())).ToArray()
+                Using dataConn As New TcpClient(New IPEndPoint(IPAddress.Parse(ip), 0))
+                    dataConn.Connect(String.Join(".", n.Take(4)), n(4) * 256 + n(5))
+                    If Not ask("STOR " & name).StartsWith("1") Then Return False
+                    dataConn.GetStream().Write(data, 0, data.Length)
+                End Using
+                Dim stored As Boolean = ask(Nothing).StartsWith("226")
+                ask("QUIT")
+                Return stored
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 
     ''' <summary>The next OID after oid among the file listing rows and the values held.</summary>
     Private Function NextOid(ByVal pl As Player, ByVal oid As UInteger()) As UInteger()
