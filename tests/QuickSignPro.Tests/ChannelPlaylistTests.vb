@@ -142,15 +142,20 @@ Public Class ChannelPlaylistTests
                             DM.DataTableChannelInfo.Table.Rows.Add("Test Ch B", "Tuner", "", "22-1")
                         End Sub)
         Save(DM.DataTableChannelInfo)
+        AddPlayer("0016E80000E3", "Test Ch A")
 
+        ' Renamed too: the player that uses the channel by its old name is flagged.
         RunWith(Sub() AppFixture.Main.ChannelEditRow(DM.DataTableChannelInfo.Table.Rows.Find("Test Ch A")),
                 Answer(Of DialogChannelEditor)(Sub(d)
+                                                   d.tbChannelName.Text = "Test Ch A2"
                                                    d.rbIsStream.Checked = True
                                                    d.tbStreamURL.Text = "http://127.0.0.5/live.ts"
                                                    d.OK_Button.PerformClick()
                                                End Sub))
-        Dim a = Saved().DataTableChannelInfo.Table.Rows.Find("Test Ch A")
+        Dim a = Saved().DataTableChannelInfo.Table.Rows.Find("Test Ch A2")
         Assert.Equal({"Stream", "http://127.0.0.5/live.ts"}, {a(1), a(3)})
+        Assert.Equal("Y"c, Flag("0016E80000E3"))
+        Remove(DM.DataTablePlayerInfo, "0016E80000E3")
 
         ' Select B in the channel grid, then the panel's "Selected" button.
         RunWith(Sub()
@@ -160,8 +165,8 @@ Public Class ChannelPlaylistTests
                 End Sub, AnswerYes())
         Dim rows = Saved().DataTableChannelInfo.Table.Rows
         Assert.Null(rows.Find("Test Ch B"))
-        Assert.NotNull(rows.Find("Test Ch A"))
-        Remove(DM.DataTableChannelInfo, "Test Ch A")
+        Assert.NotNull(rows.Find("Test Ch A2"))
+        Remove(DM.DataTableChannelInfo, "Test Ch A2")
     End Sub
 
     <Fact>

@@ -232,6 +232,7 @@ Public Class LayoutJobsTests
     Public Sub ExportZipsTheLayoutsWithTheirImagesAsIndexedReferences()
         GetSample()
         Dim zip = IO.Path.Combine(AppFixture.UserData, "t15export.zip")
+        Dim zip2 = IO.Path.Combine(AppFixture.UserData, "t15export2.zip")
         Try
             Export(Sample, zip)
             Using z As New ZipFile(zip)
@@ -245,9 +246,28 @@ Public Class LayoutJobsTests
                     Assert.Equal("0", LayoutCanvas.DeSerialize(r.ReadToEnd()).LayoutZones.OfType(Of LZImage)().Single().ImageFile.FileName)
                 End Using
             End Using
+
+            ' A second image of the same name from another folder travels beside the first.
+            Dim other = IO.Path.Combine(AppFixture.UserData, "t15other", "logo.png")
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(other))
+            Using b As New Bitmap(4, 4)
+                b.Save(other, Imaging.ImageFormat.Png)
+            End Using
+            Dim two = Typed(Sample)
+            two.LayoutZones.Add(New LZImage With {.Name = "Other", .ImageFile = New LayoutImage With {.FileName = other}})
+            AppFixture.OnUI(Sub() Templates.Table.Rows.Add("T15 Two Logos", "", two.Serialize(), Row(Sample)(DTTemplateInfo.cIndex.template_base), ""))
+            Save(Templates)
+            Export("T15 Two Logos", zip2)
+            Using z As New ZipFile(zip2)
+                Using r As New IO.StreamReader(z.GetInputStream(z.GetEntry("ex.xml")))
+                    Assert.Equal({"logo.png", "logo_0.png"}, ExportedLayout.DeSerialize(r.ReadToEnd()).FileList)
+                End Using
+                Assert.Equal(New IO.FileInfo(other).Length, z.GetEntry("logo_0.png").Size)
+            End Using
         Finally
-            Remove(Templates, Sample)
+            Remove(Templates, Sample, "T15 Two Logos")
             IO.File.Delete(zip)
+            IO.File.Delete(zip2)
         End Try
     End Sub
 

@@ -267,5 +267,18 @@ Public Class MediaJobsTests
                             Assert.False(File.Exists(stray))
                         End Sub)
         Assert.Equal(1, secs)
+
+        ' An FFmpeg whose whole report on the clip comes in the first read of its output.
+        Dim brief = Path.Combine(mDir, "ffmpeg")
+        File.WriteAllText(brief, "#!/bin/sh" & vbLf &
+                          "[ ""$1"" = -i ] && echo '  Duration: 00:00:05.00, start: 0.000000, bitrate: 96 kb/s' >&2 && exit 1" & vbLf &
+                          "exec /usr/bin/ffmpeg -loglevel error ""$@""" & vbLf)
+        Process.Start("chmod", "+x " & brief).WaitForExit()
+        AppFixture.OnUI(Sub()
+                            PM.FFmpegPath = brief
+                            Assert.Matches("^pv[0-9a-f]+\.jpg$", PM.AutoGenerateOnePreview(clipPath, 8, secs))
+                            PM.FFmpegPath = QuickSignPro.Main.FFmpegPath()
+                        End Sub)
+        Assert.Equal(5, secs)
     End Sub
 End Class

@@ -109,6 +109,13 @@ Public Class ToolsJobsTests
         UI(Sub() ok(box).PerformClick())
     End Sub
 
+    ' Clicks the button of that text on the next message box or file dialog that has one.
+    Private Shared Sub Press(text As String)
+        Dim button = Function(f As Form) f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = text)
+        Dim box = Shown(Of Form)(Function(f) f.GetType().Assembly Is GetType(Form).Assembly AndAlso button(f) IsNot Nothing)
+        UI(Sub() button(box).PerformClick())
+    End Sub
+
     Private Shared Sub Pick(cb As ComboBox, text As String)
         UI(Sub() cb.SelectedIndex = cb.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = text))
     End Sub
@@ -413,6 +420,21 @@ Public Class ToolsJobsTests
         Assert.StartsWith("2030-01-13T23:59:00", sx.@end)
         Assert.Equal("start,8:45a" & vbLf & "stop,5:15p", sx.<t1>.Value)
 
+        ' New over a change, Yes to saving, then Save As cancelled: the project stays.
+        UI(Sub()
+               d.tbProjectFile.Text = ""
+               d.tbWebFolderURL.Text = "http://127.0.0.1/changed"
+           End Sub)
+        Post(AddressOf d.NewToolStripMenuItem.PerformClick)
+        Press("Yes")
+        Press("Cancel")
+        AppFixture.Settle()
+        Assert.Equal({dir, "1"}, AppFixture.OnUI(Function() {d.tbOutputFolder.Text, CStr(d.DataGridView1.Rows.Count)}))
+        UI(Sub()
+               d.tbProjectFile.Text = proj
+               d.tbWebFolderURL.Text = "http://127.0.0.1/web"
+           End Sub)
+
         UI(AddressOf d.NewToolStripMenuItem.PerformClick)
         Assert.Equal({"", "0"}, AppFixture.OnUI(Function() {d.tbOutputFolder.Text, CStr(d.DataGridView1.Rows.Count)}))
         CallPrivate(d, "OpenProjectFile", proj)
@@ -439,6 +461,18 @@ Public Class ToolsJobsTests
         Dim item = c.<schedule>.<sched_items>.<sched_item_element>.Single()
         Assert.Equal({"0", "0", "0", "0"}, {c.<schedule>.<default_pindex>.Value, c.<schedule>.<default_lindex>.Value, item.<pindex>.Value, item.<lindex>.Value})
         Assert.Equal({"mon on 8:45", "mon off 17:15"}, item.<day_items>.<day_item_element>.Select(Function(e) e.<day>.Value & " " & e.<mode>.Value & " " & e.<time>.Value))
+
+        ' The playlist's image gone from disk: publish names it and copies nothing.
+        IO.File.Move(mData.Pic, mData.Pic & ".away")
+        Try
+            Post(AddressOf d.btnPublish.PerformClick)
+            Dim report = Shown(Of DialogLongMessage)()
+            Assert.Contains("File not found: " & mData.Pic, AppFixture.OnUI(Function() report.tbMessage.Text))
+            UI(AddressOf report.OK_Button.PerformClick)
+            Until(Function() d.btnPublish.Enabled)
+        Finally
+            IO.File.Move(mData.Pic & ".away", mData.Pic)
+        End Try
         Dim columns = AppFixture.OnUI(Function() d.DataGridView1.Columns.Count)
         Post(AddressOf d.Cancel_Button.PerformClick)
         Until(Function() Not d.Visible)
