@@ -208,6 +208,31 @@ Public Class LayoutJobsTests
     End Sub
 
     <Fact>
+    Public Sub EditZonesShowsEachZonesAssignedTypeAmongTheKnownTypes()
+        NewLayout("T15 Zones", "Text", "Clock")
+        ' Zone 2's allowed types start with one this program has no panel for.
+        Dim base = LayoutCanvas.DeSerialize(CStr(Row("T15 Zones")(DTTemplateInfo.cIndex.template_base)))
+        Dim zone2 = base.LayoutZones.OfType(Of LZAssignable)().First(Function(z) z.AllowedTypes(0) <> "Video")
+        zone2.AllowedTypes.Insert(0, "Scrolling Banner")
+        zone2.SelectedTypeIndex = zone2.AllowedTypes.IndexOf("Text")
+        AppFixture.OnUI(Sub() Row("T15 Zones")(DTTemplateInfo.cIndex.template_base) = base.Serialize())
+        Save(Templates)
+        Dim shown As String = Nothing
+        Try
+            RunJob(Sub() ClickCell("T15 Zones", "editbtn"),
+                   Function(f) Click(CType(f, DialogLayoutEditor).btnEditZones),
+                   Function(f)
+                       shown = CType(f, DialogTemplateAssignPanels).cboxPanel2.Text
+                       Return Click(CType(f, DialogTemplateAssignPanels).Cancel_Button)
+                   End Function,
+                   Function(f) Click(CType(f, DialogLayoutEditor).Cancel_Button))
+            Assert.Equal("Text", shown)
+        Finally
+            Remove(Templates, "T15 Zones")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CopyMakesANamedCopySelectedDeletesItAndAllDeletesTheRest()
         NewLayout("T15 Copy", "Text", "Text")
         Try
