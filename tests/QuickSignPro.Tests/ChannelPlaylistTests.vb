@@ -213,6 +213,38 @@ Public Class ChannelPlaylistTests
     End Sub
 
     <Fact>
+    Public Sub ALibraryImageDroppedOnTheLowerPartOfAPlaylistTileGoesAboveIt()
+        AppFixture.OnUI(Sub() AppFixture.Main.ToolStripBtnPlaylists.PerformClick())
+        Dim red = AddImage("test_drop_red.png", Color.Red)
+        Dim blue = AddImage("test_drop_blue.png", Color.Blue)
+        Dim order As String() = Nothing
+        Dim choose = Sub(d As DialogPlayListEditor2, name As String)
+                         For Each i As ListViewItem In d.ListView1.Items
+                             i.Selected = i.Text = name
+                         Next
+                     End Sub
+        Dim dlg = Answer(Of DialogPlayListEditor2)(Sub(d)
+                                                          d.rbShowImages.Checked = True
+                                                          choose(d, red)
+                                                          d.btnMoveRight.PerformClick()
+                                                          choose(d, blue)
+                                                          Dim tile = d.ListView2.Items(0)
+                                                          Dim p = d.ListView2.PointToScreen(New Point(tile.Position.X + 10, tile.Position.Y + 80))
+                                                          Dim dragged As New DialogPlayListEditor2.LV_DragDropData With {.sourceLV = d.ListView1, .lviList = d.ListView1.SelectedItems}
+                                                          GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d.ListView2,
+                                                              {New DragEventArgs(New DataObject(dragged), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy)})
+                                                          order = d.ListView2.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                                                          d.Cancel_Button.PerformClick()
+                                                      End Sub)
+        RunWith(Sub()
+                    AppFixture.Main.ToolStripBtnPlaylists.PerformClick()
+                    CType(AppFixture.Main.DGVPlaylists.DGV.Parent, UCPlaylistPanel).btnNewPlaylist.PerformClick()
+                End Sub, dlg)
+        Assert.Equal({blue, red}, order)
+        Remove(DM.DataTableImages, red, blue)
+    End Sub
+
+    <Fact>
     Public Sub EditingAPlaylistFlagsOnlyThePlayersUsingIt()
         AddPlaylist("Test Edit PL")
         AddPlayer("0016E80000E1", "Test Edit PL")
