@@ -282,6 +282,20 @@ Public Class ToolsJobsTests
                p.OK_Button.PerformClick()
            End Sub)
         Until(Function() CStr(g.Rows(3).Cells(2).Value) = "playlist")
+        ' Button 6 a playlist and the idle loop a playlist with a layout: each keeps its own name.
+        CellClick(g, "colBtnPlaylist", 5)
+        Dim p6 = Shown(Of DialogSelectPlaylist)()
+        UI(Sub()
+               p6.ListBox1.SelectedItem = PL
+               p6.OK_Button.PerformClick()
+           End Sub)
+        Until(Function() CStr(g.Rows(5).Cells(2).Value) = "playlist")
+        CellClick(g, "colBtnPlaylistPlusLayout", 6)
+        Dim pk6 = Shown(Of DialogSelectPlaylistAndLayout)()
+        Pick(pk6.cboxPlaylist, PL)
+        Pick(pk6.cboxLayout, LO)
+        UI(AddressOf pk6.OK_Button.PerformClick)
+        Until(Function() CStr(g.Rows(6).Cells(2).Value) = "playlist+layout")
         Assert.Equal({"tuner: " & TUNER, "playlist+layout: " & PL & "+" & LO, "video: sched_clip.mpg", "playlist: " & PL, "<not set>: <not set>"}, Enumerable.Range(0, 5).Select(cells))
 
         Post(AddressOf d.btnSave.PerformClick)
@@ -305,18 +319,20 @@ Public Class ToolsJobsTests
         Dim f = Function(name As String) IO.Path.Combine(dir, name)
         Assert.Equal(IO.File.ReadAllBytes(mData.Clip), IO.File.ReadAllBytes(f("sched_clip.mpg")))
         Assert.Equal(IO.File.ReadAllBytes(mData.Pic), IO.File.ReadAllBytes(f("sched_pic.png")))
-        Assert.Equal({"h11", "h4", "h6"}, IO.Directory.GetFiles(dir, "h*").Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n))
+        Assert.Equal({"h11", "h16", "h4", "h6", "h8", "h9"}, IO.Directory.GetFiles(dir, "h*").Select(AddressOf IO.Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
         Assert.Contains("ENTRY1 = BROWSER, Test_Sched_Layout2.html", IO.File.ReadAllText(f("h11")))
         Assert.True(IO.File.Exists(f("browser/Test_Sched_Layout2.html")))
         Assert.Contains("VIDEO, sched_clip.mpg", IO.File.ReadAllText(f("h6")))
-        Assert.Equal("video1=tuner,7-1,45|video2=H11|video3=sched_clip.mpg|video4=H6|video5=|video6=|loopVideo=|", IO.File.ReadAllText(f("browser/xappcfg.txt")).Replace(vbCrLf, "|"))
+        Assert.Contains("VIDEO, sched_clip.mpg", IO.File.ReadAllText(f("h8")))
+        Assert.Contains("ENTRY1 = BROWSER, Test_Sched_Layout7.html", IO.File.ReadAllText(f("h16")))
+        Assert.Equal("video1=tuner,7-1,45|video2=H11|video3=sched_clip.mpg|video4=H6|video5=|video6=H8|loopVideo=H16|", IO.File.ReadAllText(f("browser/xappcfg.txt")).Replace(vbCrLf, "|"))
         Assert.Equal("CopyMode,smartCopy" & vbCrLf, IO.File.ReadAllText(f("USB.CONF")))
 
         ' Sent with the tuner button only, the player fetches just xappcfg.txt and reboots.
-        For Each r In {1, 2, 3}
+        For Each r In {1, 2, 3, 5, 6}
             CellClick(g, "colBtnClear", r)
         Next
-        Until(Function() CStr(g.Rows(3).Cells(2).Value) = "<not set>")
+        Until(Function() CStr(g.Rows(6).Cells(2).Value) = "<not set>")
         Post(AddressOf d.btnSetVideos.PerformClick)
         Dim st = Shown(Of DialogStatus)(Function(x) x.OK_Button.Enabled)
         Assert.Contains("Set 6 button configuration completed successfully", AppFixture.OnUI(Function() st.tbMessages.Text))
