@@ -239,7 +239,8 @@ Public Class DialogChannelEditor
             Dim bSeqChanged As Boolean = False
 
             ' Only the edit path reaches here. A player is flagged when its deserialized playlist
-            ' name equals the channel's name before this edit. Players with empty PlaylistData are skipped.
+            ' name equals the channel's name before this edit. Players with empty PlaylistData are
+            ' skipped.
             For Each r As System.Data.DataRow In mDataManager.DataTablePlayerInfo.Table.Rows
 
                 Dim sSeqXML As String = mDataManager.DataTablePlayerInfo.GetData(r, DTPlayerInfo.cIndex.media_playlist, "")
