@@ -488,6 +488,9 @@ Public Class LZMenuBoard
             Dim xwf As WebFile = WebFile.CreateStringDataWebFile(xml_filename, xmlstr)
             files.Add(xwf)
 
+        ElseIf Not Me.MenuURL.StartsWith("http") Then
+            ' A local file is copied under the name the script is given in GetJSComponents.
+            files.Add(WebFile.CreateWebFile(Me.MenuURL, outputFilePrefix & IO.Path.GetFileName(Me.MenuURL)))
         End If
 
         ' ListHeight subtracts only the enabled header and footer.

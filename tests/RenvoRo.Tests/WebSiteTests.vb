@@ -59,7 +59,7 @@ Public Class WebSiteTests
     End Sub
 
     <Fact>
-    Public Sub Mp700PageKeepsABorderedImageWholeAndShipsATablesLocalDataFile()
+    Public Sub Mp700PageKeepsABorderedImageWholeAndShipsTheLocalDataFilesOfATableAndAMenu()
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim img As String = Path.Combine(dir, "photo.jpg")
@@ -68,18 +68,23 @@ Public Class WebSiteTests
         End Using
         Dim data As String = Path.Combine(dir, "prices.xml")
         File.WriteAllText(data, "<table/>")
+        Dim lunch As String = Path.Combine(dir, "lunch.xml")
+        File.WriteAllText(lunch, "<menu/>")
         Dim lc As New LayoutCanvas With {.CanvasName = "Store", .CanvasWidth = 1366, .CanvasHeight = 768}
         lc.LayoutZones.Add(New LZImage With {.Name = "Logo", .ImageFile = New LayoutImage With {.FileName = img}, .BorderSize = 5, .Width = 300, .Height = 200})
         lc.LayoutZones.Add(New LZTable With {.Name = "Prices", .AutoLoad = True, .AutoLoadURL = data, .LeftX = 400, .Width = 300, .Height = 200})
+        lc.LayoutZones.Add(New LZMenuBoard With {.Name = "Lunch", .MenuURL = lunch, .TopY = 300, .Width = 300, .Height = 200})
         Dim errMsg As String = ""
         Assert.True(New MP700Website(0, 0, 1366, 768).GenerateWebSite(lc, "store", dir, "Store", errMsg), errMsg)
         Dim browser As String = Path.Combine(dir, "browser")
         Dim page As String = String.Join("", Directory.GetFiles(browser).Where(Function(f) f.EndsWith(".html")).Select(AddressOf File.ReadAllText))
         ' An MP700 page keeps the whole zone size inside a border.
         Assert.Matches("div#Logo\s*\{[^}]*width: 300px;[^}]*height: 200px;", page)
-        ' The table's script loads its local data file from the site, so the site carries it.
-        Dim shipped As String = Path.GetFileName(Directory.GetFiles(browser, "*prices.xml").Single())
-        Assert.Contains(shipped, page)
+        ' The table's and the menu's scripts load their local data files from the site, so the site
+        ' carries them.
+        For Each name As String In {"prices.xml", "lunch.xml"}
+            Assert.Contains(Path.GetFileName(Directory.GetFiles(browser, "*" & name).Single()), page)
+        Next
         Directory.Delete(dir, True)
     End Sub
 End Class
