@@ -80,6 +80,19 @@ Public Class ChannelPlaylistTests
         Save(DM.DataTablePlaylistInfo)
     End Sub
 
+    ' The Playlists tab's New button.
+    Private Shared Sub ClickNewPlaylist()
+        AppFixture.Main.ToolStripBtnPlaylists.PerformClick()
+        CType(AppFixture.Main.DGVPlaylists.DGV.Parent, UCPlaylistPanel).btnNewPlaylist.PerformClick()
+    End Sub
+
+    ' Selects only the library item of that name in the playlist editor.
+    Private Shared Sub Choose(d As DialogPlayListEditor2, name As String)
+        For Each i As ListViewItem In d.ListView1.Items
+            i.Selected = i.Text = name
+        Next
+    End Sub
+
     ' A player whose last loaded playlist is the one named.
     Private Shared Sub AddPlayer(mac As String, playlist As String)
         AppFixture.OnUI(Sub()
@@ -176,9 +189,7 @@ Public Class ChannelPlaylistTests
         Save(DM.DataTableChannelInfo)
 
         Dim pick = Sub(d As DialogPlayListEditor2, name As String)
-                       For Each i As ListViewItem In d.ListView1.Items
-                           i.Selected = i.Text = name
-                       Next
+                       Choose(d, name)
                        d.btnMoveRight.PerformClick()
                    End Sub
         Dim dlg = Answer(Of DialogPlayListEditor2)(Sub(d)
@@ -192,10 +203,7 @@ Public Class ChannelPlaylistTests
                                                           pick(d, "Test PL Ch")
                                                           d.OK_Button.PerformClick()
                                                       End Sub)
-        RunWith(Sub()
-                    AppFixture.Main.ToolStripBtnPlaylists.PerformClick()
-                    CType(AppFixture.Main.DGVPlaylists.DGV.Parent, UCPlaylistPanel).btnNewPlaylist.PerformClick()
-                End Sub, dlg)
+        RunWith(AddressOf ClickNewPlaylist, dlg)
 
         Dim row = Saved().DataTablePlaylistInfo.Table.Rows.Find("Test New PL")
         Dim pl = PlayListObj.DeSerialize(row(2))
@@ -218,16 +226,11 @@ Public Class ChannelPlaylistTests
         Dim red = AddImage("test_drop_red.png", Color.Red)
         Dim blue = AddImage("test_drop_blue.png", Color.Blue)
         Dim order As String() = Nothing
-        Dim choose = Sub(d As DialogPlayListEditor2, name As String)
-                         For Each i As ListViewItem In d.ListView1.Items
-                             i.Selected = i.Text = name
-                         Next
-                     End Sub
         Dim dlg = Answer(Of DialogPlayListEditor2)(Sub(d)
                                                           d.rbShowImages.Checked = True
-                                                          choose(d, red)
+                                                          Choose(d, red)
                                                           d.btnMoveRight.PerformClick()
-                                                          choose(d, blue)
+                                                          Choose(d, blue)
                                                           Dim tile = d.ListView2.Items(0)
                                                           Dim p = d.ListView2.PointToScreen(New Point(tile.Position.X + 10, tile.Position.Y + 80))
                                                           Dim dragged As New DialogPlayListEditor2.LV_DragDropData With {.sourceLV = d.ListView1, .lviList = d.ListView1.SelectedItems}
@@ -236,10 +239,7 @@ Public Class ChannelPlaylistTests
                                                           order = d.ListView2.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                                                           d.Cancel_Button.PerformClick()
                                                       End Sub)
-        RunWith(Sub()
-                    AppFixture.Main.ToolStripBtnPlaylists.PerformClick()
-                    CType(AppFixture.Main.DGVPlaylists.DGV.Parent, UCPlaylistPanel).btnNewPlaylist.PerformClick()
-                End Sub, dlg)
+        RunWith(AddressOf ClickNewPlaylist, dlg)
         Assert.Equal({blue, red}, order)
         Remove(DM.DataTableImages, red, blue)
     End Sub

@@ -3,14 +3,20 @@ Imports Xunit
 
 Public Class WebSiteTests
 
-    <Fact>
-    Public Sub ExportedPageHoldsEveryZone()
+    ' A new temporary folder holding an 8 x 8 photo.jpg.
+    Private Shared Function NewDirWithPhoto() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
-        Dim img As String = Path.Combine(dir, "photo.jpg")
         Using bmp As New Bitmap(8, 8)
-            bmp.Save(img, Imaging.ImageFormat.Jpeg)
+            bmp.Save(Path.Combine(dir, "photo.jpg"), Imaging.ImageFormat.Jpeg)
         End Using
+        Return dir
+    End Function
+
+    <Fact>
+    Public Sub ExportedPageHoldsEveryZone()
+        Dim dir As String = NewDirWithPhoto()
+        Dim img As String = Path.Combine(dir, "photo.jpg")
         Dim feed As String = Path.Combine(dir, "feed.xml")
         File.WriteAllText(feed, "<weather/>")
         Dim table As New LZTable With {.Name = "Prices"}
@@ -60,12 +66,8 @@ Public Class WebSiteTests
 
     <Fact>
     Public Sub Mp700PageKeepsABorderedImageWholeAndShipsTheLocalDataFilesOfATableAndAMenu()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
+        Dim dir As String = NewDirWithPhoto()
         Dim img As String = Path.Combine(dir, "photo.jpg")
-        Using bmp As New Bitmap(8, 8)
-            bmp.Save(img, Imaging.ImageFormat.Jpeg)
-        End Using
         Dim data As String = Path.Combine(dir, "prices.xml")
         File.WriteAllText(data, "<table/>")
         Dim lunch As String = Path.Combine(dir, "lunch.xml")
